@@ -1,0 +1,193 @@
+Imports Excel = Microsoft.Office.Interop.Excel
+Imports System.Data.SqlClient
+
+
+Imports CrystalDecisions.ReportSource
+Imports CrystalDecisions.CrystalReports.Engine
+Imports CrystalDecisions.Shared
+
+Imports iTextSharp.text
+Imports iTextSharp.text.pdf
+Imports iTextSharp.text.html
+Imports iTextSharp.text.html.simpleparser
+Partial Public Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Async Function TestSqlConnectionAsync() As Task
+        Dim connection As New SqlConnection(Class1.strconnection)
+
+        ' Open runs on a thread-pool task so the UI thread is not blocked while connecting.
+        Await Task.Run(Sub()
+                           connection.Open()
+                       End Sub)
+
+        Try
+            ' Opens again only if the connection is not already open, so a successful first open
+            ' is not repeated.
+            If connection.State() <> ConnectionState.Open Then connection.Open()
+
+            If connection.State() = ConnectionState.Open Then
+                MsgBox("successfull")
+            Else
+                MsgBox("not successfull")
+            End If
+
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        Finally
+            ' Closes and shows "close" only when the connection actually ended up open.
+            If connection.State() = ConnectionState.Open Then
+                connection.Close()
+                MsgBox("close")
+            End If
+        End Try
+    End Function
+
+    Public Async Sub low_stock()
+        Try
+            Dim connection As SqlConnection
+            Dim command As SqlCommand
+            Dim reader As SqlDataReader
+            Dim sql As String
+
+            connection = New SqlConnection(Class1.strconnection)
+            connection.Open()
+            ' Picks only rows not yet reported: status other than 'done', null, or empty.
+            sql = "select * from payroll_accountchart_accountid where companyxid =@companyxid and (email_status !='done' or email_status is null or email_status ='" & "')"
+
+            command = New SqlCommand(sql, connection)
+            command.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+            reader = command.ExecuteReader
+
+            Do While reader.Read = True
+
+                _sn = reader("sn")
+
+                ' A null quantity counts as 0.
+                If IsDBNull(reader("inventory_qty")) Then
+                    _varquantity = 0
+                Else
+                    _varquantity = reader("inventory_qty")
+                End If
+
+                ' A null warning level counts as 0, which the check below treats as having no
+                ' warning level.
+                If IsDBNull(reader("inventory_warning_qty")) Then
+                    _varwarning_qty = 0
+                Else
+                    _varwarning_qty = reader("inventory_warning_qty")
+                End If
+
+                ' When description2 is null, _vardescription2 keeps the value from an earlier row.
+                If IsDBNull(reader("description2")) Then
+                Else
+                    _vardescription2 = reader("description2")
+                End If
+
+                ' Example: warning 10 with qty 10 or 4 alerts, qty 11 does not. A warning level of
+                ' 0 never alerts.
+                If _varwarning_qty >= _varquantity And _varwarning_qty <> 0 Then
+
+                    ' The first line has no leading newline; later lines are appended after one.
+                    If _varemailcontent = "" Then
+                        _varemailcontent = _vardescription2 & "  ------    Warning Qty: " & _varwarning_qty & " ------  Inventory qty: " & _varquantity
+                    Else
+                        _varemailcontent = _varemailcontent & Environment.NewLine & _vardescription2 & "  ------   Warning Qty: " & _varwarning_qty & " ------ Inventory qty: " & _varquantity
+                    End If
+
+
+                    ' A separate connection is used because the reader still holds the first one.
+                    Dim connection2 As New SqlConnection(Class1.strconnection)
+                    connection2.Open()
+                    ' Marking 'done' keeps this item out of the select on later runs.
+                    Dim sql2 = "update payroll_accountchart_accountid set email_status='done', email_date=@email_date where companyxid =@companyxid and sn =@sn "
+                    Dim command2 As New SqlCommand(sql2, connection2)
+                    command2.Parameters.AddWithValue("@email_date", CStr(Date.Now))
+                    command2.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                    command2.Parameters.AddWithValue("@sn", If(_sn, ""))
+                    command2.ExecuteNonQuery()
+                    command2.CommandTimeout = 0
+                    connection2.Dispose()
+
+
+                    Dim connection3 As New SqlConnection(Class1.strconnection)
+                    connection3.Open()
+                    ' Each inserted row holds all the text gathered so far, not only this item;
+                    ' the third low item's row carries three lines.
+                    Dim sql3 = "insert into pelvatra_acct_invoice3_mailer (companyxid,description2,email_status)values (@companyxid,@description2,'Not Sent')"
+                    Dim command3 As New SqlCommand(sql3, connection3)
+                    command3.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                    command3.Parameters.AddWithValue("@description2", If(_varemailcontent, ""))
+                    Dim reader3 As SqlDataReader = command3.ExecuteReader
+                    command3.CommandTimeout = 0
+                    connection3.Close()
+                End If
+
+            Loop
+            connection.Close()
+            ' Cleared so the batch is built only from mailer rows read by extractmail.
+            _varemailcontent = ""
+
+            Await extractmail()
+            ' Mail is sent only when extractmail found at least one unsent description.
+            If _varemailcontent <> "" Then
+                sendmail()
+            End If
+            _varemailcontent = ""
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Private Async Function extractmail() As Task
+
+        Try
+
+            Await Task.Run(Sub()
+                               Dim connection3 As New SqlConnection(Class1.strconnection)
+                               connection3.Open()
+                               ' Clearing printer_status for the whole company lets rows marked
+                               ' 'batch' but still 'Not Sent' be gathered again.
+                               Dim sql3 = "update pelvatra_acct_invoice3_mailer set printer_status='' where companyxid =@companyxid  "
+                               Dim command3 As New SqlCommand(sql3, connection3)
+                               command3.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                               command3.ExecuteNonQuery()
+                               command3.CommandTimeout = 0
+                               connection3.Close()
+
+
+                               Dim connection As New SqlConnection(Class1.strconnection)
+                               connection.Open()
+                               Dim sql = "select * from pelvatra_acct_invoice3_mailer where companyxid =@companyxid and email_status ='Not Sent' and (printer_status !='batch' or printer_status is null) "
+                               Dim command As New SqlCommand(sql, connection)
+                               command.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                               Dim reader As SqlDataReader = command.ExecuteReader
+                               Do While reader.Read = True
+                                   ' Rows without text are skipped and are not marked 'batch'.
+                                   If IsDBNull(reader("description2")) Then Continue Do
+                                   mail_sn = reader("sn")
+                                   ' Every entry starts with a newline, so the batch begins with
+                                   ' an empty line.
+                                   _varemailcontent = _varemailcontent & Environment.NewLine & reader("description2")
+
+                                   ' A separate connection is used because the reader is still
+                                   ' open on the first one.
+                                   Dim connection2 As New SqlConnection(Class1.strconnection)
+                                   connection2.Open()
+                                   Dim sql2 = "update pelvatra_acct_invoice3_mailer set printer_status ='batch' where companyxid =@companyxid and sn =@sn "
+                                   Dim command2 As New SqlCommand(sql2, connection2)
+                                   command2.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                                   command2.Parameters.AddWithValue("@sn", If(mail_sn, ""))
+                                   command2.ExecuteNonQuery()
+                                   command2.CommandTimeout = 0
+                                   connection2.Close()
+                               Loop
+                               connection.Close()
+
+                           End Sub)
+        Catch ex As Exception
+
+        End Try
+
+    End Function
+
+End Class

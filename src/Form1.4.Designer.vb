@@ -1,0 +1,55 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents DeleteAllSalesRecordOnThisPCToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DeleteAllInventoryOnThisPCToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents password_panel As System.Windows.Forms.Panel
+    Friend WithEvents master_password As System.Windows.Forms.TextBox
+    Friend WithEvents txtsales_upload As System.Windows.Forms.Label
+    Friend WithEvents txtsales_download As System.Windows.Forms.Label
+    Friend WithEvents txtinventory_download As System.Windows.Forms.Label
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents purchases_download As System.Windows.Forms.Label
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents real_inventory_upload As System.Windows.Forms.Label
+    Friend WithEvents purchases_upload As System.Windows.Forms.Label
+    Friend WithEvents txtsalesupload As System.Windows.Forms.Label
+    Friend WithEvents txtsalesdownload As System.Windows.Forms.Label
+    Friend WithEvents real_inventory_download As System.Windows.Forms.Label
+    Friend WithEvents real_sales_download As System.Windows.Forms.Label
+    Friend WithEvents SetFileControlToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents set_file As System.Windows.Forms.Panel
+    Friend WithEvents Button6 As System.Windows.Forms.Button
+    Friend WithEvents Check_Ecommerce As System.Windows.Forms.CheckBox
+    Friend WithEvents check_upload_inventory As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
+    Friend WithEvents DeleteOtherUpdatesExceptServerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DeleteOtherSalesUpdatesExceptToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents except As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents DeleteOtherOnlineStocksUpdatesExceptToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DeleteAllStocksOnThePCToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents new_records As System.Windows.Forms.CheckBox
+    Friend WithEvents ShowSetFileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents upload_company_info As System.Windows.Forms.CheckBox
+    Friend WithEvents company_info_upload As System.ComponentModel.BackgroundWorker
+    Friend WithEvents company_info_download As System.ComponentModel.BackgroundWorker
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents txtcompanyinfo As System.Windows.Forms.Label
+    Friend WithEvents btn_user_download As System.Windows.Forms.CheckBox
+    Friend WithEvents btn_user_upload As System.Windows.Forms.CheckBox
+    Friend WithEvents PrintSavedItems As System.Windows.Forms.CheckBox
+    Friend WithEvents printsave_backgroundworker As System.ComponentModel.BackgroundWorker
+    Friend WithEvents printsave_reprint_backgroundworker As System.ComponentModel.BackgroundWorker
+    Friend WithEvents companyxid4 As System.Windows.Forms.ComboBox
+    Friend WithEvents printer As System.ComponentModel.BackgroundWorker
+    Friend WithEvents companyxid2 As System.Windows.Forms.TextBox
+    Friend WithEvents ucn As System.Windows.Forms.TextBox
+    Friend WithEvents Panel12 As System.Windows.Forms.Panel
+    Friend WithEvents Button7 As System.Windows.Forms.Button
+    Friend WithEvents txtpassword As System.Windows.Forms.TextBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents DeleteEntireRecordOnThisSystemToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,503 @@
+Imports System.Data.SqlClient
+Imports System.Net.Mail
+Imports System.Drawing.Printing
+Imports CrystalDecisions.CrystalReports.Engine
+Imports CrystalDecisions.Shared
+
+Partial Public Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Dim companyx As String
+    Dim companyxgroup As String
+    Dim description As String
+    Dim inventory_qty As String
+    Dim description2 As String
+    Dim Type As String
+    Dim picturecode As String
+    Dim expiry_date As String
+    Dim start_date As String
+    Dim status As String
+    Dim users As String
+    Dim note As String
+    Dim client_name As String
+    Dim time_in As String
+    Dim time_out As String
+    Dim time_out_date As String
+    Dim internet As String
+
+    ''' <summary>
+    ''' Downloads one pending online record for the current company, loads its columns into form
+    ''' fields, then updates the matching local stock account.
+    ''' </summary>
+    Sub downloadsales_main()
+        ' Any failure, such as a connection error, a missing column or a bad conversion, falls
+        ' into the empty Catch. Nothing is reported and the record is left for a later call.
+        Try
+            ' This turns off the cross-thread check for every control, so this routine can read
+            ' ucn.Text when run off the UI thread.
+            Control.CheckForIllegalCrossThreadCalls = False
+            ' This is the online database. The local lookup below uses Class1.strconnection
+            ' instead.
+            Dim connection2 As New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=YOUR_DATABASE;User Id=YOUR_USER;Password=YOUR_PASSWORD")
+            connection2.Open()
+            Dim download_option As SqlCommand
+            Dim downloadreader As SqlDataReader
+
+            ' Only rows whose internet column does not contain this terminal's code are fetched.
+            ' NULL is listed separately because NOT LIKE on NULL is unknown, so without it rows
+            ' that no terminal has touched would be skipped. There is no ORDER BY, so the server
+            ' decides which matching row comes first.
+            download_option = New SqlCommand("Select * from arcadia_acct_invoice3 where companyxid = @companyxid and  (internet NOT LIKE @internet OR internet IS NULL)", connection2)
+            ' A parameter given Nothing is sent without a value and the query fails, so Nothing
+            ' becomes an empty string. That matches only rows whose companyxid is empty.
+            download_option.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+            ' The code is matched anywhere in the column, so a code of T1 also matches a value
+            ' containing T12. An empty ucn.Text gives "%%", which matches every non-null value, so
+            ' only NULL rows come back. Any % or _ typed into ucn acts as a wildcard.
+            download_option.Parameters.AddWithValue("@internet", "%" & ucn.Text & "%")
+
+            downloadreader = download_option.ExecuteReader
+            ' Only the first row is handled per call, so draining the table takes one call per
+            ' record.
+            If downloadreader.Read Then
+
+                ' A NULL column leaves its form field unchanged. That field then still holds
+                ' whatever an earlier record set.
+                If IsDBNull(downloadreader("sn")) Then
+                Else
+                    sn2 = downloadreader("sn")
+                End If
+
+                If IsDBNull(downloadreader("companyxid")) Then
+                Else
+                    ' The filter already matched on this value, so it normally stays the same. If
+                    ' varcompanyxid2 was Nothing, the filter used an empty string, so this sets it
+                    ' to an empty string.
+                    varcompanyxid2 = downloadreader("companyxid")
+                End If
+
+                If IsDBNull(downloadreader("companyx")) Then
+                Else
+                    companyx = downloadreader("companyx")
+                End If
+
+                If IsDBNull(downloadreader("companyxgroup")) Then
+                Else
+                    companyxgroup = downloadreader("companyxgroup")
+                End If
+
+                If IsDBNull(downloadreader("expensenumber")) Then
+                Else
+                    expensenumber = downloadreader("expensenumber")
+                End If
+
+                If IsDBNull(downloadreader("inventory")) Then
+                Else
+                    inventory = downloadreader("inventory")
+                End If
+
+                If IsDBNull(downloadreader("forload")) Then
+                Else
+                    forload = downloadreader("forload")
+                End If
+
+                If IsDBNull(downloadreader("mainsn2")) Then
+                Else
+                    mainsn2 = downloadreader("mainsn2")
+                End If
+
+                If IsDBNull(downloadreader("mainsn")) Then
+                Else
+                    mainsn = downloadreader("mainsn")
+                End If
+
+                If IsDBNull(downloadreader("withholding")) Then
+                Else
+                    withholding = downloadreader("withholding")
+                End If
+
+                If IsDBNull(downloadreader("contactperson")) Then
+                Else
+                    contactperson = downloadreader("contactperson")
+                End If
+
+                If IsDBNull(downloadreader("picturecode")) Then
+                Else
+                    picturecode = downloadreader("picturecode")
+                End If
+
+                If IsDBNull(downloadreader("otherinvoicenumber")) Then
+                Else
+                    otherinvoicenumber = downloadreader("otherinvoicenumber")
+                End If
+
+                If IsDBNull(downloadreader("incomedescription")) Then
+                Else
+                    incomedescription = downloadreader("incomedescription")
+                End If
+
+                If IsDBNull(downloadreader("dmonth")) Then
+                Else
+                    dmonth = downloadreader("dmonth")
+                End If
+
+                If IsDBNull(downloadreader("dyear")) Then
+                Else
+                    dyear = downloadreader("dyear")
+                End If
+
+                If IsDBNull(downloadreader("incomeaccount")) Then
+                Else
+                    incomeaccount = downloadreader("incomeaccount")
+                End If
+
+                If IsDBNull(downloadreader("account_type")) Then
+                Else
+                    account_type = downloadreader("account_type")
+                End If
+
+                If IsDBNull(downloadreader("account_description")) Then
+                Else
+                    account_description = downloadreader("account_description")
+                End If
+
+                If IsDBNull(downloadreader("account_no")) Then
+                Else
+                    account_no = downloadreader("account_no")
+                End If
+
+                If IsDBNull(downloadreader("status")) Then
+                Else
+                    status = downloadreader("status")
+                End If
+
+                If IsDBNull(downloadreader("last_item")) Then
+                Else
+                    last_item = downloadreader("last_item")
+                End If
+
+                If IsDBNull(downloadreader("last_title")) Then
+                Else
+                    last_title = downloadreader("last_title")
+                End If
+
+                If IsDBNull(downloadreader("last_dgroup")) Then
+                Else
+                    last_dgroup = downloadreader("last_dgroup")
+                End If
+
+                If IsDBNull(downloadreader("clientcode")) Then
+                Else
+                    clientcode = downloadreader("clientcode")
+                End If
+
+                If IsDBNull(downloadreader("expatriates")) Then
+                Else
+                    expatriates = downloadreader("expatriates")
+                End If
+
+                If IsDBNull(downloadreader("nationality")) Then
+                Else
+                    nationality = downloadreader("nationality")
+                End If
+
+                If IsDBNull(downloadreader("subfileno")) Then
+                Else
+                    subfileno = downloadreader("subfileno")
+                End If
+
+                If IsDBNull(downloadreader("users")) Then
+                Else
+                    users = downloadreader("users")
+                End If
+
+                If IsDBNull(downloadreader("title")) Then
+                Else
+                    title = downloadreader("title")
+                End If
+
+                If IsDBNull(downloadreader("dgroup")) Then
+                Else
+                    dgroup = downloadreader("dgroup")
+                End If
+
+                If IsDBNull(downloadreader("item")) Then
+                    ' Unlike the other columns, item is reset on NULL, so it never carries over
+                    ' from an earlier record.
+                    item = ""
+                Else
+                    item = downloadreader("item")
+                End If
+
+                If IsDBNull(downloadreader("unitqty")) Then
+                Else
+                    unitqty = downloadreader("unitqty")
+                End If
+
+                If IsDBNull(downloadreader("description")) Then
+                Else
+                    description = downloadreader("description")
+                End If
+
+                If IsDBNull(downloadreader("unitprice")) Then
+                Else
+                    unitprice = downloadreader("unitprice")
+                End If
+
+                If IsDBNull(downloadreader("tax")) Then
+                Else
+                    tax = downloadreader("tax")
+                End If
+                If IsDBNull(downloadreader("incometype")) Then
+                Else
+                    incometype = downloadreader("incometype")
+                End If
+
+                If IsDBNull(downloadreader("groupname")) Then
+                Else
+                    groupname = downloadreader("groupname")
+                End If
+
+                If IsDBNull(downloadreader("amount")) Then
+                Else
+                    amount = downloadreader("amount")
+                End If
+
+                If IsDBNull(downloadreader("officer")) Then
+                Else
+                    officer = downloadreader("officer")
+                End If
+
+                If IsDBNull(downloadreader("subtotal")) Then
+                Else
+                    subtotal = downloadreader("subtotal")
+                End If
+
+                If IsDBNull(downloadreader("totalvat")) Then
+                Else
+                    totalvat = downloadreader("totalvat")
+                End If
+
+                If IsDBNull(downloadreader("amountinwords")) Then
+                Else
+                    amountinwords = downloadreader("amountinwords")
+                End If
+
+                If IsDBNull(downloadreader("invoicenote")) Then
+                Else
+                    invoicenote = downloadreader("invoicenote")
+                End If
+
+                If IsDBNull(downloadreader("previousbalance")) Then
+                Else
+                    previousbalance = downloadreader("previousbalance")
+                End If
+
+                If IsDBNull(downloadreader("invoiceno")) Then
+                Else
+                    invoiceno = downloadreader("invoiceno")
+                End If
+                If IsDBNull(downloadreader("companyname")) Then
+                Else
+                    varCompanyName = downloadreader("companyname")
+                End If
+                If IsDBNull(downloadreader("companyaddress")) Then
+                Else
+                    companyaddress = downloadreader("companyaddress")
+                End If
+                If IsDBNull(downloadreader("clientname")) Then
+                Else
+                    clientname = downloadreader("clientname")
+                End If
+                If IsDBNull(downloadreader("clientaddress")) Then
+                Else
+                    clientaddress = downloadreader("clientaddress")
+                End If
+                If IsDBNull(downloadreader("unittotal")) Then
+                Else
+                    unittotal = downloadreader("unittotal")
+                End If
+
+                If IsDBNull(downloadreader("vat")) Then
+                Else
+                    vat = downloadreader("vat")
+                End If
+
+                If IsDBNull(downloadreader("name")) Then
+                Else
+                    Namex = downloadreader("name")
+                End If
+
+                If IsDBNull(downloadreader("type")) Then
+                Else
+                    Type = downloadreader("type")
+                End If
+
+                If IsDBNull(downloadreader("picture")) Then
+                Else
+                    picture = downloadreader("picture")
+                End If
+
+                If IsDBNull(downloadreader("othernote")) Then
+                Else
+                    othernote = downloadreader("othernote")
+                End If
+
+                If IsDBNull(downloadreader("tin")) Then
+                Else
+                    tin = downloadreader("tin")
+                End If
+                If IsDBNull(downloadreader("bankinfo")) Then
+                Else
+                    bankinfo = downloadreader("bankinfo")
+                End If
+                If IsDBNull(downloadreader("type2")) Then
+                Else
+                    type2 = downloadreader("type2")
+                End If
+                If IsDBNull(downloadreader("ddate")) Then
+                Else
+                    ' Implicit conversion to String formats dates and numbers with the current
+                    ' culture.
+                    ddate = downloadreader("ddate")
+                End If
+
+                If IsDBNull(downloadreader("description2")) Then
+                Else
+                    description2 = downloadreader("description2")
+                End If
+
+                If IsDBNull(downloadreader("sales_expenses")) Then
+                Else
+                    sales_expenses = downloadreader("sales_expenses")
+                End If
+
+                If IsDBNull(downloadreader("expenseid")) Then
+                Else
+                    expenseid = downloadreader("expenseid")
+                End If
+
+                If IsDBNull(downloadreader("expense_amount")) Then
+                Else
+                    expense_amount = downloadreader("expense_amount")
+                End If
+
+                If IsDBNull(downloadreader("total_qty")) Then
+                Else
+                    total_qty = downloadreader("total_qty")
+                End If
+
+                If IsDBNull(downloadreader("totalpayable")) Then
+                Else
+                    totalpayable = downloadreader("totalpayable")
+                End If
+
+                If IsDBNull(downloadreader("totalpaid")) Then
+                Else
+                    totalpaid = downloadreader("totalpaid")
+                End If
+
+                If IsDBNull(downloadreader("balance")) Then
+                Else
+                    balance = downloadreader("balance")
+                End If
+
+                If IsDBNull(downloadreader("expiry_date")) Then
+                Else
+                    expiry_date = downloadreader("expiry_date")
+                End If
+
+                If IsDBNull(downloadreader("note")) Then
+                Else
+                    note = downloadreader("note")
+                End If
+
+                If IsDBNull(downloadreader("start_date")) Then
+                Else
+                    start_date = downloadreader("start_date")
+                End If
+
+                If IsDBNull(downloadreader("client_name")) Then
+                Else
+                    client_name = downloadreader("client_name")
+                End If
+
+                If IsDBNull(downloadreader("time_in")) Then
+                Else
+                    time_in = downloadreader("time_in")
+                End If
+
+                If IsDBNull(downloadreader("time_out")) Then
+                Else
+                    time_out = downloadreader("time_out")
+                End If
+
+                If IsDBNull(downloadreader("time_out_date")) Then
+                Else
+                    time_out_date = downloadreader("time_out_date")
+                End If
+
+                If IsDBNull(downloadreader("end_sales")) Then
+                Else
+                    end_sales = downloadreader("end_sales")
+                End If
+
+                If IsDBNull(downloadreader("printer_status")) Then
+                Else
+                    varprinter_status = downloadreader("printer_status")
+                End If
+
+                If IsDBNull(downloadreader("printer")) Then
+                Else
+                    varprinter = downloadreader("printer")
+                End If
+
+                If IsDBNull(downloadreader("internet")) Then
+                Else
+                    ' This holds the same internet list the filter checked.
+                    varinternet = downloadreader("internet")
+                End If
+
+                ' The stock account lives in the local database, not the online one. The online
+                ' reader is still open here, so two connections are held at once.
+                connection492lyy = New SqlConnection(Class1.strconnection)
+                connection492lyy.Open()
+                ' The online record's description2 is the key into the local account chart,
+                ' together with the company. If this record's description2 was NULL, the value
+                ' left over from an earlier record is used.
+                strquery492lyy = "select * from payroll_accountchart_accountid where companyxid = @companyxid and description2 = @description2"
+                recordinsert492lyy = New SqlCommand(strquery492lyy, connection492lyy)
+                recordinsert492lyy.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                recordinsert492lyy.Parameters.AddWithValue("@description2", description2)
+                searchrecord492lyy = recordinsert492lyy.ExecuteReader
+                ' This is set after ExecuteReader, so it only affects later executions of this
+                ' command, not the query above.
+                recordinsert492lyy.CommandTimeout = 0
+
+                ' Only the first matching account is used. With no match, no inventory or sales
+                ' change is made for this record.
+                If searchrecord492lyy.Read = True Then
+
+                    If IsDBNull(searchrecord492lyy("inventory_qty")) Then
+                        ' A NULL stock quantity is treated as zero before the update.
+                        totalqtyy = CDec("0")
+                    Else
+                        ' CDec throws on text that is not a number, and that error ends the run in
+                        ' the empty Catch.
+                        totalqtyy = CDec(searchrecord492lyy("inventory_qty"))
+                    End If
+                    ' The update works from totalqtyy and the form fields loaded above, so every
+                    ' assignment must come before this call.
+                    Call update_inventory_qty_and_insert_sales()
+                End If
+
+                ' Closing the connection also closes searchrecord492lyy.
+                connection492lyy.Close()
+            End If
+
+        Catch ds As Exception
+
+        End Try
+
+    End Sub
+End Class

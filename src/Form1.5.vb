@@ -1,0 +1,448 @@
+Imports System.Data.SqlClient
+
+Partial Public Class Form1
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Loads one pending reprint row for the current company into the form fields, then passes it
+    ''' on for inventory update and printing. If no row matches, nothing is changed.
+    ''' </summary>
+    Public Sub downloadsales_main_print()
+        Try
+            ' This runs on the download_sales worker thread, and ucn.Text is read below. This
+            ' setting stops the cross-thread check from throwing on that read.
+            Control.CheckForIllegalCrossThreadCalls = False
+            Dim conn As New SqlConnection("Data Source=sqlserver.example;Initial Catalog=sales_db;User Id=sales_admin;Password=YOUR_PASSWORD")
+            conn.Open()
+            Dim cmd0 As SqlCommand
+            Dim DataReader0 As SqlDataReader
+            Dim sql1 As String
+            ' A row qualifies when its internet column does not contain the ucn text, or is NULL.
+            ' Only the first row returned is used, and there is no ORDER BY, so the server decides
+            ' which pending row comes first.
+            sql1 = "Select * from arcadia_acct_invoice3_reprint where companyxid = @companyxid and  (internet NOT LIKE '%' + @ucn + '%' OR internet IS NULL)"
+            cmd0 = New SqlCommand(sql1, conn)
+            ' If varcompanyxid2 is Nothing, an empty string is sent instead, so the parameter
+            ' always carries a value.
+            cmd0.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+            cmd0.Parameters.AddWithValue("@ucn", If(ucn.Text, ""))
+            DataReader0 = cmd0.ExecuteReader()
+
+            ' At most one row is handled per call, so each pass through the worker prints at most
+            ' one invoice.
+            If DataReader0.Read Then
+                ' A NULL column leaves the field untouched, so it keeps whatever an earlier row
+                ' stored there. Values are converted to String by VB's implicit conversion, so any
+                ' numeric or date columns arrive in the current culture's format.
+                If IsDBNull(DataReader0("sn")) Then
+                Else
+                    sn2 = DataReader0("sn")
+                End If
+                If IsDBNull(DataReader0("companyxid")) Then
+                Else
+                    ' The WHERE clause already requires companyxid to equal the filter value, so
+                    ' this assignment keeps the company the same on later calls.
+                    varcompanyxid2 = DataReader0("companyxid")
+                End If
+                If IsDBNull(DataReader0("companyx")) Then
+                Else
+                    companyx = DataReader0("companyx")
+                End If
+                If IsDBNull(DataReader0("companyxgroup")) Then
+                Else
+                    companyxgroup = DataReader0("companyxgroup")
+                End If
+                If IsDBNull(DataReader0("expensenumber")) Then
+                Else
+                    expensenumber = DataReader0("expensenumber")
+                End If
+                If IsDBNull(DataReader0("inventory")) Then
+                Else
+                    inventory = DataReader0("inventory")
+                End If
+                If IsDBNull(DataReader0("forload")) Then
+                Else
+                    forload = DataReader0("forload")
+                End If
+
+                If IsDBNull(DataReader0("mainsn2")) Then
+                Else
+                    mainsn2 = DataReader0("mainsn2")
+                End If
+                If IsDBNull(DataReader0("mainsn")) Then
+                Else
+                    mainsn = DataReader0("mainsn")
+                End If
+                If IsDBNull(DataReader0("withholding")) Then
+                Else
+                    withholding = DataReader0("withholding")
+                End If
+
+                If IsDBNull(DataReader0("contactperson")) Then
+                Else
+                    contactperson = DataReader0("contactperson")
+                End If
+                If IsDBNull(DataReader0("picturecode")) Then
+                Else
+                    picturecode = DataReader0("picturecode")
+                End If
+                If IsDBNull(DataReader0("otherinvoicenumber")) Then
+                Else
+                    otherinvoicenumber = DataReader0("otherinvoicenumber")
+                End If
+                If IsDBNull(DataReader0("incomedescription")) Then
+                Else
+                    incomedescription = DataReader0("incomedescription")
+                End If
+                If IsDBNull(DataReader0("dmonth")) Then
+                Else
+                    dmonth = DataReader0("dmonth")
+                End If
+                If IsDBNull(DataReader0("dyear")) Then
+                Else
+                    dyear = DataReader0("dyear")
+                End If
+                If IsDBNull(DataReader0("incomeaccount")) Then
+                Else
+                    incomeaccount = DataReader0("incomeaccount")
+                End If
+                If IsDBNull(DataReader0("account_type")) Then
+                Else
+                    account_type = DataReader0("account_type")
+                End If
+                If IsDBNull(DataReader0("account_description")) Then
+                Else
+                    account_description = DataReader0("account_description")
+                End If
+                If IsDBNull(DataReader0("account_no")) Then
+                Else
+                    account_no = DataReader0("account_no")
+                End If
+                If IsDBNull(DataReader0("status")) Then
+                Else
+                    status = DataReader0("status")
+                End If
+                If IsDBNull(DataReader0("last_item")) Then
+                Else
+                    last_item = DataReader0("last_item")
+                End If
+                If IsDBNull(DataReader0("last_title")) Then
+                Else
+                    last_title = DataReader0("last_title")
+                End If
+                If IsDBNull(DataReader0("last_dgroup")) Then
+                Else
+                    last_dgroup = DataReader0("last_dgroup")
+                End If
+                If IsDBNull(DataReader0("clientcode")) Then
+                Else
+                    clientcode = DataReader0("clientcode")
+                End If
+                If IsDBNull(DataReader0("expatriates")) Then
+                Else
+                    expatriates = DataReader0("expatriates")
+                End If
+                If IsDBNull(DataReader0("nationality")) Then
+                Else
+                    nationality = DataReader0("nationality")
+                End If
+                If IsDBNull(DataReader0("subfileno")) Then
+                Else
+                    subfileno = DataReader0("subfileno")
+                End If
+                If IsDBNull(DataReader0("users")) Then
+                Else
+                    users = DataReader0("users")
+                End If
+
+                If IsDBNull(DataReader0("title")) Then
+                Else
+                    title = DataReader0("title")
+                End If
+                If IsDBNull(DataReader0("dgroup")) Then
+                Else
+                    dgroup = DataReader0("dgroup")
+                End If
+                ' item alone is reset on NULL, so a missing item never carries over from the
+                ' previous invoice.
+                If IsDBNull(DataReader0("item")) Then
+                    item = ""
+                Else
+                    item = DataReader0("item")
+                End If
+                If IsDBNull(DataReader0("unitqty")) Then
+                Else
+                    unitqty = DataReader0("unitqty")
+                End If
+                If IsDBNull(DataReader0("description")) Then
+                Else
+                    description = DataReader0("description")
+                End If
+                If IsDBNull(DataReader0("unitprice")) Then
+                Else
+                    unitprice = DataReader0("unitprice")
+                End If
+                If IsDBNull(DataReader0("tax")) Then
+                Else
+                    tax = DataReader0("tax")
+                End If
+                If IsDBNull(DataReader0("incometype")) Then
+                Else
+                    incometype = DataReader0("incometype")
+                End If
+                If IsDBNull(DataReader0("groupname")) Then
+                Else
+                    groupname = DataReader0("groupname")
+                End If
+                If IsDBNull(DataReader0("amount")) Then
+                Else
+                    amount = DataReader0("amount")
+                End If
+                If IsDBNull(DataReader0("officer")) Then
+                Else
+                    officer = DataReader0("officer")
+                End If
+                If IsDBNull(DataReader0("subtotal")) Then
+                Else
+                    subtotal = DataReader0("subtotal")
+                End If
+
+                If IsDBNull(DataReader0("totalvat")) Then
+                Else
+                    totalvat = DataReader0("totalvat")
+                End If
+                If IsDBNull(DataReader0("amountinwords")) Then
+                Else
+                    amountinwords = DataReader0("amountinwords")
+                End If
+                If IsDBNull(DataReader0("invoicenote")) Then
+                Else
+                    invoicenote = DataReader0("invoicenote")
+                End If
+                If IsDBNull(DataReader0("previousbalance")) Then
+                Else
+                    previousbalance = DataReader0("previousbalance")
+                End If
+                If IsDBNull(DataReader0("invoiceno")) Then
+                Else
+                    invoiceno = DataReader0("invoiceno")
+                End If
+
+                If IsDBNull(DataReader0("companyname")) Then
+                Else
+                    varCompanyName = DataReader0("companyname")
+                End If
+                If IsDBNull(DataReader0("companyaddress")) Then
+                Else
+                    companyaddress = DataReader0("companyaddress")
+                End If
+
+                If IsDBNull(DataReader0("clientname")) Then
+                Else
+                    clientname = DataReader0("clientname")
+                End If
+                If IsDBNull(DataReader0("clientaddress")) Then
+                Else
+                    clientaddress = DataReader0("clientaddress")
+                End If
+
+                If IsDBNull(DataReader0("unittotal")) Then
+                Else
+                    unittotal = DataReader0("unittotal")
+                End If
+
+                If IsDBNull(DataReader0("vat")) Then
+                Else
+                    vat = DataReader0("vat")
+                End If
+
+                If IsDBNull(DataReader0("name")) Then
+                Else
+                    Namex = DataReader0("name")
+                End If
+
+                If IsDBNull(DataReader0("type")) Then
+                Else
+                    [Type] = DataReader0("type")
+                End If
+                If IsDBNull(DataReader0("picture")) Then
+                Else
+                    picture = DataReader0("picture")
+                End If
+                If IsDBNull(DataReader0("othernote")) Then
+                Else
+                    othernote = DataReader0("othernote")
+                End If
+                If IsDBNull(DataReader0("tin")) Then
+                Else
+                    tin = DataReader0("tin")
+                End If
+                If IsDBNull(DataReader0("bankinfo")) Then
+                Else
+                    bankinfo = DataReader0("bankinfo")
+                End If
+                If IsDBNull(DataReader0("type2")) Then
+                Else
+                    type2 = DataReader0("type2")
+                End If
+                If IsDBNull(DataReader0("ddate")) Then
+                Else
+                    ddate = DataReader0("ddate")
+                End If
+                If IsDBNull(DataReader0("description2")) Then
+                Else
+                    description2 = DataReader0("description2")
+                End If
+                If IsDBNull(DataReader0("sales_expenses")) Then
+                Else
+                    sales_expenses = DataReader0("sales_expenses")
+                End If
+                If IsDBNull(DataReader0("expenseid")) Then
+                Else
+                    expenseid = DataReader0("expenseid")
+                End If
+                If IsDBNull(DataReader0("expense_amount")) Then
+                Else
+                    expense_amount = DataReader0("expense_amount")
+                End If
+                If IsDBNull(DataReader0("total_qty")) Then
+                Else
+                    total_qty = DataReader0("total_qty")
+                End If
+                If IsDBNull(DataReader0("totalpayable")) Then
+                Else
+                    totalpayable = DataReader0("totalpayable")
+                End If
+                If IsDBNull(DataReader0("totalpaid")) Then
+                Else
+                    totalpaid = DataReader0("totalpaid")
+                End If
+                If IsDBNull(DataReader0("balance")) Then
+                Else
+                    balance = DataReader0("balance")
+                End If
+
+                If IsDBNull(DataReader0("expiry_date")) Then
+                Else
+                    expiry_date = DataReader0("expiry_date")
+                End If
+
+                If IsDBNull(DataReader0("note")) Then
+                Else
+                    note = DataReader0("note")
+                End If
+                If IsDBNull(DataReader0("start_date")) Then
+                Else
+                    start_date = DataReader0("start_date")
+                End If
+                If IsDBNull(DataReader0("client_name")) Then
+                Else
+                    client_name = DataReader0("client_name")
+                End If
+                If IsDBNull(DataReader0("time_in")) Then
+                Else
+                    time_in = DataReader0("time_in")
+                End If
+                If IsDBNull(DataReader0("time_out")) Then
+                Else
+                    time_out = DataReader0("time_out")
+                End If
+                If IsDBNull(DataReader0("time_out_date")) Then
+                Else
+                    time_out_date = DataReader0("time_out_date")
+                End If
+                If IsDBNull(DataReader0("end_sales")) Then
+                Else
+                    end_sales = DataReader0("end_sales")
+                End If
+                ' printer_status and printer are stored in varprinter_status and varprinter, not
+                ' in fields named after the columns.
+                If IsDBNull(DataReader0("printer_status")) Then
+                Else
+                    varprinter_status = DataReader0("printer_status")
+                End If
+                If IsDBNull(DataReader0("printer")) Then
+                Else
+                    varprinter = DataReader0("printer")
+                End If
+                ' internet goes into varinternet. The separate internet field is not set here.
+                If IsDBNull(DataReader0("internet")) Then
+                Else
+                    varinternet = DataReader0("internet")
+                End If
+
+                ' This reads the fields assigned above, so it has to stay after every assignment
+                ' and inside the Read check. It runs while DataReader0 is still open on conn.
+                update_inventory_qty_and_insert_sales_print()
+
+            End If
+
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The sales download runs first and the reprint pass second. Both share one Try, so an
+    ''' exception in downloadsales_main skips the print pass for this run.
+    ''' </summary>
+    Private Sub download_sales_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles download_sales.DoWork
+        Try
+            Control.CheckForIllegalCrossThreadCalls = False
+
+            downloadsales_main()
+            downloadsales_main_print()
+
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The stock download is chained after every sales run, whether or not that run failed.
+    ''' </summary>
+    Private Sub download_sales_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles download_sales.RunWorkerCompleted
+        Try
+            ' RunWorkerAsync throws on a worker that is still busy, so a new stock download starts
+            ' only when the previous one has finished.
+            If download_new_stock.IsBusy <> True Then
+                download_new_stock.RunWorkerAsync()
+            End If
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+
+    ''' <summary>
+    ''' The panel is shown on every click. It is hidden again only if master_password already holds
+    ''' the expected text at that moment.
+    ''' </summary>
+    Private Sub ToolStripLabel3_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripLabel3.Click
+        Try
+            password_panel.Visible = True
+            If master_password.Text = "CHANGE_ME" Then
+                password_panel.Visible = False
+            Else
+
+            End If
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The label changes colour and text before the worker starts. If refresh_saleslist is still
+    ''' busy, RunWorkerAsync throws and the exception is caught, so the label shows the clearing
+    ''' message but no second run starts.
+    ''' </summary>
+    Private Sub ToolStripLabel2_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripLabel2.Click
+        Try
+            ToolStripLabel2.BackColor = Color.Green
+            ToolStripLabel2.Text = "Clearing please wait...."
+            refresh_saleslist.RunWorkerAsync()
+        Catch ex As Exception
+
+        End Try
+    End Sub
+End Class

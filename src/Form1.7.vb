@@ -1,0 +1,449 @@
+Imports System.Drawing.Imaging
+Imports System.ComponentModel
+Imports System.Data.SqlClient
+Imports System.Drawing.Drawing2D
+Imports CrystalDecisions.CrystalReports.Engine
+Imports CrystalDecisions.Shared
+
+Partial Public Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Private barcode As String
+    ''' <summary>
+    ''' Reads at most one stock-invoice row that this terminal has not yet handled and copies its
+    ''' columns into the x-suffixed fields. It then reads the matching account's inventory_qty and
+    ''' calls update_inventory_qty_and_insert_stock. Each call handles a single row, so several
+    ''' pending rows need several calls.
+    ''' </summary>
+    Public Sub download_newstock_main()
+        Try
+
+            Dim connection As SqlConnection = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_name_placeholder;User Id=db_user_placeholder;Password=db_password_placeholder")
+            Dim dr7_3 As SqlDataReader
+            connection.Open()
+            Dim command2 As SqlCommand
+            ' The internet column holds the codes of terminals that have already taken the row,
+            ' and ucn.Text is this terminal's code. Matching is by substring: with ucn.Text "T2",
+            ' a row whose internet is "T1,T3" is returned, but "T1,T2" is skipped, and so is
+            ' "T21". A NULL internet makes NOT LIKE unknown, so such rows are never returned.
+            Dim str9_9 As String = ("select * from arcadia_acct_invoice3_stock where companyxid = @companyxid and  internet NOT LIKE '%' + @internet + '%' ")
+            command2 = New SqlCommand(str9_9, connection)
+            ' If varcompanyxid2 is Nothing, the empty string is sent instead, so the parameter
+            ' always carries a value.
+            command2.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+            command2.Parameters.AddWithValue("@internet", ucn.Text)
+            dr7_3 = command2.ExecuteReader
+
+            ' Only the first row the server returns is used, and no ORDER BY fixes which one that
+            ' is.
+            If dr7_3.Read Then
+
+                ' A NULL column leaves its field unchanged, so it keeps whatever an earlier call
+                ' stored there. Only item and totalpaid are reset on NULL.
+                If IsDBNull(dr7_3("companyx")) Then
+                Else
+                    companyx = dr7_3("companyx")
+                End If
+
+                If IsDBNull(dr7_3("companyxid")) Then
+                Else
+                    companyxid = dr7_3("companyxid")
+                End If
+
+                If IsDBNull(dr7_3("companyxgroup")) Then
+                Else
+                    companyxgroup = dr7_3("companyxgroup")
+                End If
+
+                If IsDBNull(dr7_3("sn")) Then
+                Else
+                    ' The same sn value feeds both sn2x and inventory_snl.
+                    sn2x = dr7_3("sn")
+                    inventory_snl = dr7_3("sn")
+                End If
+
+                If IsDBNull(dr7_3("costing")) Then
+                Else
+                    ' costingx is declared without a type, so it holds the column value as an
+                    ' Object rather than converting it to String like the other fields.
+                    costingx = dr7_3("costing")
+                End If
+
+                If IsDBNull(dr7_3("expensenumber")) Then
+                Else
+                    expensenumberx = dr7_3("expensenumber")
+                End If
+
+                If IsDBNull(dr7_3("inventory")) Then
+                Else
+                    inventoryx = dr7_3("inventory")
+                End If
+
+                If IsDBNull(dr7_3("forload")) Then
+                Else
+                    forloadx = dr7_3("forload")
+                End If
+
+                If IsDBNull(dr7_3("mainsn2")) Then
+                Else
+                    mainsn2x = dr7_3("mainsn2")
+                End If
+
+                If IsDBNull(dr7_3("mainsn")) Then
+                Else
+                    mainsnx = dr7_3("mainsn")
+                End If
+
+                If IsDBNull(dr7_3("withholding")) Then
+                Else
+                    withholdingx = dr7_3("withholding")
+                End If
+
+                If IsDBNull(dr7_3("contactperson")) Then
+                Else
+                    contactpersonx = dr7_3("contactperson")
+                End If
+
+                If IsDBNull(dr7_3("picturecode")) Then
+                Else
+                    picturecodex = dr7_3("picturecode")
+                End If
+
+                If IsDBNull(dr7_3("otherinvoicenumber")) Then
+                Else
+                    otherinvoicenumberx = dr7_3("otherinvoicenumber")
+                End If
+
+                If IsDBNull(dr7_3("incomedescription")) Then
+                Else
+                    incomedescriptionx = dr7_3("incomedescription")
+                End If
+
+                If IsDBNull(dr7_3("dmonth")) Then
+                Else
+                    dmonthx = dr7_3("dmonth")
+                End If
+
+                If IsDBNull(dr7_3("dyear")) Then
+                Else
+                    dyearx = dr7_3("dyear")
+                End If
+
+                If IsDBNull(dr7_3("incomeaccount")) Then
+                Else
+                    incomeaccountx = dr7_3("incomeaccount")
+                End If
+
+                If IsDBNull(dr7_3("account_type")) Then
+                Else
+                    account_typex = dr7_3("account_type")
+                End If
+
+                If IsDBNull(dr7_3("account_description")) Then
+                Else
+                    account_descriptionx = dr7_3("account_description")
+                End If
+
+                If IsDBNull(dr7_3("account_no")) Then
+                Else
+                    account_nox = dr7_3("account_no")
+                End If
+
+                If IsDBNull(dr7_3("status")) Then
+                Else
+                    statusx = dr7_3("status")
+                End If
+
+                If IsDBNull(dr7_3("last_item")) Then
+                Else
+                    last_itemx = dr7_3("last_item")
+                End If
+
+                If IsDBNull(dr7_3("last_title")) Then
+                Else
+                    last_titlex = dr7_3("last_title")
+                End If
+
+                If IsDBNull(dr7_3("last_dgroup")) Then
+                Else
+                    last_dgroupx = dr7_3("last_dgroup")
+                End If
+
+                If IsDBNull(dr7_3("clientcode")) Then
+                Else
+                    clientcodex = dr7_3("clientcode")
+                End If
+
+                If IsDBNull(dr7_3("expatriates")) Then
+                Else
+                    expatriatesx = dr7_3("expatriates")
+                End If
+
+                If IsDBNull(dr7_3("nationality")) Then
+                Else
+                    nationalityx = dr7_3("nationality")
+                End If
+
+                If IsDBNull(dr7_3("subfileno")) Then
+                Else
+                    subfilenox = dr7_3("subfileno")
+                End If
+
+                If IsDBNull(dr7_3("users")) Then
+                Else
+                    usersx = dr7_3("users")
+                End If
+
+                If IsDBNull(dr7_3("title")) Then
+                Else
+                    titlex = dr7_3("title")
+                End If
+
+                If IsDBNull(dr7_3("dgroup")) Then
+                Else
+                    dgroupx = dr7_3("dgroup")
+                End If
+
+                If IsDBNull(dr7_3("item")) Then
+                    ' A NULL item becomes the empty string instead of keeping the previous call's
+                    ' item.
+                    itemx = ""
+                Else
+                    itemx = dr7_3("item")
+                End If
+
+                If IsDBNull(dr7_3("unitqty")) Then
+                Else
+                    unitqtyx = dr7_3("unitqty")
+                End If
+
+                If IsDBNull(dr7_3("description")) Then
+                Else
+                    descriptionx = dr7_3("description")
+                End If
+
+                If IsDBNull(dr7_3("unitprice")) Then
+                Else
+                    unitpricex = dr7_3("unitprice")
+                End If
+
+                If IsDBNull(dr7_3("tax")) Then
+                Else
+                    taxx = dr7_3("tax")
+                End If
+
+                If IsDBNull(dr7_3("incometype")) Then
+                Else
+                    incometypex = dr7_3("incometype")
+                End If
+
+                If IsDBNull(dr7_3("groupname")) Then
+                Else
+                    groupnamex = dr7_3("groupname")
+                End If
+
+                If IsDBNull(dr7_3("amount")) Then
+                Else
+                    amountx = dr7_3("amount")
+                End If
+
+                If IsDBNull(dr7_3("officer")) Then
+                Else
+                    officerx = dr7_3("officer")
+                End If
+
+                If IsDBNull(dr7_3("subtotal")) Then
+                Else
+                    subtotalx = dr7_3("subtotal")
+                End If
+
+                If IsDBNull(dr7_3("totalvat")) Then
+                Else
+                    totalvatx = dr7_3("totalvat")
+                End If
+
+                If IsDBNull(dr7_3("amountinwords")) Then
+                Else
+                    amountinwordsx = dr7_3("amountinwords")
+                End If
+
+                If IsDBNull(dr7_3("invoicenote")) Then
+                Else
+                    invoicenotex = dr7_3("invoicenote")
+                End If
+
+                If IsDBNull(dr7_3("previousbalance")) Then
+                Else
+                    previousbalancex = dr7_3("previousbalance")
+                End If
+
+                If IsDBNull(dr7_3("invoiceno")) Then
+                Else
+                    invoicenox = dr7_3("invoiceno")
+                End If
+
+                If IsDBNull(dr7_3("CompanyName")) Then
+                Else
+                    CompanyNamex = dr7_3("CompanyName")
+                End If
+
+                If IsDBNull(dr7_3("companyaddress")) Then
+                Else
+                    companyaddressx = dr7_3("companyaddress")
+                End If
+
+                If IsDBNull(dr7_3("clientname")) Then
+                Else
+                    clientnamex = dr7_3("clientname")
+                End If
+
+                If IsDBNull(dr7_3("clientaddress")) Then
+                Else
+                    clientaddressx = dr7_3("clientaddress")
+                End If
+
+                If IsDBNull(dr7_3("unittotal")) Then
+                Else
+                    unittotalx = dr7_3("unittotal")
+                End If
+
+                If IsDBNull(dr7_3("vat")) Then
+                Else
+                    vatx = dr7_3("vat")
+                End If
+
+                If IsDBNull(dr7_3("Name")) Then
+                Else
+                    Namex = dr7_3("Name")
+                End If
+
+                If IsDBNull(dr7_3("Type")) Then
+                Else
+                    Typex = dr7_3("Type")
+                End If
+
+                If IsDBNull(dr7_3("picture")) Then
+                Else
+                    picturex = dr7_3("picture")
+                End If
+
+                If IsDBNull(dr7_3("othernote")) Then
+                Else
+                    othernotex = dr7_3("othernote")
+                End If
+
+                If IsDBNull(dr7_3("tin")) Then
+                Else
+                    tinx = dr7_3("tin")
+                End If
+
+                If IsDBNull(dr7_3("bankinfo")) Then
+                Else
+                    bankinfox = dr7_3("bankinfo")
+                End If
+
+                If IsDBNull(dr7_3("type2")) Then
+                Else
+                    type2x = dr7_3("type2")
+                End If
+
+                If IsDBNull(dr7_3("ddate")) Then
+                Else
+                    ddatex = dr7_3("ddate")
+                End If
+
+                If IsDBNull(dr7_3("description2")) Then
+                Else
+                    description2x = dr7_3("description2")
+                End If
+
+                If IsDBNull(dr7_3("expense_number")) Then
+                Else
+                    expense_numberx = dr7_3("expense_number")
+                End If
+
+                If IsDBNull(dr7_3("expense_amount")) Then
+                Else
+                    expense_amountx = dr7_3("expense_amount")
+                End If
+
+                If IsDBNull(dr7_3("total_qty")) Then
+                Else
+                    total_qtyx = dr7_3("total_qty")
+                End If
+
+                If IsDBNull(dr7_3("expiry_date")) Then
+                Else
+                    expiry_datex = dr7_3("expiry_date")
+                End If
+
+                If IsDBNull(dr7_3("expiry")) Then
+                Else
+                    expiryx = dr7_3("expiry")
+                End If
+
+                If IsDBNull(dr7_3("totalpayable")) Then
+                Else
+                    totalpayablex = dr7_3("totalpayable")
+                End If
+
+                If IsDBNull(dr7_3("totalpaid")) Then
+                    ' totalpaidx is a String, so the 0 is stored as "0".
+                    totalpaidx = 0
+                Else
+                    totalpaidx = dr7_3("totalpaid")
+                End If
+
+                If IsDBNull(dr7_3("balance")) Then
+                Else
+                    balancex = dr7_3("balance")
+                End If
+
+                If IsDBNull(dr7_3("barcode")) Then
+                Else
+                    barcodex = dr7_3("barcode")
+                End If
+
+                If IsDBNull(dr7_3("internet")) Then
+                Else
+                    ' This is the row's own list of terminal codes, the column filtered on in the
+                    ' query above. It goes to varinternet, not an x-suffixed field.
+                    varinternet = dr7_3("internet")
+                End If
+
+                ' The first reader is still open on its connection, which cannot run a second
+                ' command while that reader is active. The account lookup therefore opens its own
+                ' connection from Class1.strconnection.
+                connection492lyy = New SqlConnection(Class1.strconnection)
+                connection492lyy.Open()
+
+                ' The account row is matched on the same company filter plus the invoice row's
+                ' description2. If description2 was NULL, description2x still holds its earlier
+                ' value.
+                strquery492lyy = "select * from payroll_accountchart_accountid where companyxid = @companyxid and description2 = @description2"
+                recordinsert492lyy = New SqlCommand(strquery492lyy, connection492lyy)
+                recordinsert492lyy.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                recordinsert492lyy.Parameters.AddWithValue("@description2", description2x)
+                searchrecord492lyy = recordinsert492lyy.ExecuteReader
+                recordinsert492lyy.CommandTimeout = 0
+                If searchrecord492lyy.Read Then
+                    If IsDBNull(searchrecord492lyy("inventory_qty")) Then
+                        ' The string "0" converts to Decimal 0, so an account with a NULL quantity
+                        ' starts from zero.
+                        totalqtyy = "0"
+                    Else
+                        ' The column value is converted to Decimal on assignment.
+                        totalqtyy = searchrecord492lyy("inventory_qty")
+                    End If
+                    ' This runs only when an account row matches. With no match, no quantity is
+                    ' read and no stock update or insertion is triggered for this invoice row.
+                    update_inventory_qty_and_insert_stock()
+                End If
+                connection492lyy.Close()
+            End If
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+End Class
