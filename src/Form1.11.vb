@@ -258,7 +258,7 @@ Partial Public Class Form1
             Dim cmd As SqlCommand
             Dim dr As SqlDataReader
 
-            sql = "select * from pelvatraclient where companyxid =@companyxid "
+            sql = "select * from arcadiaclient where companyxid =@companyxid "
 
             cmd = New SqlCommand(sql, cn)
             cmd.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
@@ -656,7 +656,7 @@ Partial Public Class Form1
 
                 Dim sql As String
                 Dim cmd As SqlCommand
-                sql = "truncate table  pelvatra_acct_invoice3"
+                sql = "truncate table  arcadia_acct_invoice3"
                 cmd = New SqlCommand(sql, cn)
                 cmd.ExecuteNonQuery()
                 cmd.CommandTimeout = 0

@@ -220,7 +220,7 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Stages one complete, not-yet-printed invoice for this terminal into pelvatra_acct_invoice1,
+    ''' Stages one complete, not-yet-printed invoice for this terminal into arcadia_acct_invoice1,
     ''' scanning headers upward by sn from forloopthrough.
     ''' </summary>
     Sub main_print()
@@ -243,7 +243,7 @@ Partial Public Class Form1
             ' Only item '1' rows are read as headers, in sn order after forloopthrough, and their
             ' lines are gathered by invoiceno. An empty ucn makes the LIKE match every printer
             ' value.
-            sql = "select * from pelvatra_acct_invoice3 where sn >@sn and companyxid =@companyxid AND item ='1' AND printer_status ='Not Printed' AND printer Like '%' + @ucn + '%' order by sn asc"
+            sql = "select * from arcadia_acct_invoice3 where sn >@sn and companyxid =@companyxid AND item ='1' AND printer_status ='Not Printed' AND printer Like '%' + @ucn + '%' order by sn asc"
             cmd2 = New SqlCommand(sql, cnn2)
             cmd2.Parameters.AddWithValue("@sn", CStr(forloopthrough))
             cmd2.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
@@ -276,7 +276,7 @@ Partial Public Class Form1
                 Dim sql4 As String
                 ' This count has no printer filter, unlike the header query, so it covers every
                 ' not-printed line of the invoice for this company.
-                sql4 = "select count(sn) as counter from pelvatra_acct_invoice3 where companyxid =@companyxid AND printer_status ='Not Printed' AND invoiceno =@invoiceno "
+                sql4 = "select count(sn) as counter from arcadia_acct_invoice3 where companyxid =@companyxid AND printer_status ='Not Printed' AND invoiceno =@invoiceno "
                 cmd4 = New SqlCommand(sql4, cnn4)
                 cmd4.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                 cmd4.Parameters.AddWithValue("@invoiceno", If(varinvoiceno, ""))
@@ -309,7 +309,7 @@ Partial Public Class Form1
                 Dim sql22 As String
                 ' There is no WHERE clause, so the staging table is emptied for every company and
                 ' then holds only the invoice inserted below.
-                sql22 = "delete from Pelvatra_acct_invoice1 "
+                sql22 = "delete from Arcadia_acct_invoice1 "
                 Dim cmd22 As SqlCommand
                 cmd22 = New SqlCommand(sql22, cnn22)
                 cmd22.ExecuteNonQuery()
@@ -328,7 +328,7 @@ Partial Public Class Form1
                 ' cal2 gets nationality, both cast to money. mainsn gets sn and picture gets
                 ' totalpaid. If a value cannot be cast to money, the insert fails and the staging
                 ' table stays empty after the delete above.
-                sql3 = "insert into pelvatra_acct_invoice1 (cal1,cal2,total_qty,companyxid,companyx,companyxgroup,inventory,mainsn2,mainsn,contactperson,incomedescription,description2,otherinvoicenumber,incomeaccount,account_type,account_description,account_no,balance,expatriates,subfileno,last_item,last_title,last_dgroup,clientcode,users,dgroup,title,type2,item,unitqty,description,unitprice,tax,incometype,groupname,amount,end_sales,officer,subtotal,totalvat,totalpayable,amountinwords,invoicenote,previousbalance,invoiceno,companyname,companyaddress,clientname,clientaddress,unittotal,vat,type,picture,othernote,tin,bankinfo) select CAST(balance AS money),CAST(nationality AS money),total_qty,companyxid,companyx,companyxgroup,inventory,mainsn2,sn,contactperson,incomedescription,description2,otherinvoicenumber,incomeaccount,account_type,account_description,account_no,balance,expatriates,subfileno,last_item,last_title,last_dgroup,clientcode,users,dgroup,title,type2,item,unitqty,description,unitprice,tax,incometype,groupname,amount,end_sales,officer,subtotal,totalvat,totalpayable,amountinwords,invoicenote,previousbalance,invoiceno,companyname,companyaddress,clientname,clientaddress,unittotal,vat,type,totalpaid,othernote,tin,bankinfo from pelvatra_acct_invoice3 where companyxid =@companyxid and invoiceno =@invoiceno and printer_status ='Not Printed' and printer Like '%' + @ucn + '%'  "
+                sql3 = "insert into arcadia_acct_invoice1 (cal1,cal2,total_qty,companyxid,companyx,companyxgroup,inventory,mainsn2,mainsn,contactperson,incomedescription,description2,otherinvoicenumber,incomeaccount,account_type,account_description,account_no,balance,expatriates,subfileno,last_item,last_title,last_dgroup,clientcode,users,dgroup,title,type2,item,unitqty,description,unitprice,tax,incometype,groupname,amount,end_sales,officer,subtotal,totalvat,totalpayable,amountinwords,invoicenote,previousbalance,invoiceno,companyname,companyaddress,clientname,clientaddress,unittotal,vat,type,picture,othernote,tin,bankinfo) select CAST(balance AS money),CAST(nationality AS money),total_qty,companyxid,companyx,companyxgroup,inventory,mainsn2,sn,contactperson,incomedescription,description2,otherinvoicenumber,incomeaccount,account_type,account_description,account_no,balance,expatriates,subfileno,last_item,last_title,last_dgroup,clientcode,users,dgroup,title,type2,item,unitqty,description,unitprice,tax,incometype,groupname,amount,end_sales,officer,subtotal,totalvat,totalpayable,amountinwords,invoicenote,previousbalance,invoiceno,companyname,companyaddress,clientname,clientaddress,unittotal,vat,type,totalpaid,othernote,tin,bankinfo from arcadia_acct_invoice3 where companyxid =@companyxid and invoiceno =@invoiceno and printer_status ='Not Printed' and printer Like '%' + @ucn + '%'  "
                 cmd3 = New SqlCommand(sql3, cnn3)
                 cmd3.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                 cmd3.Parameters.AddWithValue("@invoiceno", If(varinvoiceno, ""))
@@ -343,7 +343,7 @@ Partial Public Class Form1
                 cnn8.Open()
                 Dim cmd8 As SqlCommand
                 Dim sql8 As String
-                sql8 = "update pelvatra_acct_invoice1 " &
+                sql8 = "update arcadia_acct_invoice1 " &
                     " set    company_telephone =@company_telephone,companyaddress =@companyaddress,companyname =@companyname,cal2 ='" & 0 & "',officer =@officer where companyxid =@companyxid"
                 cmd8 = New SqlCommand(sql8, cnn8)
                 cmd8.Parameters.AddWithValue("@company_telephone", If(varphoneb, ""))
@@ -477,7 +477,7 @@ Partial Public Class Form1
                 ' Finds one online row this terminal has not yet taken, meaning its internet text
                 ' does not contain ucn. Because this is a substring match, a code contained in
                 ' another, such as T1 inside T12, counts as already present.
-                Dim sqls As String = "SELECT  * FROM pelvatra_acct_invoice3_stock_deleted where companyxid =@companyxid and  (internet NOT LIKE '%' + @ucn + '%' OR internet IS NULL)"
+                Dim sqls As String = "SELECT  * FROM arcadia_acct_invoice3_stock_deleted where companyxid =@companyxid and  (internet NOT LIKE '%' + @ucn + '%' OR internet IS NULL)"
                 cmds = New SqlCommand(sqls, con22222)
                 cmds.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                 cmds.Parameters.AddWithValue("@ucn", ucn.Text)
@@ -494,7 +494,7 @@ Partial Public Class Form1
                         ' forload gets ucn, and ucn is appended after two spaces, so internet "T1"
                         ' becomes "T1  T2" for terminal T2. Other terminals still see these rows,
                         ' because their own code is not in the text.
-                        Using command3 As New SqlCommand("update TOP(200) pelvatra_acct_invoice3_stock_deleted set  forload=@ucn,internet=@newinternet where companyxid =@companyxid and internet=@oldinternet", Connection3)
+                        Using command3 As New SqlCommand("update TOP(200) arcadia_acct_invoice3_stock_deleted set  forload=@ucn,internet=@newinternet where companyxid =@companyxid and internet=@oldinternet", Connection3)
                             command3.Parameters.AddWithValue("@ucn", ucn.Text)
                             command3.Parameters.AddWithValue("@newinternet", forglobalucn & "  " & ucn.Text)
                             command3.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
@@ -509,7 +509,7 @@ Partial Public Class Form1
                     conionline223.Open()
 
                     Dim cmdly As SqlCommand
-                    Dim sqlly As String = "SELECT  * FROM pelvatra_acct_invoice3_stock_deleted where companyxid =@companyxid and  forload=@ucn"
+                    Dim sqlly As String = "SELECT  * FROM arcadia_acct_invoice3_stock_deleted where companyxid =@companyxid and  forload=@ucn"
                     cmdly = New SqlCommand(sqlly, conionline223)
                     cmdly.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                     cmdly.Parameters.AddWithValue("@ucn", ucn.Text)
@@ -521,7 +521,7 @@ Partial Public Class Form1
                     ' Copies the claimed rows into the local table of the same name, pairing
                     ' columns by ordinal.
                     Using bulkCopylocal As SqlBulkCopy = New SqlBulkCopy(conlocal)
-                        bulkCopylocal.DestinationTableName = "pelvatra_acct_invoice3_stock_deleted"
+                        bulkCopylocal.DestinationTableName = "arcadia_acct_invoice3_stock_deleted"
                         Dim dataReaderlocal = cmdly.ExecuteReader()
                         bulkCopylocal.BatchSize = "200"
                         bulkCopylocal.WriteToServer(dataReaderlocal)
@@ -533,7 +533,7 @@ Partial Public Class Form1
                         con22222_two.Open()
                         Dim sql2 As String
                         ' Releases the online claim once the rows are in the local table.
-                        sql2 = "update pelvatra_acct_invoice3_stock_deleted set forload='done' where companyxid =@companyxid and forload=@ucn"
+                        sql2 = "update arcadia_acct_invoice3_stock_deleted set forload='done' where companyxid =@companyxid and forload=@ucn"
                         Dim cmd2 As SqlCommand
                         cmd2 = New SqlCommand(sql2, con22222_two)
                         cmd2.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
@@ -549,7 +549,7 @@ Partial Public Class Form1
                         ' The local copies carry the appended text containing ucn, so they become
                         ' 'downloaded' here. Any other local row of this company whose internet
                         ' contains ucn is changed too.
-                        sqlon2323 = "update pelvatra_acct_invoice3_stock_deleted set internet='downloaded' where companyxid =@companyxid and internet LIKE '%' + @ucn + '%'"
+                        sqlon2323 = "update arcadia_acct_invoice3_stock_deleted set internet='downloaded' where companyxid =@companyxid and internet LIKE '%' + @ucn + '%'"
                         cmdon232 = New SqlCommand(sqlon2323, conue23)
                         cmdon232.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                         cmdon232.Parameters.AddWithValue("@ucn", ucn.Text)
@@ -585,7 +585,7 @@ Partial Public Class Form1
 
                 Dim cmds As System.Data.SqlClient.SqlCommand
                 Dim myreaders As System.Data.SqlClient.SqlDataReader
-                Dim sqls As String = "SELECT  * FROM pelvatra_acct_invoice3_deleted where companyxid =@companyxid and  (internet NOT LIKE '%' + @ucn + '%' OR internet IS NULL)"
+                Dim sqls As String = "SELECT  * FROM arcadia_acct_invoice3_deleted where companyxid =@companyxid and  (internet NOT LIKE '%' + @ucn + '%' OR internet IS NULL)"
                 cmds = New SqlCommand(sqls, con22222)
                 cmds.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                 cmds.Parameters.AddWithValue("@ucn", ucn.Text)
@@ -597,7 +597,7 @@ Partial Public Class Form1
 
                     Using Connection3 As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
                         Connection3.Open()
-                        Using command3 As New SqlCommand("update TOP(200) pelvatra_acct_invoice3_deleted set  forload=@ucn,internet=@newinternet where companyxid =@companyxid and internet=@oldinternet", Connection3)
+                        Using command3 As New SqlCommand("update TOP(200) arcadia_acct_invoice3_deleted set  forload=@ucn,internet=@newinternet where companyxid =@companyxid and internet=@oldinternet", Connection3)
                             command3.Parameters.AddWithValue("@ucn", ucn.Text)
                             command3.Parameters.AddWithValue("@newinternet", forglobalucn & "  " & ucn.Text)
                             command3.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
@@ -613,7 +613,7 @@ Partial Public Class Form1
                     conionline223.Open()
 
                     Dim cmdly As SqlCommand
-                    Dim sqlly As String = "SELECT  * FROM pelvatra_acct_invoice3_deleted where companyxid =@companyxid and  forload=@ucn"
+                    Dim sqlly As String = "SELECT  * FROM arcadia_acct_invoice3_deleted where companyxid =@companyxid and  forload=@ucn"
                     cmdly = New SqlCommand(sqlly, conionline223)
                     cmdly.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                     cmdly.Parameters.AddWithValue("@ucn", ucn.Text)
@@ -623,7 +623,7 @@ Partial Public Class Form1
                     conlocal.Open()
 
                     Using bulkCopylocal As SqlBulkCopy = New SqlBulkCopy(conlocal)
-                        bulkCopylocal.DestinationTableName = "pelvatra_acct_invoice3_deleted"
+                        bulkCopylocal.DestinationTableName = "arcadia_acct_invoice3_deleted"
                         Dim dataReaderlocal = cmdly.ExecuteReader()
                         bulkCopylocal.BatchSize = "200"
                         bulkCopylocal.WriteToServer(dataReaderlocal)
@@ -635,7 +635,7 @@ Partial Public Class Form1
                         Dim con22222_two As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
                         con22222_two.Open()
                         Dim sql2 As String
-                        sql2 = "update pelvatra_acct_invoice3_deleted set forload='done' where companyxid =@companyxid and forload=@ucn"
+                        sql2 = "update arcadia_acct_invoice3_deleted set forload='done' where companyxid =@companyxid and forload=@ucn"
                         Dim cmd2 As SqlCommand
                         cmd2 = New SqlCommand(sql2, con22222_two)
                         cmd2.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
@@ -648,7 +648,7 @@ Partial Public Class Form1
                         conue23.Open()
                         Dim cmdon232 As SqlCommand
                         Dim sqlon2323 As String
-                        sqlon2323 = "update pelvatra_acct_invoice3_deleted set internet='downloaded' where companyxid =@companyxid and internet LIKE '%' + @ucn + '%'"
+                        sqlon2323 = "update arcadia_acct_invoice3_deleted set internet='downloaded' where companyxid =@companyxid and internet LIKE '%' + @ucn + '%'"
                         cmdon232 = New SqlCommand(sqlon2323, conue23)
                         cmdon232.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                         cmdon232.Parameters.AddWithValue("@ucn", ucn.Text)
@@ -690,7 +690,7 @@ Partial Public Class Form1
             Dim sqlupdate As String
             ' Only rows marked 'update' are claimed, up to 500 per call. Unlike
             ' upload_transaction, a null internet value is not picked up.
-            sqlupdate = "update Top(500) pelvatra_acct_invoice3_stock_deleted set internet=@ucn where companyxid =@companyxid and  internet='update' "
+            sqlupdate = "update Top(500) arcadia_acct_invoice3_stock_deleted set internet=@ucn where companyxid =@companyxid and  internet='update' "
             Dim cmdupdate As SqlCommand
             cmdupdate = New SqlCommand(sqlupdate, cnn4)
             cmdupdate.Parameters.AddWithValue("@ucn", ucn.Text)
@@ -707,7 +707,7 @@ Partial Public Class Form1
 
 
             Dim sqllookup_forrecount As String
-            sqllookup_forrecount = "SELECT  * FROM pelvatra_acct_invoice3_stock_deleted where companyxid =@companyxid and internet =@ucn"
+            sqllookup_forrecount = "SELECT  * FROM arcadia_acct_invoice3_stock_deleted where companyxid =@companyxid and internet =@ucn"
 
             Dim cmdlookup1_forrecount As SqlCommand
             Dim myreader_forrecount As SqlDataReader
@@ -727,7 +727,7 @@ Partial Public Class Form1
             ' Columns are paired by ordinal here as well, so the local and online tables need the
             ' same column order.
             Using bulkCopylocal2 As SqlBulkCopy = New SqlBulkCopy(conionline223)
-                bulkCopylocal2.DestinationTableName = "pelvatra_acct_invoice3_stock_deleted"
+                bulkCopylocal2.DestinationTableName = "arcadia_acct_invoice3_stock_deleted"
                 myreader_forrecount = cmdlookup1_forrecount.ExecuteReader()
                 bulkCopylocal2.BatchSize = "500"
                 bulkCopylocal2.WriteToServer(myreader_forrecount)
@@ -744,7 +744,7 @@ Partial Public Class Form1
             Dim sqlon24 As String
             ' Runs only after the online copy succeeded, and marks only this company's rows that
             ' carry this ucn.
-            sqlon24 = "update pelvatra_acct_invoice3_stock_deleted set  internet='done' where companyxid =@companyxid and internet=@ucn "
+            sqlon24 = "update arcadia_acct_invoice3_stock_deleted set  internet='done' where companyxid =@companyxid and internet=@ucn "
             Dim cmdon24 As SqlCommand
             cmdon24 = New SqlCommand(sqlon24, connote45435)
             cmdon24.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))

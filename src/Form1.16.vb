@@ -209,7 +209,7 @@ Partial Public Class Form1
 
                 recordinsert492lyy = New SqlCommand(strquery492lyy, connection492lyy)
                 recordinsert492lyy.Parameters.AddWithValue("@companyxid", varcompanyxid2 & "")
-                recordinsert492lyy.Parameters.AddWithValue("@download_sn", trans_code & "")
+                recordinsert492lyy.Parameters.AddWithValue("@download_sn", trans_sn & "")
                 searchrecord492lyy = recordinsert492lyy.ExecuteReader()
                 recordinsert492lyy.CommandTimeout = 0
                 If searchrecord492lyy.Read Then

@@ -114,7 +114,7 @@ Partial Public Class Form1
                     connection3.Open()
                     ' Each inserted row holds all the text gathered so far, not only this item;
                     ' the third low item's row carries three lines.
-                    Dim sql3 = "insert into pelvatra_acct_invoice3_mailer (companyxid,description2,email_status)values (@companyxid,@description2,'Not Sent')"
+                    Dim sql3 = "insert into arcadia_acct_invoice3_mailer (companyxid,description2,email_status)values (@companyxid,@description2,'Not Sent')"
                     Dim command3 As New SqlCommand(sql3, connection3)
                     command3.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                     command3.Parameters.AddWithValue("@description2", If(_varemailcontent, ""))
@@ -147,7 +147,7 @@ Partial Public Class Form1
                                connection3.Open()
                                ' Clearing printer_status for the whole company lets rows marked
                                ' 'batch' but still 'Not Sent' be gathered again.
-                               Dim sql3 = "update pelvatra_acct_invoice3_mailer set printer_status='' where companyxid =@companyxid  "
+                               Dim sql3 = "update arcadia_acct_invoice3_mailer set printer_status='' where companyxid =@companyxid  "
                                Dim command3 As New SqlCommand(sql3, connection3)
                                command3.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                                command3.ExecuteNonQuery()
@@ -157,7 +157,7 @@ Partial Public Class Form1
 
                                Dim connection As New SqlConnection(Class1.strconnection)
                                connection.Open()
-                               Dim sql = "select * from pelvatra_acct_invoice3_mailer where companyxid =@companyxid and email_status ='Not Sent' and (printer_status !='batch' or printer_status is null) "
+                               Dim sql = "select * from arcadia_acct_invoice3_mailer where companyxid =@companyxid and email_status ='Not Sent' and (printer_status !='batch' or printer_status is null) "
                                Dim command As New SqlCommand(sql, connection)
                                command.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                                Dim reader As SqlDataReader = command.ExecuteReader
@@ -173,7 +173,7 @@ Partial Public Class Form1
                                    ' open on the first one.
                                    Dim connection2 As New SqlConnection(Class1.strconnection)
                                    connection2.Open()
-                                   Dim sql2 = "update pelvatra_acct_invoice3_mailer set printer_status ='batch' where companyxid =@companyxid and sn =@sn "
+                                   Dim sql2 = "update arcadia_acct_invoice3_mailer set printer_status ='batch' where companyxid =@companyxid and sn =@sn "
                                    Dim command2 As New SqlCommand(sql2, connection2)
                                    command2.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                                    command2.Parameters.AddWithValue("@sn", If(mail_sn, ""))
