@@ -4,7 +4,6 @@ Imports System.Data.SqlClient
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Dim glcode As String
 
     Sub download_user_sub()
         Try
@@ -685,5 +684,26 @@ Partial Public Class Form1
 
         Me.AcceptButton = Me.Button9
 
+    End Sub
+
+    ''' <summary>
+    ''' Brings the password panel up where it can be seen (its parents too), then hides it only when
+    ''' master_password holds the master password. The callers give up while it stays visible.
+    ''' </summary>
+    Sub subforpassword()
+        set_file.Visible = True
+        Panel12.Visible = True
+        password_panel.Visible = True
+        If master_password.Text = "pispdf1   " Then
+            password_panel.Visible = False
+        End If
+    End Sub
+
+    Private Sub Button9_Click(sender As System.Object, e As System.EventArgs) Handles Button9.Click
+        If master_password.Text = "pispdf1   " Then
+            password_panel.Visible = False
+        Else
+            MsgBox("Please enter password")
+        End If
     End Sub
 End Class

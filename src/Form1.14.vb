@@ -542,6 +542,49 @@ Partial Public Class Form1
 
 
     ''' <summary>
+    ''' The download half of first_price_upload: the company's prices that UpdatePrice changed online
+    ''' and this terminal has not taken yet are set on the local chart, leaving its pricechange mark
+    ''' alone so GetUpdatedPrices does not send them back, then this terminal's code is added to the
+    ''' online row. Errors are written to the console and the method returns.
+    ''' </summary>
+    Sub download_newprice()
+        System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
+        Try
+            Dim newData As New DataTable()
+            Using remoteConnection As New SqlConnection("Data Source=remote-sql.example;Initial Catalog=remote_db;User Id=remote_user;Password=YOUR_PASSWORD")
+                remoteConnection.Open()
+                Using remoteCommand As New SqlCommand("select * from payroll_accountchart_accountid where companyxid =@companyxid and (pricechange NOT LIKE '%' + @ucn + '%' OR pricechange IS NULL)", remoteConnection)
+                    remoteCommand.Parameters.AddWithValue("@companyxid", varcompanyxid2_changeprice2.Trim)
+                    remoteCommand.Parameters.AddWithValue("@ucn", ucn.Text)
+                    Using remoteAdapter As New SqlDataAdapter(remoteCommand)
+                        remoteAdapter.Fill(newData)
+                    End Using
+                End Using
+
+                For Each row As DataRow In newData.Rows
+                    Using localConnection As New SqlConnection(strconnection)
+                        localConnection.Open()
+                        Using localCommand As New SqlCommand("update payroll_accountchart_accountid set price=@price where companyxid =@companyxid and description2=@description2", localConnection)
+                            localCommand.Parameters.AddWithValue("@price", row("price").ToString.Trim)
+                            localCommand.Parameters.AddWithValue("@companyxid", varcompanyxid2_changeprice2.Trim)
+                            localCommand.Parameters.AddWithValue("@description2", row("description2").ToString.Trim)
+                            localCommand.ExecuteNonQuery()
+                        End Using
+                    End Using
+
+                    Using remoteCommand As New SqlCommand("update payroll_accountchart_accountid set pricechange=@pricechange where sn =@sn", remoteConnection)
+                        remoteCommand.Parameters.AddWithValue("@pricechange", row("pricechange").ToString & " " & ucn.Text)
+                        remoteCommand.Parameters.AddWithValue("@sn", row("sn"))
+                        remoteCommand.ExecuteNonQuery()
+                    End Using
+                Next
+            End Using
+        Catch ex As Exception
+            Console.WriteLine("An error occurred: " & ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Steps run in this order: local update, bulk copy of the account chart to
     ''' payroll_accountchart_accountid on the remote server, remote procedure, local status update,
     ''' then merge_inventory. An exception at any step skips all later ones.

@@ -14,7 +14,6 @@ Imports System.Windows
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private fileupload1 As String
 
 #Region "download arcadia"
 

@@ -7,23 +7,6 @@ Imports CrystalDecisions.Shared
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Dim companyx As String
-    Dim companyxgroup As String
-    Dim description As String
-    Dim inventory_qty As String
-    Dim description2 As String
-    Dim Type As String
-    Dim picturecode As String
-    Dim expiry_date As String
-    Dim start_date As String
-    Dim status As String
-    Dim users As String
-    Dim note As String
-    Dim client_name As String
-    Dim time_in As String
-    Dim time_out As String
-    Dim time_out_date As String
-    Dim internet As String
 
     ''' <summary>
     ''' Downloads one pending online record for the current company, loads its columns into form

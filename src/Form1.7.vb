@@ -8,7 +8,6 @@ Imports CrystalDecisions.Shared
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private barcode As String
     ''' <summary>
     ''' Reads at most one stock-invoice row that this terminal has not yet handled and copies its
     ''' columns into the x-suffixed fields. It then reads the matching account's inventory_qty and

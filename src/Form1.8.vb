@@ -11,8 +11,6 @@ Imports System.Data.OleDb
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 #Region "declaration"
-    Private price As String
-    Private costprice As String
 #End Region
 
     ''' <summary>

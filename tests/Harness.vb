@@ -1,0 +1,113 @@
+Imports System.Reflection
+Imports System.Threading
+
+''' <summary>
+''' Runs Form1 as the program does (its own UI thread with Application.Run), reaches the two SQL
+''' stand-ins through SqlClient, waits for what the background loops write, and answers message boxes.
+''' </summary>
+Module Harness
+    Public ReadOnly LocalDb As String = "server=" & Environment.MachineName & ";database=tellerio_accounting;uid=test;pwd=test"
+    Public Const OnlineDb As String = "Data Source=sql.example;Initial Catalog=online;User ID=test;Password=test"
+    Public Const Company As String = "C1"
+    Public Const Terminal As String = "T1"
+    Public Const MasterPassword As String = "pispdf1   "
+
+    ''' <summary>Runs sql with the values as @p0, @p1, ... and returns the row count.</summary>
+    Function Exec(db As String, sql As String, ParamArray values() As Object) As Integer
+        Using connection As New SqlConnection(db), command As New SqlCommand(sql, connection)
+            For i = 0 To values.Length - 1
+                command.Parameters.AddWithValue("@p" & i, If(values(i), DBNull.Value))
+            Next
+            connection.Open()
+            Return command.ExecuteNonQuery()
+        End Using
+    End Function
+
+    Function Rows(db As String, sql As String, ParamArray values() As Object) As DataTable
+        Dim table As New DataTable()
+        Using connection As New SqlConnection(db), command As New SqlCommand(sql, connection)
+            For i = 0 To values.Length - 1
+                command.Parameters.AddWithValue("@p" & i, If(values(i), DBNull.Value))
+            Next
+            Using adapter As New SqlDataAdapter(command)
+                adapter.Fill(table)
+            End Using
+        End Using
+        Return table
+    End Function
+
+    Function Scalar(db As String, sql As String, ParamArray values() As Object) As Object
+        Dim table = Rows(db, sql, values)
+        Return If(table.Rows.Count = 0, Nothing, table.Rows(0)(0))
+    End Function
+
+    ''' <summary>Empties every table of both databases.</summary>
+    Sub ClearDatabases()
+        For Each db In {LocalDb, OnlineDb}
+            For Each row As DataRow In Rows(db, "select name from sqlite_master where type='table' and name not like 'sqlite%'").Rows
+                Exec(db, "delete from " & row(0).ToString)
+            Next
+        Next
+    End Sub
+
+    ''' <summary>A company with its settings, details and accounting period, as the shop sets it up.</summary>
+    Sub SeedCompany(ParamArray optionLocations() As String)
+        Exec(LocalDb, "insert into account_usersettings (homepage,location,companyxid,companyx,companyxgroup) values ('C3','web_companyid',@p0,'',@p1)", Company, "G1")
+        Exec(LocalDb, "insert into account_usersettings (homepage,location,companyxid,companyx,companyxgroup) values ('G1','web_companygroup',@p0,'','G1')", Company)
+        Exec(LocalDb, "insert into account_usersettings (homepage,location,companyxid,companyx,companyxgroup) values (@p0,'UCN',@p1,'','G1')", Terminal, Company)
+        Exec(LocalDb, "insert into payroll_companyinfo2 (companyxid,companyx,address,phone,mailfrom,password,email,filelocation) values (@p0,'Shop','1 Main St','555','shop@vendor.example','s3cret','owner@vendor.example','')", Company)
+        Exec(LocalDb, "insert into accountingperiod (companyxid,currentperiod,currentyear,periodname,periodof) values (@p0,'12','2026','December','2026')", Company)
+        For Each location In optionLocations
+            Exec(LocalDb, "insert into account_usersettings (homepage,location,companyxid,companyx,companyxgroup) values (@p0,@p1,@p2,'','G1')", Terminal, location, Company)
+        Next
+    End Sub
+
+    Sub WaitFor(condition As Func(Of Boolean), what As String, Optional seconds As Integer = 60)
+        Dim until = DateTime.Now.AddSeconds(seconds)
+        Do Until condition()
+            If DateTime.Now > until Then Throw New TimeoutException("waited " & seconds & " s for " & what)
+            Thread.Sleep(200)
+        Loop
+    End Sub
+
+    ''' <summary>Starts Form1 on its own thread and waits until Form1_Load has run.</summary>
+    Function StartForm() As Form1
+        Dim form As Form1 = Nothing
+        Dim loaded As New ManualResetEventSlim()
+        Dim ui As New Thread(Sub()
+                                 form = New Form1()
+                                 AddHandler form.Shown, Sub() loaded.Set()
+                                 Application.Run(form)
+                             End Sub)
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.IsBackground = True
+        ui.Start()
+        If Not loaded.Wait(TimeSpan.FromSeconds(120)) Then Throw New TimeoutException("Form1 did not load")
+        Return form
+    End Function
+
+    Sub Ui(form As Form, action As Action)
+        form.Invoke(action)
+    End Sub
+
+    Sub CloseForm(form As Form)
+        Try
+            form.Invoke(Sub() form.Close())
+        Catch ex As ObjectDisposedException
+        Catch ex As InvalidOperationException
+        End Try
+    End Sub
+
+    ''' <summary>Waits for a message box, closes it and returns its text.</summary>
+    Function AnswerMessageBox(Optional seconds As Integer = 60) As String
+        Dim box As Form = Nothing
+        WaitFor(Function()
+                    box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+                    Return box IsNot Nothing
+                End Function, "a message box", seconds)
+        Dim text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+        box.Invoke(Sub() box.Close())
+        WaitFor(Function() Not Application.OpenForms.Cast(Of Form)().Contains(box), "the message box to close", 10)
+        Return text
+    End Function
+End Module
