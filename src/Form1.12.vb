@@ -242,12 +242,55 @@ Partial Public Class Form1
     Private Sub Check_glcodes_CheckedChanged(sender As Object, e As EventArgs)
         bg_low_stock.RunWorkerAsync()
     End Sub
-    Private Sub check_download_stock_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub check_download_stock_CheckedChanged(sender As Object, e As EventArgs) Handles check_download_stock.CheckedChanged
         Try
             Control.CheckForIllegalCrossThreadCalls = False
-
+            save_sync_box(check_download_stock.Checked, "check_download_stock", first_stock_download_bw)
         Catch ex As Exception
         End Try
+    End Sub
+    Private Sub Check_upload_stock_CheckedChanged(sender As Object, e As EventArgs) Handles Check_upload_stock.CheckedChanged
+        save_sync_box(Check_upload_stock.Checked, "Check_upload_stock", first_stock_upload_bw)
+    End Sub
+    Private Sub Check_upload_sales_CheckedChanged(sender As Object, e As EventArgs) Handles Check_upload_sales.CheckedChanged
+        save_sync_box(Check_upload_sales.Checked, "Check_upload_sales", first_upload_sales_bw)
+    End Sub
+    Private Sub Check_download_sales_CheckedChanged(sender As Object, e As EventArgs) Handles Check_download_sales.CheckedChanged
+        save_sync_box(Check_download_sales.Checked, "Check_download_sales", first_download_sales_bw)
+    End Sub
+
+    ''' <summary>
+    ''' As the other option boxes: unchecked, the worker is asked to stop and the settings row goes;
+    ''' checked, the row is written again under the location Form1_Load reads back and the worker
+    ''' starts unless it is busy.
+    ''' </summary>
+    Private Sub save_sync_box(checked As Boolean, location As String, worker As System.ComponentModel.BackgroundWorker)
+        Try
+            Using conn3 As New SqlConnection(strconnection)
+                conn3.Open()
+                Dim cmdstock3 As New SqlCommand("delete from account_usersettings where companyxid = @companyxid and location =@location ", conn3)
+                cmdstock3.Parameters.AddWithValue("@companyxid", varcompanyxid2 & "")
+                cmdstock3.Parameters.AddWithValue("@location", location)
+                cmdstock3.ExecuteNonQuery()
+                If checked = False Then
+                    worker.CancelAsync()
+                    Exit Sub
+                End If
+                Dim cmdstock32 As New SqlCommand("insert into account_usersettings (homepage,location,companyxid,companyx,companyxgroup)values (@homepage,@location,@companyxid,@companyx,@companyxgroup)", conn3)
+                cmdstock32.Parameters.AddWithValue("@homepage", ucn.Text)
+                cmdstock32.Parameters.AddWithValue("@location", location)
+                cmdstock32.Parameters.AddWithValue("@companyxid", varcompanyxid2 & "")
+                cmdstock32.Parameters.AddWithValue("@companyx", companyx & "")
+                cmdstock32.Parameters.AddWithValue("@companyxgroup", companyxgroup & "")
+                cmdstock32.ExecuteNonQuery()
+            End Using
+            Beep()
+        Catch ex As Exception
+
+        End Try
+        If worker.IsBusy = False Then
+            worker.RunWorkerAsync()
+        End If
     End Sub
     ''' <summary>
     ''' Master switch. Each assignment raises that box's own CheckedChanged, so checking this starts

@@ -600,6 +600,25 @@ Partial Public Class Form1
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Same restart pattern for the sales upload and download passes.
+    ''' </summary>
+    Private Sub first_upload_sales_bw_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles first_upload_sales_bw.RunWorkerCompleted
+        Try
+            first_upload_sales_bw.RunWorkerAsync()
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Private Sub first_download_sales_bw_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles first_download_sales_bw.RunWorkerCompleted
+        Try
+            first_download_sales_bw.RunWorkerAsync()
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
     Private Sub first_stock_upload_bw_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles first_stock_upload_bw.DoWork
         Try
             For h As Integer = 1 To 3

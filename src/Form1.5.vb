@@ -386,7 +386,7 @@ Partial Public Class Form1
     ''' The sales download runs first and the reprint pass second. Both share one Try, so an
     ''' exception in downloadsales_main skips the print pass for this run.
     ''' </summary>
-    Private Sub download_sales_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles download_sales.DoWork
+    Private Sub download_sales_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles download_sales.DoWork, first_download_sales_bw.DoWork
         Try
             Control.CheckForIllegalCrossThreadCalls = False
 

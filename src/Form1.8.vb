@@ -288,7 +288,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' sales_list runs before sales_list_print. If the first throws, the second is skipped.
     ''' </summary>
-    Private Sub Upload_sales_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles Upload_sales.DoWork
+    Private Sub Upload_sales_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles Upload_sales.DoWork, first_upload_sales_bw.DoWork
         Try
             CheckForIllegalCrossThreadCalls = False
             sales_list()
