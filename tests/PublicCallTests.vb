@@ -1,0 +1,54 @@
+Imports System.Drawing.Printing
+Imports System.Reflection
+
+''' <summary>P1-P4: the public calls of Form1 that the program itself never makes.</summary>
+Public Class PublicCallTests
+    Private Shared Function InvoiceNo(form As Form1) As String
+        Return CStr(GetType(Form1).GetField("invoiceno", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form))
+    End Function
+
+    <Fact>
+    Sub P1_SetDefaulPrinter_takes_a_known_queue_and_refuses_an_unknown_one()
+        Using form As New Form1()
+            Assert.True(form.SetDefaulPrinter("PDF"))
+            Assert.False(form.SetDefaulPrinter("NoSuchPrinter"))
+            Assert.Equal("PDF", New PrinterSettings().PrinterName)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub P2_call_server_then_TestSqlConnectionAsync_reaches_the_local_database()
+        Using form As New Form1()
+            form.call_server()
+            Assert.Contains("server=server2;", strconnection)
+            Dim messages As New List(Of String)
+            Dim test = form.TestSqlConnectionAsync()
+            messages.Add(AnswerMessageBox())
+            messages.Add(AnswerMessageBox())
+            test.Wait(TimeSpan.FromSeconds(30))
+            Assert.Equal({"successfull", "close"}, messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub P3_randomnumber_makes_a_five_character_invoice_number()
+        Using form As New Form1()
+            form.randomnumber()
+            Dim first = InvoiceNo(form)
+            Assert.Matches("^[A-Z0-9]{5}$", first)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub P4_subclearing_empties_the_invoice_fields()
+        Using form As New Form1()
+            form.randomnumber()
+            form.amountword.Text = "ten"
+            form.currentperiod.Text = "12"
+            form.subclearing()
+            Assert.Equal("", InvoiceNo(form))
+            Assert.Equal("", form.amountword.Text)
+            Assert.Equal("", form.currentperiod.Text)
+        End Using
+    End Sub
+End Class
