@@ -15,7 +15,7 @@ wait_port() {
 
 # 1. Debian packages
 PKGS="mono-complete xvfb xauth cups cups-client printer-driver-cups-pdf python3-aiosmtpd
-      ca-certificates ca-certificates-mono openssl sqlite3"
+      ca-certificates ca-certificates-mono openssl sqlite3 openbox"
 if ! dpkg -s $PKGS >/dev/null 2>&1; then
   apt-get update -q </dev/null
   apt-get install -y -q $PKGS </dev/null
@@ -66,9 +66,11 @@ SQL=stubs/sqlserver/bin/Release/net48/sqlserver.exe
 command -v dotnet >/dev/null || { echo "setup: the .NET SDK (dotnet) is needed to build the stand-ins" >&2; exit 1; }
 dotnet build stubs/sqlserver/sqlserver.vbproj -c Release -v q -nologo >"$STATE/sqlserver-build.log" 2>&1 \
   || { tail -20 "$STATE/sqlserver-build.log" >&2; exit 1; }
-for s in "127.0.0.1 local" "127.0.0.2 online"; do
+# Mono resolves this machine's own name to its interface addresses, so the local one listens there too.
+LOCAL=127.0.0.1$(for a in $(hostname -I); do case $a in *:*) ;; *) printf ",%s" "$a" ;; esac; done)
+for s in "$LOCAL local" "127.0.0.2 online"; do
   set -- $s
-  if ! listening "$1" 1433; then
+  if ! listening "${1%%,*}" 1433; then
     setsid nohup mono "$SQL" "$1" 1433 "$STATE/$2.db" src/schema.sql >"$STATE/sql-$2.log" 2>&1 </dev/null &
   fi
 done

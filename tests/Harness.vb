@@ -86,6 +86,10 @@ Module Harness
         Return form
     End Function
 
+    Function TrayIcon(form As Form1) As NotifyIcon
+        Return CType(GetType(Form1).GetProperty("notifyIcon1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), NotifyIcon)
+    End Function
+
     Sub Ui(form As Form, action As Action)
         form.Invoke(action)
     End Sub

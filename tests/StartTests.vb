@@ -1,0 +1,25 @@
+''' <summary>J01-J09: start, window and tool strip.</summary>
+<Collection("Form1")>
+Public Class StartTests
+    <Fact>
+    Sub J01_Start_loads_the_company_restores_the_option_boxes_and_starts_minimized()
+        ClearDatabases()
+        SeedCompany("reverse_sales")
+        Exec(LocalDb, "insert into account_usersettings (homepage,location,companyxid) values ('x','web_ftp',NULL)")
+        Dim form = StartForm()
+        Try
+            Assert.Equal("C1", form.companyxid2.Text)
+            Assert.Equal("C3", form.companyxid4.Text)
+            Assert.Equal("T1", form.ucn.Text)
+            Assert.Equal("12", form.currentperiod.Text)
+            Assert.False(form.ShowInTaskbar)
+            Assert.True(TrayIcon(form).Visible)
+            Assert.True(form.btn_bulk_download_inventory.Checked)
+            Assert.True(form.reverse_sales.Checked)
+            Assert.False(form.check_low_stock.Checked)
+            Assert.Equal(0, CInt(Scalar(LocalDb, "select count(*) from account_usersettings where companyxid is null")))
+        Finally
+            CloseForm(form)
+        End Try
+    End Sub
+End Class
