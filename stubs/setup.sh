@@ -71,6 +71,8 @@ LOCAL=127.0.0.1$(for a in $(hostname -I); do case $a in *:*) ;; *) printf ",%s" 
 for s in "$LOCAL local" "127.0.0.2 online"; do
   set -- $s
   if ! listening "${1%%,*}" 1433; then
+    # a database file older than the schema is made again
+    [ src/schema.sql -nt "$STATE/$2.db" ] && rm -f "$STATE/$2.db" "$STATE/$2.db-wal" "$STATE/$2.db-shm"
     setsid nohup mono "$SQL" "$1" 1433 "$STATE/$2.db" src/schema.sql >"$STATE/sql-$2.log" 2>&1 </dev/null &
   fi
 done
