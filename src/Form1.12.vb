@@ -436,11 +436,10 @@ Partial Public Class Form1
         MsgBox("done")
     End Sub
     ''' <summary>
-    ''' Needs an exact match with the literal, trailing spaces included. Clearing the box (also
-    ''' from here) asks nothing.
+    ''' Needs an exact match with the literal, trailing spaces included. Setting Checked back to
+    ''' False raises this handler again.
     ''' </summary>
     Private Sub new_records_CheckedChanged(sender As Object, e As EventArgs) Handles new_records.CheckedChanged
-        If new_records.Checked = False Then Exit Sub
         password_panel.Visible = True
         If master_password.Text = "pispdf1   " Then
             password_panel.Visible = False

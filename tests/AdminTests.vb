@@ -255,6 +255,8 @@ Public Class AdminTests
         Try
             Ui(form, Sub() form.master_password.Text = WrongPassword)
             form.BeginInvoke(New Action(Sub() form.new_records.Checked = True))
+            ' Clearing the box raises the handler again, which asks once more.
+            Assert.Equal("Please enter password", AnswerMessageBox())
             Assert.Equal("Please enter password", AnswerMessageBox())
             WaitFor(Function() Not form.new_records.Checked, "the box to clear", 10)
             Ui(form, Sub()
@@ -262,6 +264,7 @@ Public Class AdminTests
                          form.except.Text = ""
                      End Sub)
             form.BeginInvoke(New Action(Sub() form.new_records.Checked = True))
+            Assert.Equal("Input the computer on exemption", AnswerMessageBox())
             Assert.Equal("Input the computer on exemption", AnswerMessageBox())
             WaitFor(Function() Not form.new_records.Checked, "the box to clear", 10)
             Ui(form, Sub()
