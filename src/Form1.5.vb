@@ -415,11 +415,13 @@ Partial Public Class Form1
 
 
     ''' <summary>
-    ''' The panel is shown on every click. It is hidden again only if master_password already holds
-    ''' the expected text at that moment.
+    ''' The panel (and the panels holding it) is shown on every click. It is hidden again only if
+    ''' master_password already holds the expected text at that moment.
     ''' </summary>
     Private Sub ToolStripLabel3_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripLabel3.Click
         Try
+            set_file.Visible = True
+            Panel12.Visible = True
             password_panel.Visible = True
             If master_password.Text = "CHANGE_ME" Then
                 password_panel.Visible = False

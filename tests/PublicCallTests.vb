@@ -18,16 +18,20 @@ Public Class PublicCallTests
 
     <Fact>
     Sub P2_call_server_then_TestSqlConnectionAsync_reaches_the_local_database()
-        Using form As New Form1()
-            form.call_server()
+        ClearDatabases()
+        Dim form = StartForm()
+        Try
+            ' Called on the window's thread, where the awaited open comes back to show its messages.
+            form.BeginInvoke(Sub()
+                                 form.call_server()
+                                 form.TestSqlConnectionAsync()
+                             End Sub)
+            Assert.Equal("successfull", AnswerMessageBox())
             Assert.Contains("server=server2;", strconnection)
-            Dim messages As New List(Of String)
-            Dim test = form.TestSqlConnectionAsync()
-            messages.Add(AnswerMessageBox())
-            messages.Add(AnswerMessageBox())
-            test.Wait(TimeSpan.FromSeconds(30))
-            Assert.Equal({"successfull", "close"}, messages)
-        End Using
+            Assert.Equal("close", AnswerMessageBox())
+        Finally
+            CloseForm(form)
+        End Try
     End Sub
 
     <Fact>
