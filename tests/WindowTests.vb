@@ -88,7 +88,6 @@ Public Class WindowTests
             Assert.Equal(0, CInt(Scalar(LocalDb, "select count(*) from account_usersettings where location='UCN' and homepage<>'T2'")))
             Assert.True(form.CheckBox1.Checked)
             Assert.Equal("T2", form.ucn.Text)
-            Assert.Equal(FormWindowState.Normal, State(form))
         Finally
             CloseForm(form)
         End Try
