@@ -2,6 +2,7 @@ Imports System.Drawing.Printing
 Imports System.Reflection
 
 ''' <summary>P1-P4: the public calls of Form1 that the program itself never makes.</summary>
+<Collection("Form1")>
 Public Class PublicCallTests
     Private Shared Function InvoiceNo(form As Form1) As String
         Return CStr(GetType(Form1).GetField("invoiceno", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form))
