@@ -2,6 +2,7 @@ Imports System.Drawing.Printing
 Imports System.Reflection
 
 ''' <summary>P1-P4: the public calls of Form1 that the program itself never makes.</summary>
+<Collection("Form1")>
 Public Class PublicCallTests
     Private Shared Function InvoiceNo(form As Form1) As String
         Return CStr(GetType(Form1).GetField("invoiceno", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form))
@@ -18,16 +19,20 @@ Public Class PublicCallTests
 
     <Fact>
     Sub P2_call_server_then_TestSqlConnectionAsync_reaches_the_local_database()
-        Using form As New Form1()
-            form.call_server()
+        ClearDatabases()
+        Dim form = StartForm()
+        Try
+            ' Called on the window's thread, where the awaited open comes back to show its messages.
+            form.BeginInvoke(Sub()
+                                 form.call_server()
+                                 form.TestSqlConnectionAsync()
+                             End Sub)
+            Assert.Equal("successfull", AnswerMessageBox())
             Assert.Contains("server=server2;", strconnection)
-            Dim messages As New List(Of String)
-            Dim test = form.TestSqlConnectionAsync()
-            messages.Add(AnswerMessageBox())
-            messages.Add(AnswerMessageBox())
-            test.Wait(TimeSpan.FromSeconds(30))
-            Assert.Equal({"successfull", "close"}, messages)
-        End Using
+            Assert.Equal("close", AnswerMessageBox())
+        Finally
+            CloseForm(form)
+        End Try
     End Sub
 
     <Fact>
