@@ -75,6 +75,15 @@ Module Harness
         Dim form As Form1 = Nothing
         Dim loaded As New ManualResetEventSlim()
         Dim ui As New Thread(Sub()
+                                 ' Mono posts for every WindowsFormsSynchronizationContext (RunWorkerCompleted,
+                                 ' Await) through one static control, made on the first thread that made a
+                                 ' control; point it at this thread, as each form gets a new one.
+                                 Dim poster = GetType(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.NonPublic Or BindingFlags.Static)
+                                 If poster IsNot Nothing Then
+                                     Dim control As New Control()
+                                     control.CreateControl()
+                                     poster.SetValue(Nothing, control)
+                                 End If
                                  form = New Form1()
                                  AddHandler form.Shown, Sub() loaded.Set()
                                  Application.Run(form)
