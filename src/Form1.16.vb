@@ -256,6 +256,8 @@ Partial Public Class Form1
                     cmdstock3.CommandTimeout = 50
                     conn3.Dispose()
 
+                End If
+
                     'upload
                     Dim connection2 As SqlConnection
                     connection2 = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=example_db;User Id=example_user;Password=YOUR_PASSWORD")
@@ -275,7 +277,6 @@ Partial Public Class Form1
 
                     connection2.Dispose()
 
-                End If
                 connection492lyy.Close()
 
             End If

@@ -131,4 +131,25 @@ Public Class InventoryTests
             CloseForm(form)
         End Try
     End Sub
+
+    <Fact>
+    Sub J31_a_journal_row_already_downloaded_is_not_copied_again_and_the_rows_after_it_follow()
+        ClearDatabases()
+        SeedCompany()
+        Dim journal = "insert into account_generaljournal (download_sn,companyxid,journaldescription,credit,internet) values (@p0,@p1,@p2,10,@p3)"
+        Exec(OnlineDb, journal, Nothing, Company, "Sale 2", "T2")
+        Exec(OnlineDb, journal, Nothing, Company, "Sale 3", "T2")
+        ' Sale 2 came down before, but its online row was not tagged.
+        Exec(LocalDb, journal, Scalar(OnlineDb, "select sn from account_generaljournal where journaldescription='Sale 2'").ToString(), Company, "Sale 2", "Downloaded")
+        Dim form = StartForm()
+        Try
+            Ui(form, Sub() form.CheckBox1.Checked = True)
+            WaitFor(Function() Text(OnlineDb, "select internet from account_generaljournal where journaldescription='Sale 3'") = "T2 T1", "the later online journal row tagged")
+            Assert.Equal("T2 T1", Text(OnlineDb, "select internet from account_generaljournal where journaldescription='Sale 2'"))
+            Assert.Equal(1, CInt(Scalar(LocalDb, "select count(*) from account_generaljournal where journaldescription='Sale 2'")))
+            Assert.Equal(1, CInt(Scalar(LocalDb, "select count(*) from account_generaljournal where journaldescription='Sale 3'")))
+        Finally
+            CloseForm(form)
+        End Try
+    End Sub
 End Class
