@@ -103,7 +103,14 @@ Module Harness
         form.Invoke(action)
     End Sub
 
+    ''' <summary>
+    ''' Unhooks the form's background workers, so no loop restarts after its current pass, and
+    ''' closes the form.
+    ''' </summary>
     Sub CloseForm(form As Form)
+        For Each worker In GetType(Form1).GetProperties(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Where(Function(p) p.PropertyType Is GetType(ComponentModel.BackgroundWorker))
+            worker.SetValue(form, Nothing)
+        Next
         Try
             form.Invoke(Sub() form.Close())
         Catch ex As ObjectDisposedException
