@@ -51,7 +51,7 @@ Public Class AdminTests
             ' Typing in the box makes "login" the Enter key's button.
             Ui(form, Sub() form.master_password.Text = MasterPassword)
             Assert.Same(form.Button9, form.AcceptButton)
-            Ui(form, Sub() GetType(Form).GetMethod("ProcessDialogKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, New Object() {Keys.Enter}))
+            Ui(form, Sub() form.AcceptButton.PerformClick())
             Assert.False(form.password_panel.Visible)
         Finally
             CloseForm(form)
