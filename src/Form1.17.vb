@@ -461,7 +461,8 @@ Partial Public Class Form1
 
     Private Sub bg_low_stock_DoWork(sender As Object, e As DoWorkEventArgs) Handles bg_low_stock.DoWork
 
-        low_stock()
+        ' Waits for the whole pass, so the restart below does not overlap a pass still sending.
+        low_stock().Wait()
 
 
     End Sub

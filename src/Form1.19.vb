@@ -43,7 +43,7 @@ Partial Public Class Form1
         End Try
     End Function
 
-    Public Async Sub low_stock()
+    Public Async Function low_stock() As Task
         Try
             Dim connection As SqlConnection
             Dim command As SqlCommand
@@ -136,7 +136,7 @@ Partial Public Class Form1
             _varemailcontent = ""
         Catch ex As Exception
         End Try
-    End Sub
+    End Function
 
     Private Async Function extractmail() As Task
 

@@ -33,10 +33,15 @@ addhost 127.0.0.2 SQL5109.site4now.net db.example sql.example remote-sql.example
 addhost 127.0.0.3 mail.vendor.example
 
 # 3. CA (trusted system-wide and by Mono) and the mail server's certificate
+# Each state folder has its own CA, named after the folder, so that the CAs of several state
+# folders on one machine are all trusted side by side (one subject would share one store file).
 cd "$STATE"
-if [ ! -f ca.crt ]; then
-  openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=fileupload test CA" \
+CA_NAME="fileupload test CA $(basename "$STATE")"
+CA_FILE=/usr/local/share/ca-certificates/fileupload-ca-$(basename "$STATE").crt
+if ! openssl x509 -in ca.crt -noout -subject 2>/dev/null | grep -q "= $CA_NAME\$"; then
+  openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=$CA_NAME" \
     -keyout ca.key -out ca.crt 2>/dev/null
+  rm -f mail.crt
 fi
 if [ ! -f mail.crt ]; then
   openssl req -newkey rsa:2048 -nodes -subj "/CN=mail.vendor.example" -keyout mail.key -out mail.csr 2>/dev/null
@@ -44,8 +49,8 @@ if [ ! -f mail.crt ]; then
   openssl x509 -req -in mail.csr -CA ca.crt -CAkey ca.key -CAcreateserial -days 3650 \
     -extfile mail.ext -out mail.crt 2>/dev/null
 fi
-if ! cmp -s ca.crt /usr/local/share/ca-certificates/fileupload-ca.crt; then
-  cp ca.crt /usr/local/share/ca-certificates/fileupload-ca.crt
+if ! cmp -s ca.crt "$CA_FILE"; then
+  cp ca.crt "$CA_FILE"
   update-ca-certificates >/dev/null 2>&1  # its hook from ca-certificates-mono runs cert-sync
 fi
 # make sure Mono's store has it even if the hook did not run

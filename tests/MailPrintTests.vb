@@ -1,0 +1,71 @@
+Imports System.IO
+
+''' <summary>J35 "Low Stock" (mail through the mail stand-in) and J36 "Cloud Printing" (Crystal stand-in).</summary>
+<Collection("Form1")>
+Public Class MailPrintTests
+    Private Shared ReadOnly NewMail As String =
+        Path.Combine(If(Environment.GetEnvironmentVariable("FILEUPLOAD_STATE"), "/var/tmp/fileupload"), "Maildir", "new")
+
+    Private Shared Function Mails() As String()
+        Return If(Directory.Exists(NewMail), Directory.GetFiles(NewMail), New String() {})
+    End Function
+
+    ''' <summary>Three items of the company, two at or under their warning level.</summary>
+    Private Shared Sub SeedItems()
+        For Each file In Mails()
+            IO.File.Delete(file)
+        Next
+        For Each item In {({"Apples", 2, 5}), ({"Bread", 5, 5}), ({"Cheese", 9, 5})}
+            Exec(LocalDb, "insert into payroll_accountchart_accountid (companyxid,description2,inventory_qty,inventory_warning_qty) values (@p0,@p1,@p2,@p3)",
+                 Company, item(0), item(1), item(2))
+        Next
+    End Sub
+
+    Private Shared Function MailerStatuses() As String()
+        Return Rows(LocalDb, "select email_status from arcadia_acct_invoice3_mailer where companyxid=@p0", Company).
+            Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToArray()
+    End Function
+
+    <Fact>
+    Sub J35_Low_stock_mails_the_items_at_or_under_their_warning_level()
+        ClearDatabases()
+        SeedCompany()
+        SeedItems()
+        Dim form = StartForm()
+        Try
+            Ui(form, Sub() form.check_low_stock.Checked = True)
+            Assert.Equal("1b", AnswerMessageBox())
+            WaitFor(Function() MailerStatuses().Length > 0 AndAlso MailerStatuses().All(Function(s) s = "done"), "the mailer rows marked done")
+            Threading.Thread.Sleep(3000)
+            Dim files = Mails()
+            Assert.Single(files)
+            Dim text = File.ReadAllText(files(0))
+            Assert.Contains("Low stock report", text)
+            Assert.Contains("Apples", text)
+            Assert.Contains("Bread", text)
+            Assert.DoesNotContain("Cheese", text)
+            Assert.Equal(1, CInt(Scalar(LocalDb, "select count(*) from account_usersettings where location='check_low_stock' and companyxid=@p0", Company)))
+        Finally
+            CloseForm(form)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub J35_Wrong_mail_password_sends_nothing_and_leaves_the_rows_Not_Sent()
+        ClearDatabases()
+        SeedCompany()
+        SeedItems()
+        Dim form = StartForm()
+        Try
+            ' The program keeps the password it loaded; the mail server now knows another one.
+            Exec(LocalDb, "update payroll_companyinfo2 set password='changed' where companyxid=@p0", Company)
+            Ui(form, Sub() form.check_low_stock.Checked = True)
+            WaitFor(Function() MailerStatuses().Length > 0, "the mailer rows")
+            Threading.Thread.Sleep(5000)
+            Assert.Empty(Mails())
+            Assert.All(MailerStatuses(), Sub(s) Assert.Equal("Not Sent", s))
+        Finally
+            CloseForm(form)
+        End Try
+    End Sub
+End Class
