@@ -292,12 +292,12 @@ Partial Public Class Form1
                 ' The last_dgroup value from the header is compared with the count of this
                 ' invoice's not-printed lines. The invoice is staged only when the two match.
                 ' Otherwise the cursor moves past it and the search runs again. For example, a
-                ' header at sn 40 with last_dgroup 3 and 2 lines counted gives forloopthrough 42,
-                ' so the next query starts above sn 42. Each skipped invoice adds one nested call.
+                ' header at sn 40 with last_dgroup 3 and 2 lines counted gives forloopthrough 41,
+                ' so the next query starts above sn 41. Each skipped invoice adds one nested call.
                 If forcount1 = forcount2 Then
 
                 Else
-                    forloopthrough = forloopthrough + forcount2
+                    forloopthrough = forloopthrough + forcount2 - 1
                     main_print()
                     Exit Sub
                 End If

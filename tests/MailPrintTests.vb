@@ -68,4 +68,46 @@ Public Class MailPrintTests
             CloseForm(form)
         End Try
     End Sub
+    Private Shared Sub AddLine(table As String, invoice As String, item As Integer, expected As Integer)
+        Exec(LocalDb, "insert into " & table & " (printer_status,printer,companyxid,item,invoiceno,last_dgroup,balance,nationality,description) values ('Not Printed',@p0,@p1,@p2,@p3,@p4,'0','0',@p5)",
+             Terminal, Company, CStr(item), invoice, CStr(expected), invoice & " line " & item)
+    End Sub
+
+    Private Shared Function Unprinted(table As String, invoice As String) As Integer
+        Return CInt(Scalar(LocalDb, "select count(*) from " & table & " where invoiceno=@p0 and printer_status='Not Printed'", invoice))
+    End Function
+
+    <Fact>
+    Sub J36_Cloud_printing_prints_each_complete_invoice_and_each_reprint()
+        ClearDatabases()
+        SeedCompany()
+        ' INV-B (first) still misses its third line; INV-A is complete.
+        AddLine("arcadia_acct_invoice3", "INV-B", 1, 3)
+        AddLine("arcadia_acct_invoice3", "INV-B", 2, 3)
+        AddLine("arcadia_acct_invoice3", "INV-A", 1, 2)
+        AddLine("arcadia_acct_invoice3", "INV-A", 2, 2)
+        Dim printed As New StringWriter()
+        Dim standardOut = Console.Out
+        Console.SetOut(TextWriter.Synchronized(printed))
+        Dim form As Form1 = Nothing
+        Try
+            form = StartForm()
+            Ui(form, Sub() form.PrintSavedItems.Checked = True)
+            WaitFor(Function() Unprinted("arcadia_acct_invoice3", "INV-A") = 0, "INV-A printed")
+            Threading.Thread.Sleep(2000)
+            Assert.Equal(2, Unprinted("arcadia_acct_invoice3", "INV-B"))
+            AddLine("arcadia_acct_invoice3", "INV-B", 3, 3)
+            WaitFor(Function() Unprinted("arcadia_acct_invoice3", "INV-B") = 0, "INV-B printed")
+            AddLine("arcadia_acct_invoice3_reprint", "INV-R", 1, 1)
+            WaitFor(Function() Unprinted("arcadia_acct_invoice3_reprint", "INV-R") = 0, "the reprint printed")
+            Threading.Thread.Sleep(2000)
+            Dim lines = printed.ToString().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.StartsWith("PrintToPrinter")).ToArray()
+            Dim header = "PrintToPrinter pos_invoice_main_80 copies=1 server=server2 database=tellerio_accounting table=arcadia_acct_invoice1 rows="
+            Assert.Equal({header & "2", header & "3", header & "1"}, lines.Select(Function(l) l.TrimEnd()).ToArray())
+            Assert.Equal(1, CInt(Scalar(LocalDb, "select count(*) from account_usersettings where location='cloud_print' and homepage=@p0", Terminal)))
+        Finally
+            If form IsNot Nothing Then CloseForm(form)
+            Console.SetOut(standardOut)
+        End Try
+    End Sub
 End Class
