@@ -75,7 +75,9 @@ Module Harness
         Dim form As Form1 = Nothing
         Dim loaded As New ManualResetEventSlim()
         Dim ui As New Thread(Sub()
+                                 WindowsFormsSynchronizationContext.AutoInstall = False
                                  form = New Form1()
+                                 SynchronizationContext.SetSynchronizationContext(New FormContext(form))
                                  AddHandler form.Shown, Sub() loaded.Set()
                                  Application.Run(form)
                              End Sub)
@@ -85,6 +87,35 @@ Module Harness
         If Not loaded.Wait(TimeSpan.FromSeconds(120)) Then Throw New TimeoutException("Form1 did not load")
         Return form
     End Function
+
+    ''' <summary>
+    ''' Mono's WindowsFormsSynchronizationContext posts to one control made on the first thread that
+    ''' used it, so after the first test's form the background workers' completions would go to a
+    ''' finished thread. This one posts to its own form, and drops posts once that form is closed.
+    ''' </summary>
+    Private Class FormContext
+        Inherits SynchronizationContext
+        Private ReadOnly form As Form
+
+        Sub New(form As Form)
+            Me.form = form
+        End Sub
+
+        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
+            Try
+                form.BeginInvoke(d, New Object() {state})
+            Catch ex As InvalidOperationException
+            End Try
+        End Sub
+
+        Public Overrides Sub Send(d As SendOrPostCallback, state As Object)
+            form.Invoke(d, New Object() {state})
+        End Sub
+
+        Public Overrides Function CreateCopy() As SynchronizationContext
+            Return Me
+        End Function
+    End Class
 
     Function TrayIcon(form As Form1) As NotifyIcon
         Return CType(GetType(Form1).GetProperty("notifyIcon1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), NotifyIcon)
