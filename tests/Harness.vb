@@ -75,16 +75,9 @@ Module Harness
         Dim form As Form1 = Nothing
         Dim loaded As New ManualResetEventSlim()
         Dim ui As New Thread(Sub()
-                                 ' Mono posts for every WindowsFormsSynchronizationContext (RunWorkerCompleted,
-                                 ' Await) through one static control, made on the first thread that made a
-                                 ' control; point it at this thread, as each form gets a new one.
-                                 Dim poster = GetType(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.NonPublic Or BindingFlags.Static)
-                                 If poster IsNot Nothing Then
-                                     Dim control As New Control()
-                                     control.CreateControl()
-                                     poster.SetValue(Nothing, control)
-                                 End If
+                                 WindowsFormsSynchronizationContext.AutoInstall = False
                                  form = New Form1()
+                                 SynchronizationContext.SetSynchronizationContext(New FormContext(form))
                                  AddHandler form.Shown, Sub() loaded.Set()
                                  Application.Run(form)
                              End Sub)
@@ -95,6 +88,35 @@ Module Harness
         Return form
     End Function
 
+    ''' <summary>
+    ''' Mono's WindowsFormsSynchronizationContext posts to one control made on the first thread that
+    ''' used it, so after the first test's form the background workers' completions would go to a
+    ''' finished thread. This one posts to its own form, and drops posts once that form is closed.
+    ''' </summary>
+    Private Class FormContext
+        Inherits SynchronizationContext
+        Private ReadOnly form As Form
+
+        Sub New(form As Form)
+            Me.form = form
+        End Sub
+
+        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
+            Try
+                form.BeginInvoke(d, New Object() {state})
+            Catch ex As InvalidOperationException
+            End Try
+        End Sub
+
+        Public Overrides Sub Send(d As SendOrPostCallback, state As Object)
+            form.Invoke(d, New Object() {state})
+        End Sub
+
+        Public Overrides Function CreateCopy() As SynchronizationContext
+            Return Me
+        End Function
+    End Class
+
     Function TrayIcon(form As Form1) As NotifyIcon
         Return CType(GetType(Form1).GetProperty("notifyIcon1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), NotifyIcon)
     End Function
@@ -103,14 +125,7 @@ Module Harness
         form.Invoke(action)
     End Sub
 
-    ''' <summary>
-    ''' Unhooks the form's background workers, so no loop restarts after its current pass, and
-    ''' closes the form.
-    ''' </summary>
     Sub CloseForm(form As Form)
-        For Each worker In GetType(Form1).GetProperties(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Where(Function(p) p.PropertyType Is GetType(ComponentModel.BackgroundWorker))
-            worker.SetValue(form, Nothing)
-        Next
         Try
             form.Invoke(Sub() form.Close())
         Catch ex As ObjectDisposedException
