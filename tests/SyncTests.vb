@@ -1,0 +1,52 @@
+''' <summary>J22-J25, J32-J34: the sales and stock sync boxes and the deleted sales and stock cycle.</summary>
+<Collection("Form1")>
+Public Class SyncTests
+    ''' <summary>A sales line (also a reprint or stock line: the three tables share these columns).</summary>
+    Private Shared Sub SeedLine(db As String, table As String, invoiceno As String, internet As String, Optional qty As Integer = 2)
+        Exec(db, "insert into " & table & " (companyxid,companyx,companyxgroup,status,description2,item,unitqty,amount,invoiceno,end_sales,internet) values (@p0,'Shop','G1','Sale','ITEM1','Item one',@p1,100,@p2,'1/1/1900',@p3)",
+             Company, qty, invoiceno, internet)
+    End Sub
+
+    Private Shared Function Internet(db As String, table As String, invoiceno As String) As String
+        Return CStr(Scalar(db, "select internet from " & table & " where invoiceno=@p0", invoiceno))
+    End Function
+
+    <Fact>
+    Sub J22_First_Upload_Sales_copies_local_sales_and_reprints_online()
+        ClearDatabases()
+        SeedCompany()
+        SeedLine(LocalDb, "arcadia_acct_invoice3", "INV1", "update")
+        SeedLine(LocalDb, "arcadia_acct_invoice3_reprint", "INV2", "update")
+        Dim form = StartForm()
+        Try
+            Ui(form, Sub() form.Check_upload_sales.Checked = True)
+            WaitFor(Function() Internet(LocalDb, "arcadia_acct_invoice3_reprint", "INV2") = "done", "the reprint line marked done")
+            Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3", "INV1"))
+            Assert.Equal("T1", Internet(OnlineDb, "arcadia_acct_invoice3", "INV1"))
+            Assert.Equal("T1", Internet(OnlineDb, "arcadia_acct_invoice3_reprint", "INV2"))
+            Assert.Equal(1, CInt(Scalar(LocalDb, "select count(*) from account_usersettings where location='Check_upload_sales' and homepage='T1'")))
+        Finally
+            CloseForm(form)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub J23_First_Download_Sales_copies_other_terminals_sales_down_and_reduces_stock()
+        ClearDatabases()
+        SeedCompany()
+        Exec(LocalDb, "insert into payroll_accountchart_accountid (companyxid,description2,inventory_qty) values (@p0,'ITEM1','10')", Company)
+        SeedLine(OnlineDb, "arcadia_acct_invoice3", "INV1", "T2", 3)
+        SeedLine(OnlineDb, "arcadia_acct_invoice3_reprint", "INV2", "T2")
+        Dim form = StartForm()
+        Try
+            Ui(form, Sub() form.Check_download_sales.Checked = True)
+            WaitFor(Function() Internet(OnlineDb, "arcadia_acct_invoice3_reprint", "INV2") = "T2 T1", "the online reprint tagged")
+            Assert.Equal("T2 T1", Internet(OnlineDb, "arcadia_acct_invoice3", "INV1"))
+            Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3", "INV1"))
+            Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3_reprint", "INV2"))
+            Assert.Equal(7.0, CDbl(Scalar(LocalDb, "select inventory_qty from payroll_accountchart_accountid where description2='ITEM1'")))
+        Finally
+            CloseForm(form)
+        End Try
+    End Sub
+End Class
