@@ -7,6 +7,15 @@ Public Class SyncTests
              Company, qty, invoiceno, internet)
     End Sub
 
+    Private Shared Sub SeedStock(db As String, table As String, invoiceno As String, internet As String, Optional mainsn As String = "M1")
+        Exec(db, "insert into " & table & " (companyxid,companyx,companyxgroup,status,description2,item,unitqty,mainsn,invoiceno,internet) values (@p0,'Shop','G1','Stock','ITEM1','Item one',5,@p1,@p2,@p3)",
+             Company, mainsn, invoiceno, internet)
+    End Sub
+
+    Private Shared Function Qty() As Double
+        Return CDbl(Scalar(LocalDb, "select inventory_qty from payroll_accountchart_accountid where description2='ITEM1'"))
+    End Function
+
     Private Shared Function Internet(db As String, table As String, invoiceno As String) As String
         Return CStr(Scalar(db, "select internet from " & table & " where invoiceno=@p0", invoiceno))
     End Function
@@ -44,7 +53,43 @@ Public Class SyncTests
             Assert.Equal("T2 T1", Internet(OnlineDb, "arcadia_acct_invoice3", "INV1"))
             Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3", "INV1"))
             Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3_reprint", "INV2"))
-            Assert.Equal(7.0, CDbl(Scalar(LocalDb, "select inventory_qty from payroll_accountchart_accountid where description2='ITEM1'")))
+            Assert.Equal(7.0, Qty())
+        Finally
+            CloseForm(form)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub J24_First_Upload_Stock_copies_local_stock_lines_online()
+        ClearDatabases()
+        SeedCompany()
+        SeedStock(LocalDb, "arcadia_acct_invoice3_stock", "S1", "update")
+        SeedStock(LocalDb, "arcadia_acct_invoice3_stock", "S2", Nothing)
+        Dim form = StartForm()
+        Try
+            Ui(form, Sub() form.Check_upload_stock.Checked = True)
+            WaitFor(Function() Internet(LocalDb, "arcadia_acct_invoice3_stock", "S2") = "done", "the stock lines marked done")
+            Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3_stock", "S1"))
+            Assert.Equal("T1", Internet(OnlineDb, "arcadia_acct_invoice3_stock", "S1"))
+            Assert.Equal("T1", Internet(OnlineDb, "arcadia_acct_invoice3_stock", "S2"))
+        Finally
+            CloseForm(form)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub J25_First_Download_Stocks_copies_other_terminals_stock_down_and_adds_it()
+        ClearDatabases()
+        SeedCompany()
+        Exec(LocalDb, "insert into payroll_accountchart_accountid (companyxid,description2,inventory_qty) values (@p0,'ITEM1','10')", Company)
+        SeedStock(OnlineDb, "arcadia_acct_invoice3_stock", "S1", "T2")
+        Dim form = StartForm()
+        Try
+            Ui(form, Sub() form.check_download_stock.Checked = True)
+            WaitFor(Function() Internet(LocalDb, "arcadia_acct_invoice3_stock", "S1") = "downloaded", "the stock line copied down")
+            Assert.Equal("T2 T1", Internet(OnlineDb, "arcadia_acct_invoice3_stock", "S1"))
+            Assert.Equal("done", CStr(Scalar(OnlineDb, "select forload from arcadia_acct_invoice3_stock")))
+            Assert.Equal(15.0, Qty())
         Finally
             CloseForm(form)
         End Try
