@@ -44,7 +44,7 @@ Module Harness
     ''' <summary>Empties every table of both databases.</summary>
     Sub ClearDatabases()
         For Each db In {LocalDb, OnlineDb}
-            For Each row As DataRow In Rows(db, "select name from sqlite_master where type='table' and name not like 'sqlite%'").Rows
+            For Each row As DataRow In Rows(db, "select name from sqlite_master where type='table' and name not like 'sqlite%' and name <> '__procs'").Rows
                 Exec(db, "delete from " & row(0).ToString)
             Next
         Next
@@ -75,7 +75,12 @@ Module Harness
         Dim form As Form1 = Nothing
         Dim loaded As New ManualResetEventSlim()
         Dim ui As New Thread(Sub()
+                                 ' Mono's WindowsFormsSynchronizationContext posts to one control made on the
+                                 ' first UI thread of the process, so a later form would never get its workers'
+                                 ' RunWorkerCompleted: each form's thread gets a context posting to that form.
+                                 WindowsFormsSynchronizationContext.AutoInstall = False
                                  form = New Form1()
+                                 SynchronizationContext.SetSynchronizationContext(New FormContext(form))
                                  AddHandler form.Shown, Sub() loaded.Set()
                                  Application.Run(form)
                              End Sub)
@@ -85,6 +90,24 @@ Module Harness
         If Not loaded.Wait(TimeSpan.FromSeconds(120)) Then Throw New TimeoutException("Form1 did not load")
         Return form
     End Function
+
+    ''' <summary>Runs posted callbacks (BackgroundWorker completions) on the form's thread; none once it is closed.</summary>
+    Private Class FormContext
+        Inherits SynchronizationContext
+        Private ReadOnly form As Form
+        Sub New(form As Form)
+            Me.form = form
+        End Sub
+        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
+            Try
+                form.BeginInvoke(d, state)
+            Catch ex As Exception
+            End Try
+        End Sub
+        Public Overrides Function CreateCopy() As SynchronizationContext
+            Return New FormContext(form)
+        End Function
+    End Class
 
     Function TrayIcon(form As Form1) As NotifyIcon
         Return CType(GetType(Form1).GetProperty("notifyIcon1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), NotifyIcon)

@@ -17,7 +17,7 @@ Public Class SyncTests
     End Function
 
     Private Shared Function Internet(db As String, table As String, invoiceno As String) As String
-        Return CStr(Scalar(db, "select internet from " & table & " where invoiceno=@p0", invoiceno))
+        Return Convert.ToString(Scalar(db, "select internet from " & table & " where invoiceno=@p0", invoiceno))
     End Function
 
     <Fact>
@@ -90,6 +90,66 @@ Public Class SyncTests
             Assert.Equal("T2 T1", Internet(OnlineDb, "arcadia_acct_invoice3_stock", "S1"))
             Assert.Equal("done", CStr(Scalar(OnlineDb, "select forload from arcadia_acct_invoice3_stock")))
             Assert.Equal(15.0, Qty())
+        Finally
+            CloseForm(form)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub J32_Upload_Transactions_sends_and_fetches_deleted_sales_and_deleted_stock()
+        ClearDatabases()
+        SeedCompany("check_download_stock")
+        SeedLine(LocalDb, "arcadia_acct_invoice3_deleted", "D1", "update")
+        SeedLine(OnlineDb, "arcadia_acct_invoice3_deleted", "D2", "T2")
+        SeedStock(LocalDb, "arcadia_acct_invoice3_stock_deleted", "SD1", "update")
+        SeedStock(OnlineDb, "arcadia_acct_invoice3_stock_deleted", "SD2", "T2")
+        Dim form = StartForm()
+        Try
+            Ui(form, Sub() form.reversed_transaction_chk.Checked = True)
+            WaitFor(Function() Internet(LocalDb, "arcadia_acct_invoice3_stock_deleted", "SD2") = "downloaded", "the deleted stock line copied down")
+            Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3_deleted", "D1"))
+            Assert.Equal("T1", Internet(OnlineDb, "arcadia_acct_invoice3_deleted", "D1"))
+            Assert.Equal("downloaded", Internet(LocalDb, "arcadia_acct_invoice3_deleted", "D2"))
+            Assert.Equal("T2  T1", Internet(OnlineDb, "arcadia_acct_invoice3_deleted", "D2"))
+            Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3_stock_deleted", "SD1"))
+            Assert.Equal("T1", Internet(OnlineDb, "arcadia_acct_invoice3_stock_deleted", "SD1"))
+            Assert.Equal("T2  T1", Internet(OnlineDb, "arcadia_acct_invoice3_stock_deleted", "SD2"))
+            Assert.Equal(1, CInt(Scalar(LocalDb, "select count(*) from account_usersettings where location='reversed_transaction_chk'")))
+        Finally
+            CloseForm(form)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub J33_Delete_Reversed_Sales_removes_the_deleted_invoice_lines()
+        ClearDatabases()
+        SeedCompany()
+        Exec(LocalDb, "insert into arcadia_acct_invoice3 (companyxid,mainsn,invoiceno,internet) values (@p0,'M1','INV1','done'),(@p0,'M1','INV1','done'),(@p0,'M2','INV3','done')", Company)
+        Exec(LocalDb, "insert into arcadia_acct_invoice3_deleted (companyxid,mainsn,invoiceno,internet) values (@p0,'M1','INV1','downloaded')", Company)
+        Dim form = StartForm()
+        Try
+            Ui(form, Sub() form.reverse_transaction.Checked = True)
+            WaitFor(Function() Internet(LocalDb, "arcadia_acct_invoice3_deleted", "INV1") = "deleted_in", "the deletion applied")
+            Assert.Equal({"INV3"}, Rows(LocalDb, "select invoiceno from arcadia_acct_invoice3").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+        Finally
+            CloseForm(form)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub J34_Delete_Reversed_Stock_removes_the_deleted_stock_lines_and_their_quantity()
+        ClearDatabases()
+        SeedCompany()
+        Exec(LocalDb, "insert into payroll_accountchart_accountid (companyxid,description2,inventory_qty) values (@p0,'ITEM1','10')", Company)
+        SeedStock(LocalDb, "arcadia_acct_invoice3_stock", "S1", "downloaded")
+        SeedStock(LocalDb, "arcadia_acct_invoice3_stock", "S3", "downloaded", "M3")
+        SeedStock(LocalDb, "arcadia_acct_invoice3_stock_deleted", "S1", "downloaded")
+        Dim form = StartForm()
+        Try
+            Ui(form, Sub() form.reverse_sales.Checked = True)
+            WaitFor(Function() Internet(LocalDb, "arcadia_acct_invoice3_stock_deleted", "S1") = "deleted_in", "the stock deletion applied")
+            Assert.Equal({"S3"}, Rows(LocalDb, "select invoiceno from arcadia_acct_invoice3_stock").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+            Assert.Equal(5.0, Qty())
         Finally
             CloseForm(form)
         End Try
