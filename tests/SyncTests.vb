@@ -26,6 +26,8 @@ Public Class SyncTests
         SeedCompany()
         SeedLine(LocalDb, "arcadia_acct_invoice3", "INV1", "update")
         SeedLine(LocalDb, "arcadia_acct_invoice3_reprint", "INV2", "update")
+        SeedLine(LocalDb, "arcadia_acct_invoice3", "WEB1", "update")
+        Exec(LocalDb, "update arcadia_acct_invoice3 set status='Web' where invoiceno='WEB1'")
         Dim form = StartForm()
         Try
             Ui(form, Sub() form.Check_upload_sales.Checked = True)
@@ -33,6 +35,8 @@ Public Class SyncTests
             Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3", "INV1"))
             Assert.Equal("T1", Internet(OnlineDb, "arcadia_acct_invoice3", "INV1"))
             Assert.Equal("T1", Internet(OnlineDb, "arcadia_acct_invoice3_reprint", "INV2"))
+            Assert.Equal("update", Internet(LocalDb, "arcadia_acct_invoice3", "WEB1"))
+            Assert.Equal(0, CInt(Scalar(OnlineDb, "select count(*) from arcadia_acct_invoice3 where invoiceno='WEB1'")))
             Assert.Equal(1, CInt(Scalar(LocalDb, "select count(*) from account_usersettings where location='Check_upload_sales' and homepage='T1'")))
         Finally
             CloseForm(form)
@@ -46,6 +50,7 @@ Public Class SyncTests
         Exec(LocalDb, "insert into payroll_accountchart_accountid (companyxid,description2,inventory_qty) values (@p0,'ITEM1','10')", Company)
         SeedLine(OnlineDb, "arcadia_acct_invoice3", "INV1", "T2", 3)
         SeedLine(OnlineDb, "arcadia_acct_invoice3_reprint", "INV2", "T2")
+        SeedLine(OnlineDb, "arcadia_acct_invoice3", "OWN1", "T1")
         Dim form = StartForm()
         Try
             Ui(form, Sub() form.Check_download_sales.Checked = True)
@@ -54,6 +59,7 @@ Public Class SyncTests
             Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3", "INV1"))
             Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3_reprint", "INV2"))
             Assert.Equal(7.0, Qty())
+            Assert.Equal("", Internet(LocalDb, "arcadia_acct_invoice3", "OWN1"))
         Finally
             CloseForm(form)
         End Try
