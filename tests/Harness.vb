@@ -44,7 +44,7 @@ Module Harness
     ''' <summary>Empties every table of both databases.</summary>
     Sub ClearDatabases()
         For Each db In {LocalDb, OnlineDb}
-            For Each row As DataRow In Rows(db, "select name from sqlite_master where type='table' and name not like 'sqlite%'").Rows
+            For Each row As DataRow In Rows(db, "select name from sqlite_master where type='table' and name not like 'sqlite%' and name <> '__procs'").Rows
                 Exec(db, "delete from " & row(0).ToString)
             Next
         Next
