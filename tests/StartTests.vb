@@ -2,7 +2,7 @@
 <Collection("Form1")>
 Public Class StartTests
     <Fact>
-    Sub J01_Start_loads_the_company_restores_the_option_boxes_and_starts_minimized()
+    Sub J01_Start_loads_the_company_restores_the_option_boxes_and_keeps_to_the_tray()
         ClearDatabases()
         SeedCompany("reverse_sales")
         Exec(LocalDb, "insert into account_usersettings (homepage,location,companyxid) values ('x','web_ftp',NULL)")
@@ -18,6 +18,19 @@ Public Class StartTests
             Assert.True(form.reverse_sales.Checked)
             Assert.False(form.check_low_stock.Checked)
             Assert.Equal(0, CInt(Scalar(LocalDb, "select count(*) from account_usersettings where companyxid is null")))
+        Finally
+            CloseForm(form)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub J01_Start_without_a_company_row_leaves_the_company_boxes_empty()
+        ClearDatabases()
+        Dim form = StartForm()
+        Try
+            Assert.Equal("", form.companyxid2.Text)
+            Assert.Equal("", form.ucn.Text)
+            Assert.True(form.btn_bulk_download_inventory.Checked)
         Finally
             CloseForm(form)
         End Try
