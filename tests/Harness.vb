@@ -79,7 +79,15 @@ Module Harness
                                  form = New Form1()
                                  SynchronizationContext.SetSynchronizationContext(New FormContext(form))
                                  AddHandler form.Shown, Sub() loaded.Set()
-                                 Application.Run(form)
+                                 ' Mono's X11 driver can throw out of the loop on a window left by an
+                                 ' earlier test's thread; the loop goes on while the form is open.
+                                 Do
+                                     Try
+                                         Application.Run(form)
+                                         Exit Do
+                                     Catch ex As NullReferenceException
+                                     End Try
+                                 Loop Until form.IsDisposed
                              End Sub)
         ui.SetApartmentState(ApartmentState.STA)
         ui.IsBackground = True
