@@ -5,19 +5,6 @@ Imports System.Reflection
 Public Class AdminTests
     Private Const WrongPassword As String = "guess"
 
-    ''' <summary>Waits for a Yes/No message box, clicks the named button and returns the box's text.</summary>
-    Private Shared Function AnswerQuestion(answer As String) As String
-        Dim box As Form = Nothing
-        WaitFor(Function()
-                    box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
-                    Return box IsNot Nothing
-                End Function, "a message box")
-        Dim text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
-        box.Invoke(Sub() box.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = answer).PerformClick())
-        WaitFor(Function() Not Application.OpenForms.Cast(Of Form)().Contains(box), "the message box to close", 10)
-        Return text
-    End Function
-
     ''' <summary>Types the password into the master password box and clicks "login".</summary>
     Private Shared Sub Login(form As Form1, password As String)
         Ui(form, Sub()
@@ -222,12 +209,12 @@ Public Class AdminTests
             Assert.Empty(Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm"))
             Ui(form, Sub() form.txtpassword.Text = "adm1")
             form.BeginInvoke(New Action(Sub() button(form).PerformClick()))
-            Assert.Equal(question, AnswerQuestion("Yes"))
-            Assert.Equal(question, AnswerQuestion("No"))
+            Assert.Equal(question, AnswerMessageBox(answer:="Yes"))
+            Assert.Equal(question, AnswerMessageBox(answer:="No"))
             Assert.Equal(1, Count(db, "arcadia_acct_invoice3"))
             form.BeginInvoke(New Action(Sub() button(form).PerformClick()))
             For i = 1 To 3
-                Assert.Equal(question, AnswerQuestion("Yes"))
+                Assert.Equal(question, AnswerMessageBox(answer:="Yes"))
             Next
             Assert.Equal("SQL querry executed successfuly", AnswerMessageBox())
             Assert.Equal(0, Count(db, "arcadia_acct_invoice3"))

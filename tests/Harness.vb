@@ -141,16 +141,25 @@ Module Harness
         End Try
     End Sub
 
-    ''' <summary>Waits for a message box, closes it and returns its text.</summary>
-    Function AnswerMessageBox(Optional seconds As Integer = 60) As String
+    ''' <summary>
+    ''' Waits for a message box, closes it (or clicks its button with the text answer) and returns
+    ''' its text.
+    ''' </summary>
+    Function AnswerMessageBox(Optional seconds As Integer = 60, Optional answer As String = Nothing) As String
         Dim box As Form = Nothing
         WaitFor(Function()
                     box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
                     Return box IsNot Nothing
                 End Function, "a message box", seconds)
         Dim text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
-        box.Invoke(Sub() box.Close())
+        If answer Is Nothing Then
+            box.Invoke(Sub() box.Close())
+        Else
+            box.Invoke(Sub() box.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = answer).PerformClick())
+        End If
         WaitFor(Function() Not Application.OpenForms.Cast(Of Form)().Contains(box), "the message box to close", 10)
+        ' The code after the MsgBox call runs once the box's own loop has ended.
+        Thread.Sleep(500)
         Return text
     End Function
 End Module
