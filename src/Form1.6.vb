@@ -28,9 +28,9 @@ Partial Public Class Form1
             Dim cn15 As SqlConnection
             Dim sql15 As String
             cn15 = New SqlConnection(Class1.strconnection)
-            ' This matches rows by homepage = 'UCN'. The rows written at the end of this method
-            ' hold 'UCN' in location and the code in homepage.
-            sql15 = "Select * from account_usersettings  where  location !=@ucn and homepage = 'UCN' "
+            ' The UCN rows written at the end of this method hold 'UCN' in location and the code
+            ' in homepage; a row with another code refuses the save.
+            sql15 = "Select * from account_usersettings  where  location = 'UCN' and homepage !=@ucn "
             cn15.Open()
             Dim command15 As SqlCommand
             Dim dr10 As SqlDataReader
@@ -39,10 +39,10 @@ Partial Public Class Form1
             dr10 = command15.ExecuteReader()
 
             If dr10.Read = True Then
-                MsgBox("You already have UCN named: " & dr10("location"))
+                MsgBox("You already have UCN named: " & dr10("homepage"))
                 ' When a different code exists, only this branch runs: nothing is saved and the
                 ' box shows the stored code instead.
-                ucn.Text = dr10("location")
+                ucn.Text = dr10("homepage")
             Else
                 Dim cn3 As SqlConnection
                 Dim sql3 As String

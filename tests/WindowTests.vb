@@ -88,6 +88,15 @@ Public Class WindowTests
             Assert.Equal(0, CInt(Scalar(LocalDb, "select count(*) from account_usersettings where location='UCN' and homepage<>'T2'")))
             Assert.True(form.CheckBox1.Checked)
             Assert.Equal("T2", form.ucn.Text)
+
+            ' Another code with T2 stored: refused, the box set back, no row written.
+            Dim settings = Function() String.Join(";", Rows(LocalDb, "select homepage,location,companyxid from account_usersettings order by location,companyxid,homepage").Rows.Cast(Of DataRow)().Select(Function(r) String.Join(",", r.ItemArray)))
+            Dim before = settings()
+            Ui(form, Sub() form.ucn.Text = "T3")
+            form.BeginInvoke(Sub() form.ToolStripButton1.PerformClick())
+            Assert.Equal("You already have UCN named: T2", AnswerMessageBox())
+            Assert.Equal("T2", form.ucn.Text)
+            Assert.Equal(before, settings())
         Finally
             CloseForm(form)
         End Try
