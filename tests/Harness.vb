@@ -72,11 +72,17 @@ Module Harness
 
     ''' <summary>Starts Form1 on its own thread and waits until Form1_Load has run.</summary>
     Function StartForm() As Form1
+        ' Each form's loops hold pool threads while they wait (bg_low_stock waits for its pass,
+        ' SmtpClient for its TLS handshake), and a closed form's pass still running keeps its
+        ' thread. Mono adds pool threads slowly past the minimum (the processor count), so with
+        ' the forms of several tests in one process a pass could wait past a test's timeout.
+        ThreadPool.SetMinThreads(32, 32)
         Dim form As Form1 = Nothing
         Dim loaded As New ManualResetEventSlim()
         Dim ui As New Thread(Sub()
                                  WindowsFormsSynchronizationContext.AutoInstall = False
                                  form = New Form1()
+                                 CountPasses(form)
                                  SynchronizationContext.SetSynchronizationContext(New FormContext(form))
                                  AddHandler form.Shown, Sub() loaded.Set()
                                  ' Mono's X11 driver can throw out of the loop on a window left by an
@@ -133,12 +139,53 @@ Module Harness
         form.Invoke(action)
     End Sub
 
+    ''' <summary>Background passes of the forms (DoWork entered and not yet returned).</summary>
+    Private running As Integer
+
+    ''' <summary>
+    ''' Wraps each BackgroundWorker's DoWork of the form so that running counts its passes, and a
+    ''' closed form's workers do nothing more.
+    ''' </summary>
+    Private Sub CountPasses(form As Form1)
+        Dim doWork = GetType(ComponentModel.BackgroundWorker).GetField("DoWork", BindingFlags.NonPublic Or BindingFlags.Instance)
+        For Each field In GetType(Form1).GetFields(BindingFlags.NonPublic Or BindingFlags.Instance)
+            If field.FieldType IsNot GetType(ComponentModel.BackgroundWorker) Then Continue For
+            Dim worker = field.GetValue(form)
+            Dim handler = CType(doWork.GetValue(worker), ComponentModel.DoWorkEventHandler)
+            If handler Is Nothing Then Continue For
+            doWork.SetValue(worker, New ComponentModel.DoWorkEventHandler(
+                Sub(sender, e)
+                    Interlocked.Increment(running)
+                    Try
+                        ' A closed form starts no new pass (one pass may start another worker itself).
+                        If Not form.IsDisposed Then handler(sender, e)
+                    Finally
+                        Interlocked.Decrement(running)
+                    End Try
+                End Sub))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Closes the form, which ends its loops (their restarts are dropped), and waits until the passes
+    ''' still running have ended, closing any message box they show, so that none of them works on
+    ''' the next test's rows.
+    ''' </summary>
     Sub CloseForm(form As Form)
         Try
             form.Invoke(Sub() form.Close())
         Catch ex As ObjectDisposedException
         Catch ex As InvalidOperationException
         End Try
+        WaitFor(Function()
+                    For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToArray()
+                        Try
+                            box.BeginInvoke(Sub() box.Close())
+                        Catch ex As InvalidOperationException
+                        End Try
+                    Next
+                    Return Volatile.Read(running) = 0
+                End Function, "the closed form's background passes to end")
     End Sub
 
     ''' <summary>
