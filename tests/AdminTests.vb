@@ -206,7 +206,7 @@ Public Class AdminTests
                          form.txtpassword.Text = WrongPassword
                          button(form).PerformClick()
                      End Sub)
-            Assert.Empty(Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm"))
+            Assert.Empty(MessageBoxes())
             Ui(form, Sub() form.txtpassword.Text = "adm1")
             form.BeginInvoke(New Action(Sub() button(form).PerformClick()))
             Assert.Equal(question, AnswerMessageBox(answer:="Yes"))

@@ -178,7 +178,7 @@ Module Harness
         Catch ex As InvalidOperationException
         End Try
         WaitFor(Function()
-                    For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToArray()
+                    For Each box In MessageBoxes()
                         Try
                             box.BeginInvoke(Sub() box.Close())
                         Catch ex As InvalidOperationException
@@ -188,6 +188,11 @@ Module Harness
                 End Function, "the closed form's background passes to end")
     End Sub
 
+    ''' <summary>The message boxes open now.</summary>
+    Function MessageBoxes() As Form()
+        Return Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToArray()
+    End Function
+
     ''' <summary>
     ''' Waits for a message box, closes it (or clicks its button with the text answer) and returns
     ''' its text.
@@ -195,7 +200,7 @@ Module Harness
     Function AnswerMessageBox(Optional seconds As Integer = 60, Optional answer As String = Nothing) As String
         Dim box As Form = Nothing
         WaitFor(Function()
-                    box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+                    box = MessageBoxes().FirstOrDefault()
                     Return box IsNot Nothing
                 End Function, "a message box", seconds)
         Dim text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
