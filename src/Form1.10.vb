@@ -214,7 +214,7 @@ Partial Public Class Form1
 
 
                 'push to my sql
-                Dim cn3 As SqlConnection = New SqlConnection("Data Source=sql.example;Initial Catalog=appdb;User Id=app_user;Password=<password>")
+                Dim cn3 As SqlConnection = New SqlConnection(connection_setting("sql.example/appdb"))
                 cn3.Open()
                 ' The delete runs before the insert, so the remote side ends with a single row per
                 ' company, transaction description and username. If a run stops after the insert
@@ -229,7 +229,7 @@ Partial Public Class Form1
                 cmd3.CommandTimeout = 0
                 cn3.Dispose()
                 '-------------
-                Dim cn31 As SqlConnection = New SqlConnection("Data Source=sql.example;Initial Catalog=appdb;User Id=app_user;Password=<password>")
+                Dim cn31 As SqlConnection = New SqlConnection(connection_setting("sql.example/appdb"))
                 cn31.Open()
                 Dim str31 As String = "insert into password (companyxid,companyx,companyxgroup,access,access_type,transaction_description,transaction_page,sub_module,last_module,select_company,fileno,username,password,Type,moudle,keyid,keyname,logintime,logouttime,ddate,Action,access_code,module_name,module_description,access_level,internet) values (@companyxid,@companyx,@companyxgroup,@access,@access_type,@transaction_description,@transaction_page,@sub_module,@last_module,@select_company,@fileno,@username,@password,@Type,@moudle,@keyid,@keyname,@logintime,@logouttime,@ddate,@Action,@access_code,@module_name,@module_description,@access_level,@internet)"
                 Dim cmd31 As SqlCommand = New SqlCommand(str31, cn31)
@@ -298,7 +298,7 @@ Partial Public Class Form1
             Dim cn3 As SqlConnection
             Dim sqlcmd3 As SqlCommand
             Dim sqlreader3 As SqlDataReader
-            cn3 = New SqlConnection("Data Source=sql.example;Initial Catalog=appdb;User Id=app_user;Password=<password>")
+            cn3 = New SqlConnection(connection_setting("sql.example/appdb"))
             cn3.Open()
             ' This picks remote review rows whose access_level does not contain the ucn text, plus
             ' rows with no access_level. With ucn "B2", a row holding "A1 B2" is skipped and a row
@@ -439,7 +439,7 @@ Partial Public Class Form1
                 Dim cn32 As SqlConnection
                 Dim sqlcmd32 As SqlCommand
                 Dim sqlreader32 As SqlDataReader
-                cn32 = New SqlConnection("Data Source=sql.example;Initial Catalog=appdb;User Id=app_user;Password=<password>")
+                cn32 = New SqlConnection(connection_setting("sql.example/appdb"))
                 cn32.Open()
                 Dim str32 As String = "update access_control_review set internet=@internet where sn =@sn "
                 sqlcmd32 = New SqlCommand(str32, cn32)
@@ -566,7 +566,7 @@ Partial Public Class Form1
                 End If
 
                 '-------------
-                Dim cn31 As SqlConnection = New SqlConnection("Data Source=sql.example;Initial Catalog=appdb;User Id=app_user;Password=<password>")
+                Dim cn31 As SqlConnection = New SqlConnection(connection_setting("sql.example/appdb"))
                 cn31.Open()
                 ' The remote delete runs before the insert, so a repeated send replaces matching
                 ' rows rather than adding to them.
@@ -579,7 +579,7 @@ Partial Public Class Form1
                 cmd31.CommandTimeout = 0
                 cn31.Dispose()
                 '-------------
-                Dim cn311 As SqlConnection = New SqlConnection("Data Source=sql.example;Initial Catalog=appdb;User Id=app_user;Password=<password>")
+                Dim cn311 As SqlConnection = New SqlConnection(connection_setting("sql.example/appdb"))
                 cn311.Open()
                 ' Unlike the download, access_level is copied as read, so a row read as 'update'
                 ' still holds 'update' on the remote side.

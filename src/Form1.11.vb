@@ -10,7 +10,7 @@ Partial Public Class Form1
 
 
             Dim cn As SqlConnection
-            cn = New SqlConnection("Data Source=sql.example;Initial Catalog=central_db;User Id=<db-user>;Password=<db-password>")
+            cn = New SqlConnection(connection_setting("sql.example/central_db"))
             cn.Open()
 
             Dim sql As String
@@ -219,7 +219,7 @@ Partial Public Class Form1
 
                 'i update here
                 Dim cn3 As SqlConnection
-                cn3 = New SqlConnection("Data Source=sql.example;Initial Catalog=central_db;User Id=<db-user>;Password=<db-password>")
+                cn3 = New SqlConnection(connection_setting("sql.example/central_db"))
                 cn3.Open()
 
                 Dim sql3 As String
@@ -250,7 +250,7 @@ Partial Public Class Form1
 
 
             Dim cn As SqlConnection
-            cn = New SqlConnection("Data Source=sql.example;Initial Catalog=central_db;User Id=<db-user>;Password=<db-password>")
+            cn = New SqlConnection(connection_setting("sql.example/central_db"))
             cn.Open()
 
             Dim sql As String
@@ -292,7 +292,7 @@ Partial Public Class Form1
         Try
 
             Dim cn As SqlConnection
-            cn = New SqlConnection("Data Source=sql.example;Initial Catalog=central_db;User Id=<db-user>;Password=<db-password>")
+            cn = New SqlConnection(connection_setting("sql.example/central_db"))
             cn.Open()
 
             Dim sql As String
@@ -502,7 +502,7 @@ Partial Public Class Form1
 
                 'i update here
                 Dim cn3 As SqlConnection
-                cn3 = New SqlConnection("Data Source=sql.example;Initial Catalog=central_db;User Id=<db-user>;Password=<db-password>")
+                cn3 = New SqlConnection(connection_setting("sql.example/central_db"))
                 cn3.Open()
 
                 Dim sql3 As String
@@ -520,7 +520,7 @@ Partial Public Class Form1
 
 
                     Dim cn4 As SqlConnection
-                    cn4 = New SqlConnection("Data Source=sql.example;Initial Catalog=central_db;User Id=<db-user>;Password=<db-password>")
+                    cn4 = New SqlConnection(connection_setting("sql.example/central_db"))
                     cn4.Open()
 
                     Dim sql4 As String
@@ -694,13 +694,13 @@ Partial Public Class Form1
         set_file.Visible = True
         Panel12.Visible = True
         password_panel.Visible = True
-        If master_password.Text = "pispdf1   " Then
+        If master_password.Text = setting("master_password") Then
             password_panel.Visible = False
         End If
     End Sub
 
     Private Sub Button9_Click(sender As System.Object, e As System.EventArgs) Handles Button9.Click
-        If master_password.Text = "pispdf1   " Then
+        If master_password.Text = setting("master_password") Then
             password_panel.Visible = False
         Else
             MsgBox("Please enter password")

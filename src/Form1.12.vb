@@ -127,8 +127,8 @@ Partial Public Class Form1
                 mylogin = mytable.LogOnInfo
                 mylogin.ConnectionInfo.DatabaseName = "tellerio_accounting"
                 mylogin.ConnectionInfo.ServerName = "server2"
-                mylogin.ConnectionInfo.Password = "YOUR_PASSWORD"
-                mylogin.ConnectionInfo.UserID = "report_user"
+                mylogin.ConnectionInfo.Password = setting("report_password")
+                mylogin.ConnectionInfo.UserID = setting("report_user")
                 mytable.ApplyLogOnInfo(mylogin)
             Next
             ' One copy, collated. Start and end page 0 print every page.
@@ -343,7 +343,7 @@ Partial Public Class Form1
                 MsgBox("Input the computer on exemption")
                 Exit Sub
             End If
-            Dim co5 As SqlConnection = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example_pos;User Id=db_example_pos_admin;Password=YOUR_PASSWORD")
+            Dim co5 As SqlConnection = New SqlConnection(connection_setting("SQL5109.site4now.net/db_example_pos"))
             Dim ee2 As String
             Dim ep2 As SqlCommand
             co5.Open()
@@ -375,7 +375,7 @@ Partial Public Class Form1
             Exit Sub
         End If
 
-        Dim co5 As SqlConnection = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example_pos;User Id=db_example_pos_admin;Password=YOUR_PASSWORD")
+        Dim co5 As SqlConnection = New SqlConnection(connection_setting("SQL5109.site4now.net/db_example_pos"))
         Dim ee2 As String
         Dim ep2 As SqlCommand
         co5.Open()
@@ -402,7 +402,7 @@ Partial Public Class Form1
             Exit Sub
         End If
 
-        Dim co5 As SqlConnection = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example_pos;User Id=db_example_pos_admin;Password=YOUR_PASSWORD")
+        Dim co5 As SqlConnection = New SqlConnection(connection_setting("SQL5109.site4now.net/db_example_pos"))
         Dim ee2 As String
         Dim ep2 As SqlCommand
         co5.Open()
@@ -436,12 +436,12 @@ Partial Public Class Form1
         MsgBox("done")
     End Sub
     ''' <summary>
-    ''' Needs an exact match with the literal, trailing spaces included. Setting Checked back to
+    ''' Needs an exact match with the master password setting, trailing spaces included. Setting Checked back to
     ''' False raises this handler again.
     ''' </summary>
     Private Sub new_records_CheckedChanged(sender As Object, e As EventArgs) Handles new_records.CheckedChanged
         password_panel.Visible = True
-        If master_password.Text = "pispdf1   " Then
+        If master_password.Text = setting("master_password") Then
             password_panel.Visible = False
         Else
             MsgBox("Please enter password")
@@ -530,7 +530,7 @@ Partial Public Class Form1
             sql1 = New SqlCommand(sql4, co4)
             sql1.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
             sql1.Parameters.AddWithValue("@internet", ucn.Text)
-            Dim co5 As New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example_pos;User Id=db_example_pos_admin;Password=YOUR_PASSWORD")
+            Dim co5 As New SqlConnection(connection_setting("SQL5109.site4now.net/db_example_pos"))
             co5.Open()
             ' With no ColumnMappings, SqlBulkCopy matches columns by position. The local and
             ' online payroll_companyinfo2 tables must keep the same column order.
@@ -572,7 +572,7 @@ Partial Public Class Form1
         Try
             Control.CheckForIllegalCrossThreadCalls = False
 
-            Dim co4 As SqlConnection = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example_pos;User Id=db_example_pos_admin;Password=YOUR_PASSWORD")
+            Dim co4 As SqlConnection = New SqlConnection(connection_setting("SQL5109.site4now.net/db_example_pos"))
             Dim dr4 As SqlDataReader
             Dim sql4 As String
             Dim sql5 As SqlCommand
@@ -625,7 +625,7 @@ Partial Public Class Form1
                 epu.CommandTimeout = 0
                 cou3.Dispose()
 
-                Dim co3 As SqlConnection = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example_pos;User Id=db_example_pos_admin;Password=YOUR_PASSWORD")
+                Dim co3 As SqlConnection = New SqlConnection(connection_setting("SQL5109.site4now.net/db_example_pos"))
                 Dim ee As String
                 Dim ep As SqlCommand
                 co3.Open()
@@ -646,7 +646,7 @@ Partial Public Class Form1
             co4.Close()
 
 
-            Dim co As SqlConnection = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example_pos;User Id=db_example_pos_admin;Password=YOUR_PASSWORD")
+            Dim co As SqlConnection = New SqlConnection(connection_setting("SQL5109.site4now.net/db_example_pos"))
             co.Open()
             Dim dr As SqlDataReader
             Dim sql As String
@@ -675,7 +675,7 @@ Partial Public Class Form1
                 co7.Dispose()
 
 
-                Dim coune As SqlConnection = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example_pos;User Id=db_example_pos_admin;Password=YOUR_PASSWORD")
+                Dim coune As SqlConnection = New SqlConnection(connection_setting("SQL5109.site4now.net/db_example_pos"))
                 Dim eeune As String
                 Dim epune As SqlCommand
                 coune.Open()

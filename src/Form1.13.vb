@@ -43,7 +43,7 @@ Partial Public Class Form1
         End If
 
         ' Runs against the online database, not strconnection.
-        Dim cnn As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
+        Dim cnn As New SqlConnection(connection_setting("db.example/app_db"))
         cnn.Open()
 
         Dim sql As String = "update payroll_companyinfo set internet='update' where companyxid =@companyxid "
@@ -65,7 +65,7 @@ Partial Public Class Form1
         End If
 
         ' Runs against the online database, not strconnection.
-        Dim cnn As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
+        Dim cnn As New SqlConnection(connection_setting("db.example/app_db"))
         cnn.Open()
 
         Dim sql As String = "update Password set internet='update' where companyxid =@companyxid "
@@ -420,7 +420,7 @@ Partial Public Class Form1
             '===================INSERT TO ONLINE===================================================================='===================INSERT TO ONLINE===================================================================='===================INSERT TO ONLINE===================================================================
 
             'EXPORT DATA TO ONLINE SERVER
-            Dim conionline223 As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
+            Dim conionline223 As New SqlConnection(connection_setting("db.example/app_db"))
             conionline223.Open()
 
             ' Without column mappings, SqlBulkCopy pairs columns by ordinal, so the local and
@@ -470,7 +470,7 @@ Partial Public Class Form1
 
             If check_download_stock.Checked = True Then
 
-                Dim con22222 As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
+                Dim con22222 As New SqlConnection(connection_setting("db.example/app_db"))
                 con22222.Open()
                 Dim cmds As System.Data.SqlClient.SqlCommand
                 Dim myreaders As System.Data.SqlClient.SqlDataReader
@@ -488,7 +488,7 @@ Partial Public Class Form1
 
 
                     forglobalucn = myreaders("internet")
-                    Using Connection3 As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
+                    Using Connection3 As New SqlConnection(connection_setting("db.example/app_db"))
                         Connection3.Open()
                         ' Claims up to 200 online rows that share the internet value just read.
                         ' forload gets ucn, and ucn is appended after two spaces, so internet "T1"
@@ -505,7 +505,7 @@ Partial Public Class Form1
                         End Using
                     End Using
 
-                    Dim conionline223 As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
+                    Dim conionline223 As New SqlConnection(connection_setting("db.example/app_db"))
                     conionline223.Open()
 
                     Dim cmdly As SqlCommand
@@ -529,7 +529,7 @@ Partial Public Class Form1
                         dataReaderlocal.Close()
                         conlocal.Close()
 
-                        Dim con22222_two As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
+                        Dim con22222_two As New SqlConnection(connection_setting("db.example/app_db"))
                         con22222_two.Open()
                         Dim sql2 As String
                         ' Releases the online claim once the rows are in the local table.
@@ -580,7 +580,7 @@ Partial Public Class Form1
 
             ' Gated by check_download_stock, the same box that controls download_deleted_stock.
             If check_download_stock.Checked = True Then
-                Dim con22222 As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
+                Dim con22222 As New SqlConnection(connection_setting("db.example/app_db"))
                 con22222.Open()
 
                 Dim cmds As System.Data.SqlClient.SqlCommand
@@ -595,7 +595,7 @@ Partial Public Class Form1
                     forglobalucn = myreaders("internet")
 
 
-                    Using Connection3 As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
+                    Using Connection3 As New SqlConnection(connection_setting("db.example/app_db"))
                         Connection3.Open()
                         Using command3 As New SqlCommand("update TOP(200) arcadia_acct_invoice3_deleted set  forload=@ucn,internet=@newinternet where companyxid =@companyxid and internet=@oldinternet", Connection3)
                             command3.Parameters.AddWithValue("@ucn", ucn.Text)
@@ -609,7 +609,7 @@ Partial Public Class Form1
                     End Using
 
 
-                    Dim conionline223 As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
+                    Dim conionline223 As New SqlConnection(connection_setting("db.example/app_db"))
                     conionline223.Open()
 
                     Dim cmdly As SqlCommand
@@ -632,7 +632,7 @@ Partial Public Class Form1
                         conlocal.Close()
 
 
-                        Dim con22222_two As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
+                        Dim con22222_two As New SqlConnection(connection_setting("db.example/app_db"))
                         con22222_two.Open()
                         Dim sql2 As String
                         sql2 = "update arcadia_acct_invoice3_deleted set forload='done' where companyxid =@companyxid and forload=@ucn"
@@ -721,7 +721,7 @@ Partial Public Class Form1
             '===================INSERT TO ONLINE===================================================================='===================INSERT TO ONLINE===================================================================='===================INSERT TO ONLINE===================================================================
 
             'EXPORT DATA TO ONLINE SERVER
-            Dim conionline223 As New SqlConnection("Data Source=db.example;Initial Catalog=app_db;User Id=app_user;Password=<password>")
+            Dim conionline223 As New SqlConnection(connection_setting("db.example/app_db"))
             conionline223.Open()
 
             ' Columns are paired by ordinal here as well, so the local and online tables need the

@@ -34,7 +34,7 @@ Partial Public Class Form1
             cmd3.Parameters.AddWithValue("@companyxid", varcompanyxid2_upload_deleted_sales)
             cmd3.Parameters.AddWithValue("@ucn", ucn.Text)
             ' Open remote connection
-            Dim connectionString2 As String = "Data Source=remote-sql.example;Initial Catalog=remote_db;User Id=remote_user;Password=YOUR_PASSWORD" ' Replace with your connection string
+            Dim connectionString2 As String = connection_setting("remote-sql.example/remote_db")
             Dim conn2 As SqlConnection = New SqlConnection(connectionString2)
             conn2.Open()
 
@@ -93,8 +93,8 @@ Partial Public Class Form1
                 mylogin = mytable.LogOnInfo
                 mylogin.ConnectionInfo.DatabaseName = "tellerio_accounting"
                 mylogin.ConnectionInfo.ServerName = "server2"
-                mylogin.ConnectionInfo.Password = "YOUR_PASSWORD"
-                mylogin.ConnectionInfo.UserID = "report_user"
+                mylogin.ConnectionInfo.Password = setting("report_password")
+                mylogin.ConnectionInfo.UserID = setting("report_user")
 
                 mytable.ApplyLogOnInfo(mylogin)
 
@@ -216,8 +216,8 @@ Partial Public Class Form1
                 mylogin = mytable.LogOnInfo
                 mylogin.ConnectionInfo.DatabaseName = "tellerio_accounting"
                 mylogin.ConnectionInfo.ServerName = "server2"
-                mylogin.ConnectionInfo.Password = "YOUR_PASSWORD"
-                mylogin.ConnectionInfo.UserID = "report_user"
+                mylogin.ConnectionInfo.Password = setting("report_password")
+                mylogin.ConnectionInfo.UserID = setting("report_user")
 
                 mytable.ApplyLogOnInfo(mylogin)
 
@@ -511,7 +511,7 @@ Partial Public Class Form1
                     conn6.Close()
 
                     ' Step 4: Update the price in the remote database
-                    Using remoteConnection As New SqlConnection("Data Source=remote-sql.example;Initial Catalog=remote_db;User Id=remote_user;Password=YOUR_PASSWORD")
+                    Using remoteConnection As New SqlConnection(connection_setting("remote-sql.example/remote_db"))
                         remoteConnection.Open()
                         Using remoteCommand As New SqlCommand("UpdatePrice", remoteConnection)
                             remoteCommand.CommandType = CommandType.StoredProcedure
@@ -551,7 +551,7 @@ Partial Public Class Form1
         System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
         Try
             Dim newData As New DataTable()
-            Using remoteConnection As New SqlConnection("Data Source=remote-sql.example;Initial Catalog=remote_db;User Id=remote_user;Password=YOUR_PASSWORD")
+            Using remoteConnection As New SqlConnection(connection_setting("remote-sql.example/remote_db"))
                 remoteConnection.Open()
                 Using remoteCommand As New SqlCommand("select * from payroll_accountchart_accountid where companyxid =@companyxid and (pricechange NOT LIKE '%' + @ucn + '%' OR pricechange IS NULL)", remoteConnection)
                     remoteCommand.Parameters.AddWithValue("@companyxid", varcompanyxid2_changeprice2.Trim)
@@ -616,7 +616,7 @@ Partial Public Class Form1
             cmd3.Parameters.AddWithValue("@companyxid", SqlDbType.VarChar).Value = varcompanyxid2_first_upload_inventory_method
             cmd3.Parameters.AddWithValue("@ucn", SqlDbType.VarChar).Value = ucn.Text
             ' Open remote connection
-            Dim connectionString2 As String = "Data Source=remote-sql.example;Initial Catalog=remote_db;User Id=remote_user;Password=YOUR_PASSWORD" ' Replace with your connection string
+            Dim connectionString2 As String = connection_setting("remote-sql.example/remote_db")
             Dim conn2 As SqlConnection = New SqlConnection(connectionString2)
             conn2.Open()
 
@@ -634,7 +634,7 @@ Partial Public Class Form1
                 conn2.Close()
             End Using
 
-            Using connection As New SqlConnection("Data Source=remote-sql.example;Initial Catalog=remote_db;User Id=remote_user;Password=YOUR_PASSWORD")
+            Using connection As New SqlConnection(connection_setting("remote-sql.example/remote_db"))
                 connection.Open()
                 Dim command As New SqlCommand("proc_updateweb_from_windows_upload", connection)
                 command.CommandType = CommandType.StoredProcedure

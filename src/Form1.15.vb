@@ -41,7 +41,7 @@ Partial Public Class Form1
                 MyConn.Close()
             End Using
 
-            Dim conn As New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=<database>;User Id=<user>;Password=<password>")
+            Dim conn As New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
             Dim cmd2 As New SqlCommand("searchfordownload", conn)
             cmd2.CommandType = CommandType.StoredProcedure
             cmd2.Parameters.Add("@companyxidx", SqlDbType.VarChar).Value = varcompanyxid2.Trim
@@ -63,7 +63,7 @@ Partial Public Class Form1
                 'first put into the db for search
 
 
-                Using MyConn As New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=<database>;User Id=<user>;Password=<password>")
+                Using MyConn As New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
                     'Define your stored proc
                     MyConn.Open()
                     ' Order matters: this cloud procedure runs before the rows are copied down,
@@ -88,7 +88,7 @@ Partial Public Class Form1
                 End Using
 
                 'bulkupload
-                Dim conn2 As New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=<database>;User Id=<user>;Password=<password>")
+                Dim conn2 As New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
                 conn2.Open()
                 ' SqlBulkCopy below has no column mappings, so columns are matched by ordinal.
                 ' SELECT * must return the columns in the same order as
@@ -120,7 +120,7 @@ Partial Public Class Form1
 
                 conn2.Close()
 
-                Using MyConn As New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=<database>;User Id=<user>;Password=<password>")
+                Using MyConn As New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
                     'Define your stored proc
                     MyConn.Open()
                     Dim cmd3 As New SqlCommand("proc_updateweb_from_windows2", MyConn)
@@ -361,7 +361,7 @@ Partial Public Class Form1
 
             Dim myReader As SqlDataReader
 
-            Dim SQLConnection1 = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=<database>;User Id=<user>;Password=<password>")
+            Dim SQLConnection1 = New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
             SQLConnection1.Open()
 
 
@@ -407,7 +407,7 @@ Partial Public Class Form1
 
             Else
 
-                Dim conn0 As New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=<database>;User Id=<user>;Password=<password>")
+                Dim conn0 As New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
                 conn0.Open()
                 Dim cmd50 As New SqlCommand("fileupload_checkstock", conn0)
                 cmd50.CommandType = CommandType.StoredProcedure
@@ -420,7 +420,7 @@ Partial Public Class Form1
                     ' fileupload_updatestock2 is called with the value otherwise.
                     If IsDBNull(reader0("internet")) Then
                         forglobalucn = ""
-                        Using cnn7 = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=<database>;User Id=<user>;Password=<password>")
+                        Using cnn7 = New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
                             cnn7.Open()
                             Using cmd11 = New SqlCommand("fileupload_updatestock", cnn7)
                                 cmd11.CommandType = CommandType.StoredProcedure
@@ -434,7 +434,7 @@ Partial Public Class Form1
                     Else
 
                         forglobalucn = reader0("internet")
-                        Using cnn7 = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=<database>;User Id=<user>;Password=<password>")
+                        Using cnn7 = New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
                             cnn7.Open()
                             Using cmd11 = New SqlCommand("fileupload_updatestock2", cnn7)
                                 cmd11.CommandType = CommandType.StoredProcedure
@@ -452,7 +452,7 @@ Partial Public Class Form1
                     End If
 
 
-                    Dim conn1 As New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=<database>;User Id=<user>;Password=<password>")
+                    Dim conn1 As New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
                     'start searching
                     conn1.Open()
                     Dim cmd3 As New SqlCommand("fileupload_Stock_search", conn1)
@@ -482,7 +482,7 @@ Partial Public Class Form1
                         'now update the data
 
 
-                        Dim conn9 As New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=<database>;User Id=<user>;Password=<password>")
+                        Dim conn9 As New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
 
                         conn9.Open()
                         Dim cmd6 As New SqlCommand("fileupload_StockForLoad", conn9)

@@ -78,7 +78,7 @@ Partial Public Class Form1
         Try
             Control.CheckForIllegalCrossThreadCalls = False
             Dim connection As SqlConnection
-            connection = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=example_db;User Id=example_user;Password=YOUR_PASSWORD")
+            connection = New SqlConnection(connection_setting("SQL5109.site4now.net/example_db"))
             connection.Open()
             Dim recordinsert As SqlCommand
             Dim searchrecord As SqlDataReader
@@ -260,7 +260,7 @@ Partial Public Class Form1
 
                     'upload
                     Dim connection2 As SqlConnection
-                    connection2 = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=example_db;User Id=example_user;Password=YOUR_PASSWORD")
+                    connection2 = New SqlConnection(connection_setting("SQL5109.site4now.net/example_db"))
                     connection2.Open()
 
                     Dim searchrecordr As SqlCommand

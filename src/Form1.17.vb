@@ -306,7 +306,7 @@ Partial Public Class Form1
 
 
                 ' The wipe runs on the cloud connection, not on strconnection.
-                Using sqlconnection As New SqlClient.SqlConnection("Data Source=sql.example;Initial Catalog=cloud_db;User Id=cloud_admin;Password=YOUR_PASSWORD")
+                Using sqlconnection As New SqlClient.SqlConnection(connection_setting("sql.example/cloud_db"))
 
                     sqlconnection.Open()
 
@@ -698,7 +698,7 @@ Partial Public Class Form1
             If btn_bulk_download_inventory.Checked = True Then
 
 
-                Dim conn As New System.Data.SqlClient.SqlConnection("Data Source=sql.example;Initial Catalog=cloud_db;User Id=cloud_admin;Password=YOUR_PASSWORD")
+                Dim conn As New System.Data.SqlClient.SqlConnection(connection_setting("sql.example/cloud_db"))
                 conn.Open()
                 Dim reader As SqlClient.SqlDataReader
                 Dim command As SqlClient.SqlCommand
@@ -725,7 +725,7 @@ Partial Public Class Form1
 
                         forglobalucn = ""
 
-                        Using sqlconnection As New SqlClient.SqlConnection("Data Source=sql.example;Initial Catalog=cloud_db;User Id=cloud_admin;Password=YOUR_PASSWORD")
+                        Using sqlconnection As New SqlClient.SqlConnection(connection_setting("sql.example/cloud_db"))
 
                             sqlconnection.Open()
 
@@ -743,7 +743,7 @@ Partial Public Class Form1
 
                         forglobalucn = reader("internet")
 
-                        Using sqlconnection As New SqlClient.SqlConnection("Data Source=sql.example;Initial Catalog=cloud_db;User Id=cloud_admin;Password=YOUR_PASSWORD")
+                        Using sqlconnection As New SqlClient.SqlConnection(connection_setting("sql.example/cloud_db"))
 
                             sqlconnection.Open()
 
@@ -759,7 +759,7 @@ Partial Public Class Form1
                         End Using
                     End If
 
-                    Dim conn2 As New System.Data.SqlClient.SqlConnection("Data Source=sql.example;Initial Catalog=cloud_db;User Id=cloud_admin;Password=YOUR_PASSWORD")
+                    Dim conn2 As New System.Data.SqlClient.SqlConnection(connection_setting("sql.example/cloud_db"))
                     conn2.Open()
                     command2 = New SqlClient.SqlCommand("fileupload_inventory_search", conn2)
 
@@ -788,7 +788,7 @@ Partial Public Class Form1
 
                         ' The two follow-up procedures run only after WriteToServer returns. A
                         ' copy error skips both through the Catch.
-                        Dim conninvt As New System.Data.SqlClient.SqlConnection("Data Source=sql.example;Initial Catalog=cloud_db;User Id=cloud_admin;Password=YOUR_PASSWORD")
+                        Dim conninvt As New System.Data.SqlClient.SqlConnection(connection_setting("sql.example/cloud_db"))
                         conninvt.Open()
                         Dim commandinvt As SqlClient.SqlCommand
                         commandinvt = New SqlClient.SqlCommand("fileupload_inventoryForLoad", conninvt)

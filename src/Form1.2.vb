@@ -49,16 +49,16 @@ Partial Public Class Form1
         Dim machinename As String
         machinename = System.Environment.MachineName 'find the computer name
 
-        ' Connection Timeout is in seconds, so 3600 waits up to an hour for the connection to
-        ' open; the server is the local computer name.
-        strconnection = "server=" + machinename + ";database=tellerio_accounting;pwd=<password>;uid=<user>;Connection Timeout=3600"
+        ' The server is the local computer name; the database, login and Connection Timeout come
+        ' from the program's settings file.
+        strconnection = "server=" + machinename + ";" + connection_setting("local")
     End Sub
 
     Public Sub call_server()
         Dim machinename As String
         machinename = "server2"
         ' Same database as call_connection, but on a fixed host name instead of the local machine.
-        strconnection = "server=" + machinename + ";database=tellerio_accounting;pwd=<password>;uid=<user>;Connection Timeout=3600"
+        strconnection = "server=" + machinename + ";" + connection_setting("local")
     End Sub
     Public Sub uploadfile()
         ' Every failure is swallowed, so the caller gets no signal; a pending attachment simply
@@ -170,7 +170,7 @@ Partial Public Class Form1
 
                     ' This connection goes to the online profile database, not strconnection, so
                     ' call_connection and call_server do not change it.
-                    Dim connectiongroup As SqlConnection = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=<database>;User Id=<user>;Password=<password>")
+                    Dim connectiongroup As SqlConnection = New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
                     connectiongroup.Open()
                     Dim sql2 As String
                     Dim cmd2 As SqlCommand

@@ -43,7 +43,7 @@ Partial Public Class Form1
 
             ' srcConnection is the destination of the copy. The reader keeps connectionBtm3 busy,
             ' so the writer needs a separate connection.
-            Dim srcConnection As New SqlClient.SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example;User Id=db_example_admin;Password=YOUR_PASSWORD")
+            Dim srcConnection As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
 
             srcConnection.Open()
 
@@ -113,7 +113,7 @@ Partial Public Class Form1
             add_text_parameter(cmdSource, "@companyxid", varcompanyxid2)
             add_text_parameter(cmdSource, "@internet", ucn.Text)
 
-            Dim srcConnection As New SqlClient.SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example;User Id=db_example_admin;Password=YOUR_PASSWORD")
+            Dim srcConnection As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
 
             srcConnection.Open()
 
@@ -176,7 +176,7 @@ Partial Public Class Form1
             add_text_parameter(cmdSource, "@companyxid", varcompanyxid2)
             add_text_parameter(cmdSource, "@internet", ucn.Text)
 
-            Dim srcConnection As New SqlClient.SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example;User Id=db_example_admin;Password=YOUR_PASSWORD")
+            Dim srcConnection As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
 
             srcConnection.Open()
 
@@ -317,14 +317,14 @@ Partial Public Class Form1
             ' to be entered.
             password_panel.Visible = True
 
-            If master_password.Text = "pispdf1   " Then
+            If master_password.Text = setting("master_password") Then
 
             Else
                 ' Any other text leaves without touching either database.
                 Exit Sub
             End If
 
-            Dim connectionbtm As New SqlClient.SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example;User Id=db_example_admin;Password=YOUR_PASSWORD")
+            Dim connectionbtm As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
             connectionbtm.Open()
             ' Removes every online row for all companies. It runs before the local re-flag, so the
             ' re-sent rows do not land on top of old copies. If the local update below fails, the
@@ -502,7 +502,7 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
             connection2.Dispose()
 
             ' Reached only after the local insert succeeds.
-            Dim connection22 As New SqlClient.SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example;User Id=db_example_admin;Password=YOUR_PASSWORD")
+            Dim connection22 As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
             connection22.Open()
             Dim SQL2 As String = "update arcadia_acct_invoice3 set internet=@internet where sn =@sn "
             Dim online_command2 As New SqlClient.SqlCommand(SQL2, connection22)
@@ -580,7 +580,7 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
 
 
             ' Skipped when the local insert throws, because both steps share one Try.
-            Dim connection22 As New SqlClient.SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_example;User Id=db_example_admin;Password=YOUR_PASSWORD")
+            Dim connection22 As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
             connection22.Open()
             Dim SQL2 As String = "update arcadia_acct_invoice3_reprint set internet=@internet where sn =@sn "
             Dim online_command2 As New SqlClient.SqlCommand(SQL2, connection22)

@@ -21,7 +21,7 @@ Partial Public Class Form1
             Control.CheckForIllegalCrossThreadCalls = False
             ' This is the online database. The local lookup below uses Class1.strconnection
             ' instead.
-            Dim connection2 As New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=YOUR_DATABASE;User Id=YOUR_USER;Password=YOUR_PASSWORD")
+            Dim connection2 As New SqlConnection(connection_setting("SQL5109.site4now.net/YOUR_DATABASE"))
             connection2.Open()
             Dim download_option As SqlCommand
             Dim downloadreader As SqlDataReader

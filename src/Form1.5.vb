@@ -12,7 +12,7 @@ Partial Public Class Form1
             ' This runs on the download_sales worker thread, and ucn.Text is read below. This
             ' setting stops the cross-thread check from throwing on that read.
             Control.CheckForIllegalCrossThreadCalls = False
-            Dim conn As New SqlConnection("Data Source=sqlserver.example;Initial Catalog=sales_db;User Id=sales_admin;Password=YOUR_PASSWORD")
+            Dim conn As New SqlConnection(connection_setting("sqlserver.example/sales_db"))
             conn.Open()
             Dim cmd0 As SqlCommand
             Dim DataReader0 As SqlDataReader
@@ -423,7 +423,7 @@ Partial Public Class Form1
             set_file.Visible = True
             Panel12.Visible = True
             password_panel.Visible = True
-            If master_password.Text = "CHANGE_ME" Then
+            If master_password.Text = setting("advanced_settings_password") Then
                 password_panel.Visible = False
             Else
 

@@ -17,7 +17,7 @@ Partial Public Class Form1
     Public Sub download_newstock_main()
         Try
 
-            Dim connection As SqlConnection = New SqlConnection("Data Source=SQL5109.site4now.net;Initial Catalog=db_name_placeholder;User Id=db_user_placeholder;Password=db_password_placeholder")
+            Dim connection As SqlConnection = New SqlConnection(connection_setting("SQL5109.site4now.net/db_name_placeholder"))
             Dim dr7_3 As SqlDataReader
             connection.Open()
             Dim command2 As SqlCommand

@@ -131,7 +131,7 @@ Partial Public Class Form1
 
             ' This updates the online copy. The row is chosen by sn2x, not by anything produced by
             ' the local insert above.
-            Dim cn4 As New SqlConnection("Data Source=sql.example;Initial Catalog=online_db;User Id=online_user;Password=YOUR_PASSWORD")
+            Dim cn4 As New SqlConnection(connection_setting("sql.example/online_db"))
             cn4.Open()
             Dim strsql4 As String = "update arcadia_acct_invoice3_stock set internet=@internet where sn =@sn "
             Dim cm4 As New SqlCommand(strsql4, cn4)
@@ -391,7 +391,7 @@ Partial Public Class Form1
                     costprice = dr("costprice")
 
                 End If
-                Dim cn1 As New SqlConnection("Data Source=sql.example;Initial Catalog=online_db;User Id=online_user;Password=YOUR_PASSWORD")
+                Dim cn1 As New SqlConnection(connection_setting("sql.example/online_db"))
                 cn1.Open()
                 Dim strsql1 As String = "select * from payroll_accountchart_accountid where companyxid =@companyxid and description2 =@description2 "
                 Dim cm1 As New SqlCommand(strsql1, cn1)

@@ -205,7 +205,7 @@ Partial Public Class Form1
 
 
                 'delete
-                Dim sqlconnectiondelete0 As New SqlConnection("Data Source=sql.remote.example;Initial Catalog=remote_db;User Id=remote_user;Password=<password>")
+                Dim sqlconnectiondelete0 As New SqlConnection(connection_setting("sql.remote.example/remote_db"))
                 sqlconnectiondelete0.Open()
                 Dim stringvaraactiondelete0 As String
                 Dim sqlcommanddelete0 As SqlCommand
@@ -221,7 +221,7 @@ Partial Public Class Form1
 
 
                 'clients
-                Dim sqlconnectioninsert0 As New SqlConnection("Data Source=sql.remote.example;Initial Catalog=remote_db;User Id=remote_user;Password=<password>")
+                Dim sqlconnectioninsert0 As New SqlConnection(connection_setting("sql.remote.example/remote_db"))
                 sqlconnectioninsert0.Open()
                 Dim stringvaraactioninsert0 As String
                 Dim sqlcommandinsert0 As SqlCommand
@@ -286,7 +286,7 @@ Partial Public Class Form1
         ' tag list does not yet contain this workstation's tag.
         Try
             Control.CheckForIllegalCrossThreadCalls = False
-            Dim sqlcon1 As New SqlConnection("Data Source=sql.remote.example;Initial Catalog=remote_db;User Id=remote_user;Password=<password>")
+            Dim sqlcon1 As New SqlConnection(connection_setting("sql.remote.example/remote_db"))
             sqlcon1.Open()
             Dim stringvaraaction1 As String
             Dim sqlcommand1 As SqlCommand
@@ -336,7 +336,7 @@ Partial Public Class Form1
             Control.CheckForIllegalCrossThreadCalls = False
             ' This is a separate connection because Datareader1 in downloading_client still holds
             ' its own connection open while this runs.
-            Dim sqlcon As New SqlConnection("Data Source=sql.remote.example;Initial Catalog=remote_db;User Id=remote_user;Password=<password>")
+            Dim sqlcon As New SqlConnection(connection_setting("sql.remote.example/remote_db"))
             Dim stringvaraction5 As String
             Dim sqlcommand5 As SqlCommand
 
@@ -509,7 +509,7 @@ Partial Public Class Form1
 
 
                 'delete
-                Dim sqlconnectiondelete0 As New SqlConnection("Data Source=sql.remote.example;Initial Catalog=remote_db;User Id=remote_user;Password=<password>")
+                Dim sqlconnectiondelete0 As New SqlConnection(connection_setting("sql.remote.example/remote_db"))
                 sqlconnectiondelete0.Open()
                 Dim stringvaraactiondelete0 As String
                 Dim sqlcommanddelete0 As SqlCommand
@@ -543,7 +543,7 @@ Partial Public Class Form1
                 sqlconnectioninsert0.Dispose()
 
                 'LOOP
-                Dim sqlconnectioninsert11 As New SqlConnection("Data Source=sql.remote.example;Initial Catalog=remote_db;User Id=remote_user;Password=<password>")
+                Dim sqlconnectioninsert11 As New SqlConnection(connection_setting("sql.remote.example/remote_db"))
                 sqlconnectioninsert11.Open()
                 Dim stringvaraactioninsert11 As String
                 Dim sqlcommandinsert11 As SqlCommand
@@ -557,7 +557,7 @@ Partial Public Class Form1
                     ' in the meantime are kept. For example, "WS1" becomes "WS1 WS2" after
                     ' workstation WS2 downloads the record.
                     varinternet = datareaderinsert11.Item("internet")
-                    Dim sqlconnectiondelete As New SqlConnection("Data Source=sql.remote.example;Initial Catalog=remote_db;User Id=remote_user;Password=<password>")
+                    Dim sqlconnectiondelete As New SqlConnection(connection_setting("sql.remote.example/remote_db"))
                     sqlconnectiondelete.Open()
                     Dim stringvaraactiondelete As String
                     Dim sqlcommanddelete As SqlCommand
