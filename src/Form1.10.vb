@@ -38,11 +38,10 @@ Partial Public Class Form1
             While sqlreader2.Read
 
 
-                ' A NULL column leaves the field holding whatever the previous row put there, or
-                ' Nothing on the first row. The If(x, "") calls below turn Nothing into an empty
-                ' string.
+                ' A NULL column sets the field to Nothing, so no value of the previous row is
+                ' carried over. The If(x, "") calls below turn Nothing into an empty string.
                 If IsDBNull(sqlreader2("sn")) Then
-
+                    cpsn2 = Nothing
                 Else
                     cpsn2 = sqlreader2("sn")
                 End If
@@ -54,78 +53,78 @@ Partial Public Class Form1
                 End If
 
                 If IsDBNull(sqlreader2("companyx")) Then
-
+                    companyx = Nothing
                 Else
                     companyx = sqlreader2("companyx")
                 End If
 
                 If IsDBNull(sqlreader2("companyxgroup")) Then
-
+                    companyxgroup = Nothing
                 Else
                     companyxgroup = sqlreader2("companyxgroup")
                 End If
 
                 If IsDBNull(sqlreader2("access")) Then
-
+                    access = Nothing
                 Else
                     access = sqlreader2("access")
                 End If
 
                 If IsDBNull(sqlreader2("access_type")) Then
-
+                    access_type = Nothing
                 Else
                     access_type = sqlreader2("access_type")
                 End If
 
                 If IsDBNull(sqlreader2("transaction_description")) Then
-
+                    transaction_description = Nothing
                 Else
                     transaction_description = sqlreader2("transaction_description")
                 End If
 
 
                 If IsDBNull(sqlreader2("transaction_page")) Then
-
+                    transaction_page = Nothing
                 Else
                     transaction_page = sqlreader2("transaction_page")
                 End If
 
                 If IsDBNull(sqlreader2("sub_module")) Then
-
+                    sub_module = Nothing
                 Else
                     sub_module = sqlreader2("sub_module")
                 End If
 
 
                 If IsDBNull(sqlreader2("last_module")) Then
-
+                    last_module = Nothing
                 Else
                     last_module = sqlreader2("last_module")
                 End If
 
 
                 If IsDBNull(sqlreader2("select_company")) Then
-
+                    select_company = Nothing
                 Else
                     select_company = sqlreader2("select_company")
                 End If
 
 
                 If IsDBNull(sqlreader2("fileno")) Then
-
+                    fileno = Nothing
                 Else
                     fileno = sqlreader2("fileno")
                 End If
 
 
                 If IsDBNull(sqlreader2("username")) Then
-
+                    username = Nothing
                 Else
                     username = sqlreader2("username")
                 End If
 
                 If IsDBNull(sqlreader2("password")) Then
-
+                    password.Text = ""
                 Else
                     ' The password column is held in the password text box rather than in a field.
                     ' The insert below reads it back from password.Text, so the box ends up
@@ -134,79 +133,79 @@ Partial Public Class Form1
                 End If
 
                 If IsDBNull(sqlreader2("Type")) Then
-
+                    Type = Nothing
                 Else
                     Type = sqlreader2("Type")
                 End If
 
                 If IsDBNull(sqlreader2("moudle")) Then
-
+                    moudle = Nothing
                 Else
                     moudle = sqlreader2("moudle")
                 End If
 
                 If IsDBNull(sqlreader2("keyid")) Then
-
+                    keyid = Nothing
                 Else
                     keyid = sqlreader2("keyid")
                 End If
 
                 If IsDBNull(sqlreader2("keyname")) Then
-
+                    keyname = Nothing
                 Else
                     keyname = sqlreader2("keyname")
                 End If
 
                 If IsDBNull(sqlreader2("logintime")) Then
-
+                    logintime = Nothing
                 Else
                     logintime = sqlreader2("logintime")
                 End If
 
                 If IsDBNull(sqlreader2("logouttime")) Then
-
+                    logouttime = Nothing
                 Else
                     logouttime = sqlreader2("logouttime")
                 End If
 
                 If IsDBNull(sqlreader2("ddate")) Then
-
+                    ddate = Nothing
                 Else
                     ddate = sqlreader2("ddate")
                 End If
 
                 If IsDBNull(sqlreader2("Action")) Then
-
+                    Action = Nothing
                 Else
                     Action = sqlreader2("Action")
                 End If
 
                 If IsDBNull(sqlreader2("access_code")) Then
-
+                    access_code = Nothing
                 Else
                     access_code = sqlreader2("access_code")
                 End If
 
                 If IsDBNull(sqlreader2("module_name")) Then
-
+                    module_name = Nothing
                 Else
                     module_name = sqlreader2("module_name")
                 End If
 
                 If IsDBNull(sqlreader2("module_description")) Then
-
+                    module_description = Nothing
                 Else
                     module_description = sqlreader2("module_description")
                 End If
 
                 If IsDBNull(sqlreader2("access_level")) Then
-
+                    access_level = Nothing
                 Else
                     access_level = sqlreader2("access_level")
                 End If
 
                 If IsDBNull(sqlreader2("internet")) Then
-
+                    internet = Nothing
                 Else
                     internet = sqlreader2("internet")
                 End If
@@ -300,11 +299,11 @@ Partial Public Class Form1
             Dim sqlreader3 As SqlDataReader
             cn3 = New SqlConnection(connection_setting("sql.example/appdb"))
             cn3.Open()
-            ' This picks remote review rows whose access_level does not contain the ucn text, plus
-            ' rows with no access_level. With ucn "B2", a row holding "A1 B2" is skipped and a row
-            ' holding "A1" is copied. With ucn empty the pattern becomes '%%', which every
-            ' non-null value matches, so only NULL access_level rows come back.
-            Dim str3 As String = "select * from access_control_review where companyxid =@companyxid and  (access_level NOT LIKE '%' + @ucn + '%' OR access_level IS NULL)"
+            ' This picks remote review rows whose access_level does not hold the ucn text as one of
+            ' its space-separated words, plus rows with no access_level. With ucn "B2", a row
+            ' holding "A1 B2" is skipped and rows holding "A1" or "A1 B22" are copied. With ucn
+            ' empty only NULL access_level rows come back.
+            Dim str3 As String = "select * from access_control_review where companyxid =@companyxid and  ((' ' + access_level + ' ' NOT LIKE '% ' + @ucn + ' %' AND @ucn <> '') OR access_level IS NULL)"
             sqlcmd3 = New SqlCommand(str3, cn3)
             sqlcmd3.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
             sqlcmd3.Parameters.AddWithValue("@ucn", If(ucn.Text, ""))
@@ -312,90 +311,90 @@ Partial Public Class Form1
             ' statement inside it uses a separate connection.
             sqlreader3 = sqlcmd3.ExecuteReader
             While sqlreader3.Read
-                ' NULL columns keep the previous row's value here too, and Nothing becomes an
-                ' empty string in the insert.
+                ' A NULL column sets the field to Nothing here too, and Nothing becomes an empty
+                ' string in the insert.
                 If IsDBNull(sqlreader3("sn")) Then
-
+                    ac_sn = Nothing
                 Else
                     ac_sn = sqlreader3("sn")
                 End If
 
                 If IsDBNull(sqlreader3("companyxid")) Then
-
+                    ac_companyxid = Nothing
                 Else
                     ac_companyxid = sqlreader3("companyxid")
                 End If
 
                 If IsDBNull(sqlreader3("companyx")) Then
-
+                    ac_companyx = Nothing
                 Else
                     ac_companyx = sqlreader3("companyx")
                 End If
 
                 If IsDBNull(sqlreader3("companyxgroup")) Then
-
+                    ac_companyxgroup = Nothing
                 Else
                     ac_companyxgroup = sqlreader3("companyxgroup")
                 End If
 
                 If IsDBNull(sqlreader3("access")) Then
-
+                    ac_access = Nothing
                 Else
                     ac_access = sqlreader3("access")
                 End If
 
                 If IsDBNull(sqlreader3("select_company")) Then
-
+                    ac_select_company = Nothing
                 Else
                     ac_select_company = sqlreader3("select_company")
                 End If
 
                 If IsDBNull(sqlreader3("select_user")) Then
-
+                    ac_select_user = Nothing
                 Else
                     ac_select_user = sqlreader3("select_user")
                 End If
 
 
                 If IsDBNull(sqlreader3("access_type")) Then
-
+                    ac_access_type = Nothing
                 Else
                     ac_access_type = sqlreader3("access_type")
                 End If
 
                 If IsDBNull(sqlreader3("access_level")) Then
-
+                    ac_access_level = Nothing
                 Else
                     ac_access_level = sqlreader3("access_level")
                 End If
 
 
                 If IsDBNull(sqlreader3("access_code")) Then
-
+                    ac_access_code = Nothing
                 Else
                     ac_access_code = sqlreader3("access_code")
                 End If
 
                 If IsDBNull(sqlreader3("module_name")) Then
-
+                    ac_module_name = Nothing
                 Else
                     ac_module_name = sqlreader3("module_name")
                 End If
 
                 If IsDBNull(sqlreader3("transaction_description")) Then
-
+                    ac_transaction_description = Nothing
                 Else
                     ac_transaction_description = sqlreader3("transaction_description")
                 End If
 
                 If IsDBNull(sqlreader3("transaction_page")) Then
-
+                    ac_transaction_page = Nothing
                 Else
                     ac_transaction_page = sqlreader3("transaction_page")
                 End If
 
                 If IsDBNull(sqlreader3("sub_module")) Then
-
+                    ac_sub_module = Nothing
                 Else
                     ac_sub_module = sqlreader3("sub_module")
                 End If
@@ -407,8 +406,8 @@ Partial Public Class Form1
                 Dim str31 As String = "delete from access_control_review where companyxid =@companyxid and transaction_description =@transaction_description and username =@username "
                 Dim cmd31 As SqlCommand = New SqlCommand(str31, cn31)
                 cmd31.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
-                cmd31.Parameters.AddWithValue("@transaction_description", If(transaction_description, ""))
-                cmd31.Parameters.AddWithValue("@username", If(username, ""))
+                cmd31.Parameters.AddWithValue("@transaction_description", If(ac_transaction_description, ""))
+                cmd31.Parameters.AddWithValue("@username", sqlreader3("username"))
                 cmd31.ExecuteNonQuery()
                 cmd31.CommandTimeout = 0
                 cn31.Dispose()
@@ -441,12 +440,12 @@ Partial Public Class Form1
                 Dim sqlreader32 As SqlDataReader
                 cn32 = New SqlConnection(connection_setting("sql.example/appdb"))
                 cn32.Open()
-                Dim str32 As String = "update access_control_review set internet=@internet where sn =@sn "
+                Dim str32 As String = "update access_control_review set access_level=@access_level where sn =@sn "
                 sqlcmd32 = New SqlCommand(str32, cn32)
-                ' The remote row is stamped with varinternet, a space and the row's access_level.
-                ' With varinternet "X" and access_level "A1" the value is "X A1". A Nothing
-                ' varinternet counts as an empty string here, giving " A1".
-                sqlcmd32.Parameters.AddWithValue("@internet", varinternet & " " & ac_access_level)
+                ' The remote row's access_level gets a space and the ucn text added, so the select
+                ' above skips it next time. With access_level "A1" and ucn "B2" the value is
+                ' "A1 B2"; a NULL access_level gives " B2".
+                sqlcmd32.Parameters.AddWithValue("@access_level", ac_access_level & " " & ucn.Text)
                 sqlcmd32.Parameters.AddWithValue("@sn", If(ac_sn, ""))
                 sqlcmd32.ExecuteNonQuery()
                 sqlcmd32.CommandTimeout = 0
@@ -477,90 +476,90 @@ Partial Public Class Form1
             sqlcmd2.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
             sqlreader2 = sqlcmd2.ExecuteReader
             While sqlreader2.Read
-                ' NULL columns keep the previous row's value, and Nothing becomes an empty string
-                ' in the insert.
+                ' A NULL column sets the field to Nothing, and Nothing becomes an empty string in
+                ' the insert.
                 If IsDBNull(sqlreader2("sn")) Then
-
+                    ac_sn = Nothing
                 Else
                     ac_sn = sqlreader2("sn")
                 End If
 
                 If IsDBNull(sqlreader2("companyxid")) Then
-
+                    ac_companyxid = Nothing
                 Else
                     ac_companyxid = sqlreader2("companyxid")
                 End If
 
                 If IsDBNull(sqlreader2("companyx")) Then
-
+                    ac_companyx = Nothing
                 Else
                     ac_companyx = sqlreader2("companyx")
                 End If
 
                 If IsDBNull(sqlreader2("companyxgroup")) Then
-
+                    ac_companyxgroup = Nothing
                 Else
                     ac_companyxgroup = sqlreader2("companyxgroup")
                 End If
 
                 If IsDBNull(sqlreader2("access")) Then
-
+                    ac_access = Nothing
                 Else
                     ac_access = sqlreader2("access")
                 End If
 
                 If IsDBNull(sqlreader2("select_company")) Then
-
+                    ac_select_company = Nothing
                 Else
                     ac_select_company = sqlreader2("select_company")
                 End If
 
                 If IsDBNull(sqlreader2("select_user")) Then
-
+                    ac_select_user = Nothing
                 Else
                     ac_select_user = sqlreader2("select_user")
                 End If
 
 
                 If IsDBNull(sqlreader2("access_type")) Then
-
+                    ac_access_type = Nothing
                 Else
                     ac_access_type = sqlreader2("access_type")
                 End If
 
                 If IsDBNull(sqlreader2("access_level")) Then
-
+                    ac_access_level = Nothing
                 Else
                     ac_access_level = sqlreader2("access_level")
                 End If
 
 
                 If IsDBNull(sqlreader2("access_code")) Then
-
+                    ac_access_code = Nothing
                 Else
                     ac_access_code = sqlreader2("access_code")
                 End If
 
                 If IsDBNull(sqlreader2("module_name")) Then
-
+                    ac_module_name = Nothing
                 Else
                     ac_module_name = sqlreader2("module_name")
                 End If
 
                 If IsDBNull(sqlreader2("transaction_description")) Then
-
+                    ac_transaction_description = Nothing
                 Else
                     ac_transaction_description = sqlreader2("transaction_description")
                 End If
 
                 If IsDBNull(sqlreader2("transaction_page")) Then
-
+                    ac_transaction_page = Nothing
                 Else
                     ac_transaction_page = sqlreader2("transaction_page")
                 End If
 
                 If IsDBNull(sqlreader2("sub_module")) Then
-
+                    ac_sub_module = Nothing
                 Else
                     ac_sub_module = sqlreader2("sub_module")
                 End If
@@ -573,8 +572,8 @@ Partial Public Class Form1
                 Dim str31 As String = "delete from access_control_review where companyxid =@companyxid and transaction_description =@transaction_description and username =@username "
                 Dim cmd31 As SqlCommand = New SqlCommand(str31, cn31)
                 cmd31.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
-                cmd31.Parameters.AddWithValue("@transaction_description", If(transaction_description, ""))
-                cmd31.Parameters.AddWithValue("@username", If(username, ""))
+                cmd31.Parameters.AddWithValue("@transaction_description", If(ac_transaction_description, ""))
+                cmd31.Parameters.AddWithValue("@username", sqlreader2("username"))
                 cmd31.ExecuteNonQuery()
                 cmd31.CommandTimeout = 0
                 cn31.Dispose()
@@ -608,7 +607,7 @@ Partial Public Class Form1
                 Dim sqlreader32 As SqlDataReader
                 cn32 = New SqlConnection(Class1.strconnection)
                 cn32.Open()
-                Dim str32 As String = "update password Set internet='done' where sn =@sn"
+                Dim str32 As String = "update access_control_review Set access_level='done' where sn =@sn"
                 sqlcmd32 = New SqlCommand(str32, cn32)
                 sqlcmd32.Parameters.AddWithValue("@sn", If(ac_sn, ""))
                 sqlcmd32.ExecuteNonQuery()

@@ -17,7 +17,7 @@ Partial Public Class Form1
             Dim cmd As SqlCommand
             Dim dr As SqlDataReader
 
-            sql = "select * from password where companyxid =@companyxid and  (internet NOT LIKE '%' + @ucn + '%' OR internet IS NULL)"
+            sql = "select * from password where companyxid =@companyxid and  ((' ' + internet + ' ' NOT LIKE '% ' + @ucn + ' %' AND @ucn <> '') OR internet IS NULL)"
 
             cmd = New SqlCommand(sql, cn)
             cmd.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
@@ -26,7 +26,7 @@ Partial Public Class Form1
 
             While (dr.Read = True)
                 If IsDBNull(dr.Item("sn")) Then
-
+                    cmsnluser2 = Nothing
                 Else
                     cmsnluser2 = dr("sn")
                 End If
@@ -37,127 +37,127 @@ Partial Public Class Form1
                 End If
 
                 If IsDBNull(dr.Item("companyx")) Then
-
+                    companyx = Nothing
                 Else
                     companyx = dr("companyx")
                 End If
                 If IsDBNull(dr.Item("companyxgroup")) Then
-
+                    companyxgroup = Nothing
                 Else
                     companyxgroup = dr("companyxgroup")
                 End If
                 If IsDBNull(dr.Item("access")) Then
-
+                    access = Nothing
                 Else
                     access = dr("access")
                 End If
                 If IsDBNull(dr.Item("access_type")) Then
-
+                    access_type = Nothing
                 Else
                     access_type = dr("access_type")
                 End If
                 If IsDBNull(dr.Item("transaction_description")) Then
-
+                    transaction_description = Nothing
                 Else
                     transaction_description = dr("transaction_description")
                 End If
                 If IsDBNull(dr.Item("transaction_page")) Then
-
+                    transaction_page = Nothing
                 Else
                     transaction_page = dr("transaction_page")
                 End If
                 If IsDBNull(dr.Item("sub_module")) Then
-
+                    sub_module = Nothing
                 Else
                     sub_module = dr("sub_module")
                 End If
                 If IsDBNull(dr.Item("last_module")) Then
-
+                    last_module = Nothing
                 Else
                     last_module = dr("last_module")
                 End If
                 If IsDBNull(dr.Item("select_company")) Then
-
+                    select_company = Nothing
                 Else
                     select_company = dr("select_company")
                 End If
                 If IsDBNull(dr.Item("fileno")) Then
-
+                    fileno = Nothing
                 Else
                     fileno = dr("fileno")
                 End If
                 If IsDBNull(dr.Item("username")) Then
-
+                    username = Nothing
                 Else
                     username = dr("username")
                 End If
                 If IsDBNull(dr.Item("password")) Then
-
+                    password.Text = ""
                 Else
                     password.Text = dr("password")
                 End If
                 If IsDBNull(dr.Item("Type")) Then
-
+                    [Type] = Nothing
                 Else
                     [Type] = dr("Type")
                 End If
                 If IsDBNull(dr.Item("moudle")) Then
-
+                    moudle = Nothing
                 Else
                     moudle = dr("moudle")
                 End If
                 If IsDBNull(dr.Item("keyid")) Then
-
+                    keyid = Nothing
                 Else
                     keyid = dr("keyid")
                 End If
                 If IsDBNull(dr.Item("keyname")) Then
-
+                    keyname = Nothing
                 Else
                     keyname = dr("keyname")
                 End If
                 If IsDBNull(dr.Item("logintime")) Then
-
+                    logintime = Nothing
                 Else
                     logintime = dr("logintime")
                 End If
                 If IsDBNull(dr.Item("logouttime")) Then
-
+                    logouttime = Nothing
                 Else
                     logouttime = dr("logouttime")
                 End If
                 If IsDBNull(dr.Item("ddate")) Then
-
+                    ddate = Nothing
                 Else
                     ddate = dr("ddate")
                 End If
                 If IsDBNull(dr.Item("Action")) Then
-
+                    Action = Nothing
                 Else
                     Action = dr("Action")
                 End If
                 If IsDBNull(dr.Item("access_code")) Then
-
+                    access_code = Nothing
                 Else
                     access_code = dr("access_code")
                 End If
                 If IsDBNull(dr.Item("module_name")) Then
-
+                    module_name = Nothing
                 Else
                     module_name = dr("module_name")
                 End If
                 If IsDBNull(dr.Item("module_description")) Then
-
+                    module_description = Nothing
                 Else
                     module_description = dr("module_description")
                 End If
                 If IsDBNull(dr.Item("access_level")) Then
-
+                    access_level = Nothing
                 Else
                     access_level = dr("access_level")
                 End If
                 If IsDBNull(dr.Item("internet")) Then
-
+                    internet = Nothing
                 Else
                     internet = dr("internet")
                 End If
@@ -226,10 +226,11 @@ Partial Public Class Form1
                 Dim cmd3 As SqlCommand
                 sql3 = "update password set internet=@internet where sn =@sn "
                 cmd3 = New SqlCommand(sql3, cn3)
-                cmd3.Parameters.AddWithValue("@internet", varinternet & " " & ucn.Text)
+                cmd3.Parameters.AddWithValue("@internet", internet & " " & ucn.Text)
                 cmd3.Parameters.AddWithValue("@sn", If(cmsnluser2, ""))
                 cmd3.ExecuteNonQuery()
                 cmd3.CommandTimeout = 0
+                cn3.Dispose()
 
             End While
             cn.Dispose()
@@ -276,7 +277,7 @@ Partial Public Class Form1
                 Else
                     Dim varinternet As String
                     varinternet = dr("internet")
-                    If InStr(varinternet, ucn.Text) Then
+                    If InStr(" " & varinternet & " ", " " & ucn.Text & " ") > 0 OrElse ucn.Text = "" Then
                     Else
                         downloading_user_main()
 
@@ -284,6 +285,7 @@ Partial Public Class Form1
                 End If
 
             End While
+            cn.Dispose()
         Catch ex As Exception
 
         End Try
@@ -308,7 +310,7 @@ Partial Public Class Form1
             While (dr.Read = True)
 
                 If IsDBNull(dr.Item("sn")) Then
-
+                    sn2 = Nothing
                 Else
                     sn2 = dr("sn")
                 End If
@@ -321,127 +323,127 @@ Partial Public Class Form1
                 End If
 
                 If IsDBNull(dr.Item("companyx")) Then
-
+                    companyx = Nothing
                 Else
                     companyx = dr("companyx")
                 End If
                 If IsDBNull(dr.Item("companyxgroup")) Then
-
+                    companyxgroup = Nothing
                 Else
                     companyxgroup = dr("companyxgroup")
                 End If
                 If IsDBNull(dr.Item("access")) Then
-
+                    access = Nothing
                 Else
                     access = dr("access")
                 End If
                 If IsDBNull(dr.Item("access_type")) Then
-
+                    access_type = Nothing
                 Else
                     access_type = dr("access_type")
                 End If
                 If IsDBNull(dr.Item("transaction_description")) Then
-
+                    transaction_description = Nothing
                 Else
                     transaction_description = dr("transaction_description")
                 End If
                 If IsDBNull(dr.Item("transaction_page")) Then
-
+                    transaction_page = Nothing
                 Else
                     transaction_page = dr("transaction_page")
                 End If
                 If IsDBNull(dr.Item("sub_module")) Then
-
+                    sub_module = Nothing
                 Else
                     sub_module = dr("sub_module")
                 End If
                 If IsDBNull(dr.Item("last_module")) Then
-
+                    last_module = Nothing
                 Else
                     last_module = dr("last_module")
                 End If
                 If IsDBNull(dr.Item("select_company")) Then
-
+                    select_company = Nothing
                 Else
                     select_company = dr("select_company")
                 End If
                 If IsDBNull(dr.Item("fileno")) Then
-
+                    fileno = Nothing
                 Else
                     fileno = dr("fileno")
                 End If
                 If IsDBNull(dr.Item("username")) Then
-
+                    username = Nothing
                 Else
                     username = dr("username")
                 End If
                 If IsDBNull(dr.Item("password")) Then
-
+                    password.Text = ""
                 Else
                     password.Text = dr("password")
                 End If
                 If IsDBNull(dr.Item("Type")) Then
-
+                    [Type] = Nothing
                 Else
                     [Type] = dr("Type")
                 End If
                 If IsDBNull(dr.Item("moudle")) Then
-
+                    moudle = Nothing
                 Else
                     moudle = dr("moudle")
                 End If
                 If IsDBNull(dr.Item("keyid")) Then
-
+                    keyid = Nothing
                 Else
                     keyid = dr("keyid")
                 End If
                 If IsDBNull(dr.Item("keyname")) Then
-
+                    keyname = Nothing
                 Else
                     keyname = dr("keyname")
                 End If
                 If IsDBNull(dr.Item("logintime")) Then
-
+                    logintime = Nothing
                 Else
                     logintime = dr("logintime")
                 End If
                 If IsDBNull(dr.Item("logouttime")) Then
-
+                    logouttime = Nothing
                 Else
                     logouttime = dr("logouttime")
                 End If
                 If IsDBNull(dr.Item("ddate")) Then
-
+                    ddate = Nothing
                 Else
                     ddate = dr("ddate")
                 End If
                 If IsDBNull(dr.Item("Action")) Then
-
+                    Action = Nothing
                 Else
                     Action = dr("Action")
                 End If
                 If IsDBNull(dr.Item("access_code")) Then
-
+                    access_code = Nothing
                 Else
                     access_code = dr("access_code")
                 End If
                 If IsDBNull(dr.Item("module_name")) Then
-
+                    module_name = Nothing
                 Else
                     module_name = dr("module_name")
                 End If
                 If IsDBNull(dr.Item("module_description")) Then
-
+                    module_description = Nothing
                 Else
                     module_description = dr("module_description")
                 End If
                 If IsDBNull(dr.Item("access_level")) Then
-
+                    access_level = Nothing
                 Else
                     access_level = dr("access_level")
                 End If
                 If IsDBNull(dr.Item("internet")) Then
-
+                    internet = Nothing
                 Else
                     internet = dr("internet")
                 End If
@@ -531,8 +533,9 @@ Partial Public Class Form1
                     cmd4.Parameters.AddWithValue("@sn", If(snluser, ""))
                     cmd4.ExecuteNonQuery()
                     cmd4.CommandTimeout = 0
-
+                    cn4.Dispose()
                 End If
+                cn3.Dispose()
 
             End While
 
@@ -612,8 +615,10 @@ Partial Public Class Form1
 
                         cn2.Dispose()
                     End If
+                    cn1.Dispose()
                 End If
             End If
+            cn.Dispose()
         Catch ex As Exception
 
         End Try

@@ -80,6 +80,7 @@ Partial Public Class Form1
             sql3 = "delete from Arcadia_acct_invoice1 "
             sql2 = New SqlCommand(sql3, co3)
             sql2.ExecuteNonQuery()
+            co3.Close()
 
             Dim co As SqlConnection
             Dim sql As String
@@ -436,8 +437,8 @@ Partial Public Class Form1
         MsgBox("done")
     End Sub
     ''' <summary>
-    ''' Needs an exact match with the master password setting, trailing spaces included. Setting Checked back to
-    ''' False raises this handler again.
+    ''' Needs an exact match with the master password setting, trailing spaces included. Setting
+    ''' Checked back to False raises this handler again.
     ''' </summary>
     Private Sub new_records_CheckedChanged(sender As Object, e As EventArgs) Handles new_records.CheckedChanged
         password_panel.Visible = True
@@ -509,11 +510,11 @@ Partial Public Class Form1
             Dim ee As String
             Dim ep As SqlCommand
             co3.Open()
-            ' Step one has no companyxid filter, so other companies' 'update' rows get the tag as
-            ' well.
-            ee = "update payroll_companyinfo2 set internet=@internet where internet ='update' "
+            ' Only this company's 'update' rows get the tag, as only they are copied below.
+            ee = "update payroll_companyinfo2 set internet=@internet where companyxid =@companyxid and internet ='update' "
             ep = New SqlCommand(ee, co3)
             ep.Parameters.AddWithValue("@internet", ucn.Text)
+            ep.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
             ep.ExecuteNonQuery()
             ep.CommandTimeout = 0
             co3.Dispose()
@@ -551,10 +552,11 @@ Partial Public Class Form1
             Dim co15 As SqlConnection = New SqlConnection(strconnection)
             co15.Open()
             ' Only reached after WriteToServer succeeds. If the copy throws, the rows keep the
-            ' ucn.Text tag for the next run.
-            ee2 = "update payroll_companyinfo2 set internet='" & "done" & "' where internet =@internet "
+            ' ucn.Text tag for the next run. Only the company's rows, the ones copied, are marked.
+            ee2 = "update payroll_companyinfo2 set internet='" & "done" & "' where companyxid =@companyxid and internet =@internet "
             ep2 = New SqlCommand(ee2, co15)
             ep2.Parameters.AddWithValue("@internet", ucn.Text)
+            ep2.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
             ep2.ExecuteNonQuery()
             ep2.CommandTimeout = 0
             co15.Dispose()
@@ -578,7 +580,7 @@ Partial Public Class Form1
             Dim sql5 As SqlCommand
             co4.Open()
             sql4 = "SELECT  * FROM payroll_companyinfo2 where companyxid =@companyxid " _
-                & " and  (internet NOT LIKE '%' + @ucn + '%' OR internet IS NULL)"
+                & " and  ((' ' + internet + ' ' NOT LIKE '% ' + @ucn + ' %' AND @ucn <> '') OR internet IS NULL)"
             sql5 = New SqlCommand(sql4, co4)
             sql5.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
             sql5.Parameters.AddWithValue("@ucn", ucn.Text)

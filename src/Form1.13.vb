@@ -289,15 +289,18 @@ Partial Public Class Form1
                     End If
 
                 End If
+                cnn4.Close()
                 ' The last_dgroup value from the header is compared with the count of this
                 ' invoice's not-printed lines. The invoice is staged only when the two match.
                 ' Otherwise the cursor moves past it and the search runs again. For example, a
                 ' header at sn 40 with last_dgroup 3 and 2 lines counted gives forloopthrough 41,
-                ' so the next query starts above sn 41. Each skipped invoice adds one nested call.
+                ' so the next query starts above sn 41. Each skipped invoice adds one nested call,
+                ' after this call's connection is closed.
                 If forcount1 = forcount2 Then
 
                 Else
                     forloopthrough = forloopthrough + forcount2 - 1
+                    cnn2.Close()
                     main_print()
                     Exit Sub
                 End If
@@ -313,6 +316,7 @@ Partial Public Class Form1
                 Dim cmd22 As SqlCommand
                 cmd22 = New SqlCommand(sql22, cnn22)
                 cmd22.ExecuteNonQuery()
+                cnn22.Close()
 
 
 
@@ -443,13 +447,13 @@ Partial Public Class Form1
             connote45435.Open()
 
             Dim sqlon24 As String
-            ' This update has no companyxid filter, so every local journal row carrying this ucn
-            ' is marked done, whatever its company. An exception earlier in the method skips it,
-            ' and those rows stay claimed.
-            sqlon24 = "update account_generaljournal set internet='done' where internet =@ucn "
+            ' Marks done the rows of the company that carry this ucn, the ones copied above. An
+            ' exception earlier in the method skips it, and those rows stay claimed.
+            sqlon24 = "update account_generaljournal set internet='done' where companyxid =@companyxid and internet =@ucn "
             Dim cmdon24 As SqlCommand
             cmdon24 = New SqlCommand(sqlon24, connote45435)
             cmdon24.Parameters.AddWithValue("@ucn", ucn.Text)
+            cmdon24.Parameters.AddWithValue("@companyxid", If(varcompanyxid2_upload_transaction, ""))
             cmdon24.ExecuteNonQuery()
             cmdon24.CommandTimeout = 0
 
@@ -474,10 +478,10 @@ Partial Public Class Form1
                 con22222.Open()
                 Dim cmds As System.Data.SqlClient.SqlCommand
                 Dim myreaders As System.Data.SqlClient.SqlDataReader
-                ' Finds one online row this terminal has not yet taken, meaning its internet text
-                ' does not contain ucn. Because this is a substring match, a code contained in
-                ' another, such as T1 inside T12, counts as already present.
-                Dim sqls As String = "SELECT  * FROM arcadia_acct_invoice3_stock_deleted where companyxid =@companyxid and  (internet NOT LIKE '%' + @ucn + '%' OR internet IS NULL)"
+                ' Finds one online row this terminal has not yet taken, meaning ucn is not one of
+                ' the space-separated words of its internet text. A code contained in another,
+                ' such as T1 inside T12, does not count as present.
+                Dim sqls As String = "SELECT  * FROM arcadia_acct_invoice3_stock_deleted where companyxid =@companyxid and  ((' ' + internet + ' ' NOT LIKE '% ' + @ucn + ' %' AND @ucn <> '') OR internet IS NULL)"
                 cmds = New SqlCommand(sqls, con22222)
                 cmds.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                 cmds.Parameters.AddWithValue("@ucn", ucn.Text)
@@ -487,14 +491,15 @@ Partial Public Class Form1
                 If myreaders.Read Then
 
 
-                    forglobalucn = myreaders("internet")
+                    forglobalucn = If(IsDBNull(myreaders("internet")), "", myreaders("internet"))
                     Using Connection3 As New SqlConnection(connection_setting("db.example/app_db"))
                         Connection3.Open()
-                        ' Claims up to 200 online rows that share the internet value just read.
+                        ' Claims up to 200 online rows that share the internet value just read (a
+                        ' NULL one counting as empty).
                         ' forload gets ucn, and ucn is appended after two spaces, so internet "T1"
                         ' becomes "T1  T2" for terminal T2. Other terminals still see these rows,
                         ' because their own code is not in the text.
-                        Using command3 As New SqlCommand("update TOP(200) arcadia_acct_invoice3_stock_deleted set  forload=@ucn,internet=@newinternet where companyxid =@companyxid and internet=@oldinternet", Connection3)
+                        Using command3 As New SqlCommand("update TOP(200) arcadia_acct_invoice3_stock_deleted set  forload=@ucn,internet=@newinternet where companyxid =@companyxid and isnull(internet,'')=@oldinternet", Connection3)
                             command3.Parameters.AddWithValue("@ucn", ucn.Text)
                             command3.Parameters.AddWithValue("@newinternet", forglobalucn & "  " & ucn.Text)
                             command3.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
@@ -585,19 +590,19 @@ Partial Public Class Form1
 
                 Dim cmds As System.Data.SqlClient.SqlCommand
                 Dim myreaders As System.Data.SqlClient.SqlDataReader
-                Dim sqls As String = "SELECT  * FROM arcadia_acct_invoice3_deleted where companyxid =@companyxid and  (internet NOT LIKE '%' + @ucn + '%' OR internet IS NULL)"
+                Dim sqls As String = "SELECT  * FROM arcadia_acct_invoice3_deleted where companyxid =@companyxid and  ((' ' + internet + ' ' NOT LIKE '% ' + @ucn + ' %' AND @ucn <> '') OR internet IS NULL)"
                 cmds = New SqlCommand(sqls, con22222)
                 cmds.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                 cmds.Parameters.AddWithValue("@ucn", ucn.Text)
                 myreaders = cmds.ExecuteReader()
                 If myreaders.Read Then
 
-                    forglobalucn = myreaders("internet")
+                    forglobalucn = If(IsDBNull(myreaders("internet")), "", myreaders("internet"))
 
 
                     Using Connection3 As New SqlConnection(connection_setting("db.example/app_db"))
                         Connection3.Open()
-                        Using command3 As New SqlCommand("update TOP(200) arcadia_acct_invoice3_deleted set  forload=@ucn,internet=@newinternet where companyxid =@companyxid and internet=@oldinternet", Connection3)
+                        Using command3 As New SqlCommand("update TOP(200) arcadia_acct_invoice3_deleted set  forload=@ucn,internet=@newinternet where companyxid =@companyxid and isnull(internet,'')=@oldinternet", Connection3)
                             command3.Parameters.AddWithValue("@ucn", ucn.Text)
                             command3.Parameters.AddWithValue("@newinternet", forglobalucn & "  " & ucn.Text)
                             command3.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))

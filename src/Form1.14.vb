@@ -153,6 +153,7 @@ Partial Public Class Form1
                 Dim stm5 As String = "delete from Arcadia_acct_invoice1 "
                 Dim cmd5 As SqlCommand = New SqlCommand(stm5, conn5)
                 cmd5.ExecuteNonQuery()
+                conn5.Close()
 
                 Dim conn6 As SqlConnection = New SqlConnection(strconnection)
                 conn6.Open()
@@ -227,11 +228,14 @@ Partial Public Class Form1
             'flagged help please do not take it off
             Dim conn6 As SqlConnection = New SqlConnection(strconnection)
             conn6.Open()
-            ' This marks every row still 'not printed', for all companies and invoices, not only
-            ' the one just printed. Whether it also matches rows stored as 'Not Printed' depends
-            ' on the column collation: a case-insensitive one matches both spellings.
-            Dim stm6 As String = "update arcadia_acct_invoice3_reprint  set printer_status ='printed' " & " where  printer_status ='not printed'"
+            ' Marks the rows of the invoice just printed, and no other, so the other pending
+            ' reprints are printed on later passes. Whether it also matches rows stored as 'Not
+            ' Printed' depends on the column collation: a case-insensitive one matches both
+            ' spellings.
+            Dim stm6 As String = "update arcadia_acct_invoice3_reprint  set printer_status ='printed' " & " where companyxid =@companyxid and invoiceno =@invoiceno and printer_status ='not printed'"
             Dim cmd6 As SqlCommand = New SqlCommand(stm6, conn6)
+            cmd6.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+            cmd6.Parameters.AddWithValue("@invoiceno", If(varinvoiceno2, ""))
             cmd6.ExecuteNonQuery()
             cmd6.CommandTimeout = 0
             conn6.Close()
@@ -553,7 +557,7 @@ Partial Public Class Form1
             Dim newData As New DataTable()
             Using remoteConnection As New SqlConnection(connection_setting("remote-sql.example/remote_db"))
                 remoteConnection.Open()
-                Using remoteCommand As New SqlCommand("select * from payroll_accountchart_accountid where companyxid =@companyxid and (pricechange NOT LIKE '%' + @ucn + '%' OR pricechange IS NULL)", remoteConnection)
+                Using remoteCommand As New SqlCommand("select * from payroll_accountchart_accountid where companyxid =@companyxid and ((' ' + pricechange + ' ' NOT LIKE '% ' + @ucn + ' %' AND @ucn <> '') OR pricechange IS NULL)", remoteConnection)
                     remoteCommand.Parameters.AddWithValue("@companyxid", varcompanyxid2_changeprice2.Trim)
                     remoteCommand.Parameters.AddWithValue("@ucn", ucn.Text)
                     Using remoteAdapter As New SqlDataAdapter(remoteCommand)

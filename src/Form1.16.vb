@@ -83,9 +83,10 @@ Partial Public Class Form1
             Dim recordinsert As SqlCommand
             Dim searchrecord As SqlDataReader
             Dim strquery2 As String
-            ' Picks remote rows for this company whose internet tag does not yet contain ucn.Text.
-            ' A row counts as fetched by this machine once that name has been appended to its tag.
-            strquery2 = "Select * from account_generaljournal where companyxid = @companyxid and  (internet NOT LIKE '%' + @ucn + '%' OR internet IS NULL)"
+            ' Picks remote rows for this company whose internet tag does not yet hold ucn.Text as
+            ' one of its space-separated words. A row counts as fetched by this machine once that
+            ' name has been appended to its tag.
+            strquery2 = "Select * from account_generaljournal where companyxid = @companyxid and  ((' ' + internet + ' ' NOT LIKE '% ' + @ucn + ' %' AND @ucn <> '') OR internet IS NULL)"
             recordinsert = New SqlCommand(strquery2, connection)
             recordinsert.Parameters.AddWithValue("@companyxid", varcompanyxid2 & "")
             recordinsert.Parameters.AddWithValue("@ucn", ucn.Text)

@@ -30,14 +30,15 @@ Partial Public Class Form1
             ' NULL is listed separately because NOT LIKE on NULL is unknown, so without it rows
             ' that no terminal has touched would be skipped. There is no ORDER BY, so the server
             ' decides which matching row comes first.
-            download_option = New SqlCommand("Select * from arcadia_acct_invoice3 where companyxid = @companyxid and  (internet NOT LIKE @internet OR internet IS NULL)", connection2)
+            download_option = New SqlCommand("Select * from arcadia_acct_invoice3 where companyxid = @companyxid and  ((' ' + internet + ' ' NOT LIKE @internet AND @ucn <> '') OR internet IS NULL)", connection2)
             ' A parameter given Nothing is sent without a value and the query fails, so Nothing
             ' becomes an empty string. That matches only rows whose companyxid is empty.
             download_option.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
-            ' The code is matched anywhere in the column, so a code of T1 also matches a value
-            ' containing T12. An empty ucn.Text gives "%%", which matches every non-null value, so
-            ' only NULL rows come back. Any % or _ typed into ucn acts as a wildcard.
-            download_option.Parameters.AddWithValue("@internet", "%" & ucn.Text & "%")
+            ' The code is matched as one of the space-separated words of the column, so a code
+            ' of T1 does not match a value holding T12. An empty ucn.Text counts as present in
+            ' every non-null value, so only NULL rows come back. Any % or _ typed into ucn acts as a wildcard.
+            download_option.Parameters.AddWithValue("@internet", "% " & ucn.Text & " %")
+            download_option.Parameters.AddWithValue("@ucn", ucn.Text)
 
             downloadreader = download_option.ExecuteReader
             ' Only the first row is handled per call, so draining the table takes one call per

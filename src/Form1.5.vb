@@ -17,10 +17,11 @@ Partial Public Class Form1
             Dim cmd0 As SqlCommand
             Dim DataReader0 As SqlDataReader
             Dim sql1 As String
-            ' A row qualifies when its internet column does not contain the ucn text, or is NULL.
+            ' A row qualifies when the ucn text is not one of the space-separated words of its
+            ' internet column, or that column is NULL.
             ' Only the first row returned is used, and there is no ORDER BY, so the server decides
             ' which pending row comes first.
-            sql1 = "Select * from arcadia_acct_invoice3_reprint where companyxid = @companyxid and  (internet NOT LIKE '%' + @ucn + '%' OR internet IS NULL)"
+            sql1 = "Select * from arcadia_acct_invoice3_reprint where companyxid = @companyxid and  ((' ' + internet + ' ' NOT LIKE '% ' + @ucn + ' %' AND @ucn <> '') OR internet IS NULL)"
             cmd0 = New SqlCommand(sql1, conn)
             ' If varcompanyxid2 is Nothing, an empty string is sent instead, so the parameter
             ' always carries a value.

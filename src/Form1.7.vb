@@ -22,10 +22,10 @@ Partial Public Class Form1
             connection.Open()
             Dim command2 As SqlCommand
             ' The internet column holds the codes of terminals that have already taken the row,
-            ' and ucn.Text is this terminal's code. Matching is by substring: with ucn.Text "T2",
-            ' a row whose internet is "T1,T3" is returned, but "T1,T2" is skipped, and so is
-            ' "T21". A NULL internet makes NOT LIKE unknown, so such rows are never returned.
-            Dim str9_9 As String = ("select * from arcadia_acct_invoice3_stock where companyxid = @companyxid and  internet NOT LIKE '%' + @internet + '%' ")
+            ' separated by spaces, and ucn.Text is this terminal's code. With ucn.Text "T2", rows
+            ' whose internet is "T1 T3" or "T21" are returned, but "T1 T2" is skipped. A NULL
+            ' internet makes NOT LIKE unknown, so such rows are never returned.
+            Dim str9_9 As String = ("select * from arcadia_acct_invoice3_stock where companyxid = @companyxid and  ' ' + internet + ' ' NOT LIKE '% ' + @internet + ' %' AND @internet <> '' ")
             command2 = New SqlCommand(str9_9, connection)
             ' If varcompanyxid2 is Nothing, the empty string is sent instead, so the parameter
             ' always carries a value.

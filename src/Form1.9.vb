@@ -310,9 +310,9 @@ Partial Public Class Form1
                 Else
 
                     Dim varintery As String = Datareader1.Item("internet")
-                    ' InStr returns 0 when ucn.Text is not found, and any other value counts as
-                    ' True. The test is a plain substring search over the whole internet text.
-                    If InStr(varintery, ucn.Text) Then
+                    ' InStr returns 0 when ucn.Text is not one of the space-separated words of the
+                    ' internet text; an empty ucn.Text counts as found.
+                    If InStr(" " & varintery & " ", " " & ucn.Text & " ") > 0 OrElse ucn.Text = "" Then
                     Else
                         ' downloading_client_main catches its own exceptions, so a failed record
                         ' does not stop this loop. The next row is still checked.
@@ -563,8 +563,8 @@ Partial Public Class Form1
                     Dim sqlcommanddelete As SqlCommand
                     stringvaraactiondelete = "update arcadiaclient set internet = @internet where sn ='" & snlclient & "' "
                     sqlcommanddelete = New SqlCommand(stringvaraactiondelete, sqlconnectiondelete)
-                    ' Tags are separated by a single space. downloading_client finds them with a
-                    ' substring search, not by splitting on spaces.
+                    ' Tags are separated by a single space. downloading_client looks for this
+                    ' workstation's tag as a whole word between them.
                     sqlcommanddelete.Parameters.AddWithValue("@internet", varinternet & " " & ucn.Text)
                     sqlcommanddelete.ExecuteNonQuery()
                     sqlcommanddelete.CommandTimeout = 0
