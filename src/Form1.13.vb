@@ -81,8 +81,8 @@ Partial Public Class Form1
     Private Sub company_info_upload_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles company_info_upload.RunWorkerCompleted
         Try
             ' Restarting from its own completion keeps company_info_upload running in a continuous
-            ' loop. Any exception from the restart is swallowed.
-            company_info_upload.RunWorkerAsync()
+            ' loop while upload_company_info is ticked. Any exception from the restart is swallowed.
+            If upload_company_info.Checked Then company_info_upload.RunWorkerAsync()
         Catch ex As Exception
 
         End Try
@@ -408,8 +408,8 @@ Partial Public Class Form1
 
             Dim sqllookup_forrecount As String
             ' Selects every row still carrying ucn, not only the ones just claimed. Rows left by a
-            ' run that failed before the 'done' update are sent again, including any from batches
-            ' that run had already committed online.
+            ' run that failed before the 'done' update are sent again; the copy below is one batch,
+            ' so a failed copy had left none of them online.
             sqllookup_forrecount = "SELECT  * FROM account_generaljournal where companyxid =@companyxid and  (internet =@ucn)"
 
             Dim cmdlookup1_forrecount As SqlCommand
@@ -428,12 +428,12 @@ Partial Public Class Form1
             conionline223.Open()
 
             ' Without column mappings, SqlBulkCopy pairs columns by ordinal, so the local and
-            ' online tables must list their columns in the same order. Each batch of 100 rows is
-            ' committed on its own.
+            ' online tables must list their columns in the same order. All rows go in one batch,
+            ' which the server keeps whole or not at all.
             Using bulkCopylocal2 As SqlBulkCopy = New SqlBulkCopy(conionline223)
                 bulkCopylocal2.DestinationTableName = "account_generaljournal"
                 myreader_forrecount = cmdlookup1_forrecount.ExecuteReader()
-                bulkCopylocal2.BatchSize = "100"
+                bulkCopylocal2.BatchSize = "0"
                 bulkCopylocal2.WriteToServer(myreader_forrecount)
                 myreader_forrecount.Close()
 
@@ -734,7 +734,7 @@ Partial Public Class Form1
             Using bulkCopylocal2 As SqlBulkCopy = New SqlBulkCopy(conionline223)
                 bulkCopylocal2.DestinationTableName = "arcadia_acct_invoice3_stock_deleted"
                 myreader_forrecount = cmdlookup1_forrecount.ExecuteReader()
-                bulkCopylocal2.BatchSize = "500"
+                bulkCopylocal2.BatchSize = "0"
                 bulkCopylocal2.WriteToServer(myreader_forrecount)
 
                 myreader_forrecount.Close()

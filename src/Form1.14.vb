@@ -44,9 +44,9 @@ Partial Public Class Form1
 
                 ' Read from cmd3 and write to conn2
                 Dim reader As SqlDataReader = cmd3.ExecuteReader()
-                ' The string is converted to an integer. Rows are sent 500 at a time, so 1,250
-                ' rows go as 500, 500 and 250.
-                bulkCopy.BatchSize = "500"
+                ' The string is converted to an integer. 0 sends all rows in one batch, which the
+                ' server keeps whole or not at all.
+                bulkCopy.BatchSize = "0"
                 bulkCopy.WriteToServer(reader)
 
                 reader.Close()
@@ -407,12 +407,12 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Restarts as soon as a pass ends, so price uploads repeat for as long as the form runs, with
-    ''' no pause between passes. IsBusy is already false here, so RunWorkerAsync does not throw.
+    ''' Restarts as soon as a pass ends, so price uploads repeat for as long as chprice is ticked,
+    ''' with no pause between passes. IsBusy is already false here, so RunWorkerAsync does not throw.
     ''' </summary>
     Private Sub change_price_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles change_price.RunWorkerCompleted
         Try
-            change_price.RunWorkerAsync()
+            If chprice.Checked Then change_price.RunWorkerAsync()
         Catch ex As Exception
 
         End Try
@@ -458,11 +458,11 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Restarts immediately, as change_price does.
+    ''' Restarts immediately while chprice2 is ticked, as change_price does.
     ''' </summary>
     Private Sub change_price2_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles change_price2.RunWorkerCompleted
         Try
-            change_price2.RunWorkerAsync()
+            If chprice2.Checked Then change_price2.RunWorkerAsync()
         Catch ex As Exception
 
         End Try
@@ -630,8 +630,8 @@ Partial Public Class Form1
 
                 ' Read from cmd3 and write to conn2
                 Dim reader As SqlDataReader = cmd3.ExecuteReader()
-                ' Rows are sent 100 at a time, so 250 rows go as 100, 100 and 50.
-                bulkCopy.BatchSize = "100"
+                ' All rows go in one batch, which the server keeps whole or not at all.
+                bulkCopy.BatchSize = "0"
                 bulkCopy.WriteToServer(reader)
 
                 reader.Close()

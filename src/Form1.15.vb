@@ -206,8 +206,8 @@ Partial Public Class Form1
                         Using cmd10627261 As New SqlCommand("update top(100) payroll_accountchart_accountid set internet = 'update' where companyxid = @companyxid and (internet <>'update' OR internet IS NULL)", MyConn7)
                             cmd10627261.Parameters.Add("@companyxid", SqlDbType.VarChar).Value = If(varcompanyxid2, "")
 
-                            cmd10627261.ExecuteNonQuery()
                             cmd10627261.CommandTimeout = 0
+                            cmd10627261.ExecuteNonQuery()
                             MyConn7.Close()
 
                         End Using
@@ -216,6 +216,7 @@ Partial Public Class Form1
                 End If
 
             End If
+            cnn2.Close()
 
             ' invoice purchase
             Dim cnn4 As New SqlConnection(strconnection)
@@ -239,8 +240,8 @@ Partial Public Class Form1
                         Using cmd10627261 As New SqlCommand("update top(100) arcadia_acct_invoice3 set internet = 'update' where companyxid = @companyxid and (internet <>'update' OR internet IS NULL)", MyConn7)
                             cmd10627261.Parameters.Add("@companyxid", SqlDbType.VarChar).Value = If(varcompanyxid2, "")
 
-                            cmd10627261.ExecuteNonQuery()
                             cmd10627261.CommandTimeout = 0
+                            cmd10627261.ExecuteNonQuery()
                             MyConn7.Close()
 
                         End Using
@@ -249,6 +250,7 @@ Partial Public Class Form1
                 End If
 
             End If
+            cnn4.Close()
 
             ' end invoice purchase 
 
@@ -271,8 +273,8 @@ Partial Public Class Form1
                         Using cmd10627261 As New SqlCommand("update top(100) arcadia_acct_invoice3_stock set internet = 'update' where companyxid = @companyxid and (internet <>'update' OR internet IS NULL)", MyConn7)
                             cmd10627261.Parameters.Add("@companyxid", SqlDbType.VarChar).Value = If(varcompanyxid2, "")
 
-                            cmd10627261.ExecuteNonQuery()
                             cmd10627261.CommandTimeout = 0
+                            cmd10627261.ExecuteNonQuery()
                             MyConn7.Close()
 
                         End Using
@@ -281,6 +283,7 @@ Partial Public Class Form1
                 End If
 
             End If
+            cnn.Close()
 
             ' end invoice stock
 
@@ -328,7 +331,7 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' Pushes local stock rows for varcompanyxid2_first_stock_upload to the cloud in three steps:
-    ''' prepare locally, copy in batches of 500, then run the local status procedure.
+    ''' prepare locally, copy in one batch, then run the local status procedure.
     ''' </summary>
     Sub first_stock_upload_sub()
 
@@ -371,12 +374,14 @@ Partial Public Class Form1
                 bulkCopy.DestinationTableName = "arcadia_acct_invoice3_stock"
                 myReader = cmd.ExecuteReader()
 
-                bulkCopy.BatchSize = "500"
+                ' One batch, which the server keeps whole or not at all.
+                bulkCopy.BatchSize = "0"
                 bulkCopy.WriteToServer(myReader)
                 myReader.Close()
                 SQLConnection1.Close()
 
             End Using
+            conn2.Close()
 
             'updatestatus
             Dim conn3 As New SqlConnection(strconnection)
@@ -531,12 +536,11 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Same restart pattern, so the stock download pass repeats for as long as the application
-    ''' runs.
+    ''' Same restart pattern, so the stock download pass repeats for as long as its box is ticked.
     ''' </summary>
     Private Sub first_stock_download_bw_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles first_stock_download_bw.RunWorkerCompleted
         Try
-            first_stock_download_bw.RunWorkerAsync()
+            If check_download_stock.Checked Then first_stock_download_bw.RunWorkerAsync()
         Catch ex As Exception
 
         End Try
@@ -590,22 +594,22 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Same restart pattern for the stock upload pass.
+    ''' Same restart pattern for the stock upload pass, while its box is ticked.
     ''' </summary>
     Private Sub first_stock_upload_bw_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles first_stock_upload_bw.RunWorkerCompleted
         Try
-            first_stock_upload_bw.RunWorkerAsync()
+            If Check_upload_stock.Checked Then first_stock_upload_bw.RunWorkerAsync()
         Catch ex As Exception
 
         End Try
     End Sub
 
     ''' <summary>
-    ''' Same restart pattern for the sales upload and download passes.
+    ''' Same restart pattern for the sales upload and download passes, while their boxes are ticked.
     ''' </summary>
     Private Sub first_upload_sales_bw_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles first_upload_sales_bw.RunWorkerCompleted
         Try
-            first_upload_sales_bw.RunWorkerAsync()
+            If Check_upload_sales.Checked Then first_upload_sales_bw.RunWorkerAsync()
         Catch ex As Exception
 
         End Try
@@ -613,7 +617,7 @@ Partial Public Class Form1
 
     Private Sub first_download_sales_bw_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles first_download_sales_bw.RunWorkerCompleted
         Try
-            first_download_sales_bw.RunWorkerAsync()
+            If Check_download_sales.Checked Then first_download_sales_bw.RunWorkerAsync()
         Catch ex As Exception
 
         End Try

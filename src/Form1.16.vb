@@ -13,7 +13,8 @@ Partial Public Class Form1
         Control.CheckForIllegalCrossThreadCalls = False
         If transactions.Checked = False Then
             ' CancelAsync only requests a stop. None of the DoWork handlers shown read
-            ' CancellationPending, so a pass already running finishes.
+            ' CancellationPending, so a pass already running finishes; the chain then stops, as
+            ' it goes on only while this box is ticked.
             bgw_upload_transactions.CancelAsync()
             Dim conn3 As SqlConnection
             conn3 = New SqlConnection(strconnection)
@@ -101,103 +102,126 @@ Partial Public Class Form1
                 Else
                     trans_sn = searchrecord("sn")
                 End If
-                ' A NULL column leaves the matching trans_ field holding whatever the previous row
-                ' put there, because these fields live outside this method and are never cleared
-                ' here.
+                ' A NULL column sets the matching trans_ field to Nothing, so no value of the
+                ' previous row is carried over; & "" sends it as an empty string.
                 If IsDBNull(searchrecord("companyxid")) Then
+                    trans_companyxid = Nothing
                 Else
                     trans_companyxid = searchrecord("companyxid")
                 End If
                 If IsDBNull(searchrecord("companyx")) Then
+                    trans_companyx = Nothing
                 Else
                     trans_companyx = searchrecord("companyx")
                 End If
                 If IsDBNull(searchrecord("companyxgroup")) Then
+                    trans_companyxgroup = Nothing
                 Else
                     trans_companyxgroup = searchrecord("companyxgroup")
                 End If
                 If IsDBNull(searchrecord("what")) Then
+                    trans_what = Nothing
                 Else
                     trans_what = searchrecord("what")
                 End If
                 If IsDBNull(searchrecord("CompanyName")) Then
+                    trans_companyname = Nothing
                 Else
                     trans_companyname = searchrecord("CompanyName")
                 End If
 
                 If IsDBNull(searchrecord("codetype2")) Then
+                    trans_codetype2 = Nothing
                 Else
                     trans_codetype2 = searchrecord("codetype2")
                 End If
                 If IsDBNull(searchrecord("journaldescription")) Then
+                    trans_journaldescription = Nothing
                 Else
                     trans_journaldescription = searchrecord("journaldescription")
                 End If
                 If IsDBNull(searchrecord("reverse")) Then
+                    trans_reverse = Nothing
                 Else
                     trans_reverse = searchrecord("reverse")
                 End If
                 If IsDBNull(searchrecord("debit")) Then
+                    trans_debit = Nothing
                 Else
                     trans_debit = searchrecord("debit")
                 End If
                 If IsDBNull(searchrecord("credit")) Then
+                    trans_credit = Nothing
                 Else
                     trans_credit = searchrecord("credit")
                 End If
                 If IsDBNull(searchrecord("amount")) Then
+                    trans_amount = Nothing
                 Else
                     trans_amount = searchrecord("amount")
                 End If
                 If IsDBNull(searchrecord("glcode")) Then
+                    trans_glcode = Nothing
                 Else
                     trans_glcode = searchrecord("glcode")
                 End If
                 If IsDBNull(searchrecord("glcode2")) Then
+                    trans_glcode2 = Nothing
                 Else
                     trans_glcode2 = searchrecord("glcode2")
                 End If
                 If IsDBNull(searchrecord("accountid")) Then
+                    trans_accountid = Nothing
                 Else
                     trans_accountid = searchrecord("accountid")
                 End If
                 If IsDBNull(searchrecord("accounttype")) Then
+                    trans_accounttype = Nothing
                 Else
                     trans_accounttype = searchrecord("accounttype")
                 End If
                 If IsDBNull(searchrecord("description")) Then
+                    trans_description = Nothing
                 Else
                     trans_description = searchrecord("description")
                 End If
                 If IsDBNull(searchrecord("Type")) Then
+                    trans_type = Nothing
                 Else
                     trans_type = searchrecord("Type")
                 End If
                 If IsDBNull(searchrecord("type2")) Then
+                    trans_type2 = Nothing
                 Else
                     trans_type2 = searchrecord("type2")
                 End If
                 If IsDBNull(searchrecord("codetype")) Then
+                    trans_codetype = Nothing
                 Else
                     trans_codetype = searchrecord("codetype")
                 End If
                 If IsDBNull(searchrecord("code")) Then
+                    trans_code = Nothing
                 Else
                     trans_code = searchrecord("code")
                 End If
                 If IsDBNull(searchrecord("monthno")) Then
+                    trans_monthno = Nothing
                 Else
                     trans_monthno = searchrecord("monthno")
                 End If
                 If IsDBNull(searchrecord("dyear")) Then
+                    trans_dyear = Nothing
                 Else
                     trans_dyear = searchrecord("dyear")
                 End If
                 If IsDBNull(searchrecord("ddate")) Then
+                    trans_ddate = Nothing
                 Else
                     trans_ddate = searchrecord("ddate")
                 End If
                 If IsDBNull(searchrecord("internet")) Then
+                    trans_internet = Nothing
                 Else
                     trans_internet = searchrecord("internet")
                 End If
@@ -427,9 +451,8 @@ Partial Public Class Form1
 
                 Else
                     ' Starts the cycle bgw_reverse, bg_download_deleted_sales,
-                    ' bg_upload_deleted_stock, bg_download_deleted_stock, then bgw_reverse again.
-                    ' Each completion handler starts the next worker without looking at
-                    ' e.Cancelled.
+                    ' bg_upload_deleted_stock, bg_download_deleted_stock, then bgw_reverse again
+                    ' while this box stays ticked.
                     bgw_reverse.RunWorkerAsync()
                 End If
             End If
@@ -557,8 +580,8 @@ Partial Public Class Form1
 
                 Beep()
 
-                ' Once started, this worker restarts itself from its completion handler, so it
-                ' polls with no delay between passes.
+                ' Once started, this worker restarts itself from its completion handler while the
+                ' box stays ticked, so it polls with no delay between passes.
                 If main_reverse_deleted_transaction.IsBusy = True Then
 
                 Else
@@ -607,14 +630,15 @@ Partial Public Class Form1
                         cmd4.Parameters.Add(("@del_varinvoiceno"), SqlDbType.VarChar).Value = del_varinvoiceno
 
 
-                        ' A failure in delete_stock is swallowed here, so the deleted-stock row
-                        ' below is still marked 'deleted_in'.
+                        ' A failure in delete_stock ends the call before the deleted-stock row
+                        ' below is marked 'deleted_in', so the deletion is tried again next pass.
                         Try
                             con.Open()
 
                             cmd4.ExecuteNonQuery()
                         Catch ex As Exception
-
+                            conn.Close()
+                            Exit Sub
                         End Try
                     End Using
                 End Using
@@ -648,8 +672,8 @@ Partial Public Class Form1
     ''' supplies the mainsn and invoiceno of the invoice rows removed for varcompanyxid2.
     ''' </summary>
     Private Sub main_reverse_deleted_transaction_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles main_reverse_deleted_transaction.DoWork
+        Dim connection10 As SqlConnection = Nothing
         Try
-            Dim connection10 As SqlConnection
             connection10 = New SqlConnection(strconnection)
             connection10.Open()
             Dim recordinsert10 As SqlCommand
@@ -703,13 +727,17 @@ Partial Public Class Form1
             connection10.Close()
         Catch ex As Exception
 
+        Finally
+            ' A failed delete or update no longer leaves connection10 open.
+            If connection10 IsNot Nothing Then connection10.Close()
         End Try
 
     End Sub
 
     Private Sub main_reverse_deleted_transaction_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles main_reverse_deleted_transaction.RunWorkerCompleted
-        ' Restarts every time it completes, handling at most one deleted sale per pass.
-        main_reverse_deleted_transaction.RunWorkerAsync()
+        ' Restarts every time it completes while reverse_transaction is ticked, handling at most
+        ' one deleted sale per pass.
+        If reverse_transaction.Checked Then main_reverse_deleted_transaction.RunWorkerAsync()
     End Sub
 
     Private Sub type4x_TextChanged(sender As Object, e As EventArgs) Handles type4x.TextChanged
@@ -717,8 +745,8 @@ Partial Public Class Form1
     End Sub
 
     Private Sub first_inventory_upload_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles first_inventory_upload.DoWork
-
-        If first_inventory_upload.IsBusy = True Then
+        ' The pass is skipped while upload_inventory_new runs the same upload.
+        If upload_inventory_new.IsBusy = True Then
 
         Else
             first_upload_inventory_method()
@@ -785,7 +813,7 @@ Partial Public Class Form1
     End Sub
     ''' <summary>
     ''' Last step of the cycle; its completion handler starts bgw_reverse again unless it is already
-    ''' running.
+    ''' running or reversed_transaction_chk has been cleared.
     ''' </summary>
     Private Sub bg_download_deleted_stock_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bg_download_deleted_stock.DoWork
         Try
@@ -797,7 +825,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub bg_download_deleted_stock_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bg_download_deleted_stock.RunWorkerCompleted
-        If bgw_reverse.IsBusy = True Then
+        If bgw_reverse.IsBusy = True OrElse reversed_transaction_chk.Checked = False Then
 
         Else
             bgw_reverse.RunWorkerAsync()

@@ -76,15 +76,15 @@ Partial Public Class Form1
 
     Private Sub upload_inventory_new_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles upload_inventory_new.RunWorkerCompleted
 
-        If upload_inventory_new.IsBusy = True Then
+        If upload_inventory_new.IsBusy = True OrElse check_upload_inventory.Checked = False Then
 
             Exit Sub
 
         Else
 
             ' Restarting from the completed handler turns the worker into a continuous loop with
-            ' no pause between passes. e is not examined, so a pass that failed or was cancelled
-            ' is also followed by a restart.
+            ' no pause between passes while check_upload_inventory is ticked. e is not examined,
+            ' so a pass that failed is also followed by a restart.
             upload_inventory_new.RunWorkerAsync()
 
             Exit Sub
@@ -99,14 +99,14 @@ Partial Public Class Form1
 
     Private Sub bgw_download_transaction_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bgw_download_transaction.RunWorkerCompleted
 
-        If bgw_upload_transactions.IsBusy = True Then
+        If bgw_upload_transactions.IsBusy = True OrElse transactions.Checked = False Then
 
             Exit Sub
 
         Else
 
             ' A finished download starts the upload worker instead of restarting itself, so the
-            ' two workers run as a chain.
+            ' two workers run as a chain while transactions is ticked.
             bgw_upload_transactions.RunWorkerAsync()
 
             Exit Sub
@@ -240,9 +240,9 @@ Partial Public Class Form1
 
     Private Sub delete_stock_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles delete_stock.RunWorkerCompleted
         Try
-            ' The restart keeps the reverse-deleted-stock pass running continuously while nothing
-            ' else stops it.
-            If delete_stock.IsBusy = True Then
+            ' The restart keeps the reverse-deleted-stock pass running continuously while
+            ' reverse_sales is ticked.
+            If delete_stock.IsBusy = True OrElse reverse_sales.Checked = False Then
                 Exit Sub
             Else
                 delete_stock.RunWorkerAsync()
@@ -270,6 +270,7 @@ Partial Public Class Form1
             command.Parameters.AddWithValue("@password", txtpassword.Text & "")
             reader = command.ExecuteReader
             If reader.Read Then
+                conn.Close()
 
                 ' The prompt is shown three times. Any No stops the wipe before anything is
                 ' cancelled or deleted.
@@ -322,6 +323,7 @@ Partial Public Class Form1
                 MsgBox("SQL querry executed successfuly")
 
             End If
+            conn.Close()
 
         Catch ex As Exception
             ' The same message covers the login lookup, the cancel requests and the wipe, so it
@@ -332,7 +334,8 @@ Partial Public Class Form1
     End Sub
 
     Public Sub sendmail()
-
+        ' Set once the report has gone out, so a later failure sends it on no other port.
+        Dim sent As Boolean = False
         Try
             ' Three attempts go to the same host with SSL on: port 8889 first, then 25 in the
             ' Catch, then 587 in the inner Catch. A later port is tried only after the earlier
@@ -362,6 +365,7 @@ Partial Public Class Form1
                 'send and save message
 
                 smtp.Send(mail)
+                sent = True
                 ' MsgBox waits until the user closes it, so updatemail does not run before then.
                 MsgBox("1b")
                 updatemail()
@@ -369,7 +373,8 @@ Partial Public Class Form1
 
         Catch ex As Exception
             ' Anything thrown after smtp.Send in the first attempt, including from the message box
-            ' or updatemail, also lands here, so the same mail can be sent again on the next port.
+            ' or updatemail, also lands here; the mail already sent is not sent again.
+            If sent Then Exit Sub
             Try
                 Using smtp As New SmtpClient
                     Dim mail As New MailMessage
@@ -396,11 +401,13 @@ Partial Public Class Form1
                     'send and save message
 
                     smtp.Send(mail)
+                    sent = True
                     MsgBox("2b")
                     updatemail()
                 End Using
 
             Catch exc As Exception
+                If sent Then Exit Sub
                 ' This is the last fallback. If it also fails, the error is dropped, no report
                 ' goes out and updatemail never runs, so the mailer rows stay 'Not Sent'.
                 Try
@@ -469,8 +476,8 @@ Partial Public Class Form1
 
     Private Sub bg_low_stock_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bg_low_stock.RunWorkerCompleted
         ' The worker is already idle when this event is raised. Restarting here makes the
-        ' low-stock check run continuously.
-        bg_low_stock.RunWorkerAsync()
+        ' low-stock check run continuously while check_low_stock is ticked.
+        If check_low_stock.Checked Then bg_low_stock.RunWorkerAsync()
     End Sub
 
     Private Sub check_low_stock_CheckedChanged(sender As Object, e As EventArgs) Handles check_low_stock.CheckedChanged
@@ -686,7 +693,8 @@ Partial Public Class Form1
     End Sub
 
     Public Sub bulk_inventory_download_sub()
-
+        ' Closed in Finally, so a pass that fails leaves none of its connections open.
+        Dim conn, conn2, conn3, conninvt, connki As System.Data.SqlClient.SqlConnection
         Try
 
             ' This switch is process-wide. It stops cross-thread control access from raising an
@@ -698,7 +706,7 @@ Partial Public Class Form1
             If btn_bulk_download_inventory.Checked = True Then
 
 
-                Dim conn As New System.Data.SqlClient.SqlConnection(connection_setting("sql.example/cloud_db"))
+                conn = New System.Data.SqlClient.SqlConnection(connection_setting("sql.example/cloud_db"))
                 conn.Open()
                 Dim reader As SqlClient.SqlDataReader
                 Dim command As SqlClient.SqlCommand
@@ -759,7 +767,7 @@ Partial Public Class Form1
                         End Using
                     End If
 
-                    Dim conn2 As New System.Data.SqlClient.SqlConnection(connection_setting("sql.example/cloud_db"))
+                    conn2 = New System.Data.SqlClient.SqlConnection(connection_setting("sql.example/cloud_db"))
                     conn2.Open()
                     command2 = New SqlClient.SqlCommand("fileupload_inventory_search", conn2)
 
@@ -767,7 +775,7 @@ Partial Public Class Form1
                     command2.Parameters.Add("@CompanyXID", SqlDbType.VarChar).Value = varcompanyxid2_bulk_inventory_download_sub
                     command2.Parameters.Add("@UCN", SqlDbType.VarChar).Value = ucn.Text
 
-                    Dim conn3 As New SqlClient.SqlConnection(strconnection)
+                    conn3 = New SqlClient.SqlConnection(strconnection)
                     conn3.Open()
 
                     ' create your bulk copy object 
@@ -779,16 +787,17 @@ Partial Public Class Form1
                         copy.DestinationTableName = "payroll_accountchart_accountid"
                         reader2 = command2.ExecuteReader
                         ' The string is converted to the Integer 500. No transaction option is
-                        ' set, so batches written before a failure stay in the table and a failed
-                        ' copy leaves a partial load.
+                        ' set, so batches written before a failure stay in the table; the rows stay
+                        ' claimed and come down again on the next pass, and
+                        ' fileupload_inventoryInternet then removes the older copies.
                         copy.BatchSize = "500"
                         copy.WriteToServer(reader2)
                         reader2.Close()
                         conn3.Close()
 
                         ' The two follow-up procedures run only after WriteToServer returns. A
-                        ' copy error skips both through the Catch.
-                        Dim conninvt As New System.Data.SqlClient.SqlConnection(connection_setting("sql.example/cloud_db"))
+                        ' copy error skips both through the Catch, which writes it to the console.
+                        conninvt = New System.Data.SqlClient.SqlConnection(connection_setting("sql.example/cloud_db"))
                         conninvt.Open()
                         Dim commandinvt As SqlClient.SqlCommand
                         commandinvt = New SqlClient.SqlCommand("fileupload_inventoryForLoad", conninvt)
@@ -799,7 +808,7 @@ Partial Public Class Form1
                         commandinvt.CommandTimeout = 0
                         conninvt.Close()
 
-                        Dim connki As New SqlClient.SqlConnection(strconnection)
+                        connki = New SqlClient.SqlConnection(strconnection)
                         connki.Open()
                         commandinvt = New SqlClient.SqlCommand("fileupload_inventoryInternet", connki)
                         commandinvt.CommandType = CommandType.StoredProcedure
@@ -827,7 +836,11 @@ Partial Public Class Form1
             End If
 
         Catch ex As Exception
-
+            Console.WriteLine("An error occurred: " & ex.Message)
+        Finally
+            For Each opened In {conn, conn2, conn3, conninvt, connki}
+                If opened IsNot Nothing Then opened.Dispose()
+            Next
         End Try
 
     End Sub

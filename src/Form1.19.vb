@@ -16,12 +16,13 @@ Partial Public Class Form1
     Async Function TestSqlConnectionAsync() As Task
         Dim connection As New SqlConnection(Class1.strconnection)
 
-        ' Open runs on a thread-pool task so the UI thread is not blocked while connecting.
-        Await Task.Run(Sub()
-                           connection.Open()
-                       End Sub)
-
         Try
+            ' Open runs on a thread-pool task so the UI thread is not blocked while connecting; a
+            ' server that cannot be reached is reported by the Catch below.
+            Await Task.Run(Sub()
+                               connection.Open()
+                           End Sub)
+
             ' Opens again only if the connection is not already open, so a successful first open
             ' is not repeated.
             If connection.State() <> ConnectionState.Open Then connection.Open()
@@ -44,8 +45,8 @@ Partial Public Class Form1
     End Function
 
     Public Async Function low_stock() As Task
+        Dim connection As SqlConnection = Nothing
         Try
-            Dim connection As SqlConnection
             Dim command As SqlCommand
             Dim reader As SqlDataReader
             Dim sql As String
@@ -78,8 +79,10 @@ Partial Public Class Form1
                     _varwarning_qty = reader("inventory_warning_qty")
                 End If
 
-                ' When description2 is null, _vardescription2 keeps the value from an earlier row.
+                ' When description2 is null, _vardescription2 is cleared, so no earlier row's
+                ' description is reported for this item.
                 If IsDBNull(reader("description2")) Then
+                    _vardescription2 = Nothing
                 Else
                     _vardescription2 = reader("description2")
                 End If
@@ -112,8 +115,8 @@ Partial Public Class Form1
 
                     Dim connection3 As New SqlConnection(Class1.strconnection)
                     connection3.Open()
-                    ' Each inserted row holds all the text gathered so far, not only this item;
-                    ' the third low item's row carries three lines.
+                    ' Each inserted row holds this item's line only: the text is cleared after
+                    ' the insert, so extractmail gathers every item once.
                     Dim sql3 = "insert into arcadia_acct_invoice3_mailer (companyxid,description2,email_status)values (@companyxid,@description2,'Not Sent')"
                     Dim command3 As New SqlCommand(sql3, connection3)
                     command3.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
@@ -121,6 +124,7 @@ Partial Public Class Form1
                     Dim reader3 As SqlDataReader = command3.ExecuteReader
                     command3.CommandTimeout = 0
                     connection3.Close()
+                    _varemailcontent = ""
                 End If
 
             Loop
@@ -135,6 +139,9 @@ Partial Public Class Form1
             End If
             _varemailcontent = ""
         Catch ex As Exception
+            Console.WriteLine("An error occurred: " & ex.Message)
+        Finally
+            If connection IsNot Nothing Then connection.Close()
         End Try
     End Function
 
@@ -185,7 +192,8 @@ Partial Public Class Form1
 
                            End Sub)
         Catch ex As Exception
-
+            ' The caller sends nothing from a batch that could not be read whole.
+            Throw
         End Try
 
     End Function

@@ -61,15 +61,16 @@ Partial Public Class Form1
         strconnection = "server=" + machinename + ";" + connection_setting("local")
     End Sub
     Public Sub uploadfile()
-        ' Every failure is swallowed, so the caller gets no signal; a pending attachment simply
-        ' stays pending.
+        ' A failure is written to the console and the caller gets no signal; a pending attachment
+        ' simply stays pending.
+        Dim connectionB As SqlConnection = Nothing
         Try
 
             ' Turns off the cross-thread check, so reading the text boxes below does not throw
             ' when this runs off the UI thread.
             Control.CheckForIllegalCrossThreadCalls = False
 
-            Dim connectionB As SqlConnection = New SqlConnection(strconnection)
+            connectionB = New SqlConnection(strconnection)
             connectionB.Open()
             Dim sqlq As String
             Dim cmd As SqlCommand
@@ -176,7 +177,9 @@ Partial Public Class Form1
                     Dim cmd2 As SqlCommand
                     Dim reader2 As SqlDataReader
 
-                    sql2 = "insert into tblProfile (type,firstname,address,amountpaid,photos,category)values (@type,@firstname,@address,@amountpaid,@photos,@category)"
+                    ' A retry of an attachment whose upload failed adds no second profile for
+                    ' the same photo.
+                    sql2 = "insert into tblProfile (type,firstname,address,amountpaid,photos,category) select @type,@firstname,@address,@amountpaid,@photos,@category where not exists (select 1 from tblProfile where photos =@photos)"
                     cmd2 = New SqlCommand(sql2, connectiongroup)
                     cmd2.Parameters.AddWithValue("@type", If(filetype, ""))
                     cmd2.Parameters.AddWithValue("@firstname", If(description2, ""))
@@ -253,7 +256,9 @@ Partial Public Class Form1
             connectionB.Dispose()
 
         Catch ex As Exception
-
+            Console.WriteLine("An error occurred: " & ex.Message)
+        Finally
+            If connectionB IsNot Nothing Then connectionB.Dispose()
         End Try
     End Sub
     Private Sub web_address_TextChanged(sender As Object, e As EventArgs)

@@ -54,10 +54,10 @@ Partial Public Class Form1
                 bc.DestinationTableName = "arcadia_acct_invoice3"
 
                 Dim dr As SqlDataReader = cmdSource.ExecuteReader
-                ' The string is converted to the Integer 100. For example, 250 tagged rows go in
-                ' three batches of 100, 100 and 50. If a later batch fails, batches already
-                ' written stay online while the local rows keep the tag.
-                bc.BatchSize = "100"
+                ' The string is converted to the Integer 0: all tagged rows go in one batch, which
+                ' the server keeps whole or not at all. So a failed copy leaves no rows online for
+                ' the next run, which sends the still-tagged rows again, to duplicate.
+                bc.BatchSize = "0"
                 bc.WriteToServer(dr)
                 dr.Close()
                 srcConnection.Close()
@@ -124,7 +124,7 @@ Partial Public Class Form1
                 bc.DestinationTableName = "arcadia_acct_invoice3_reprint"
 
                 Dim dr As SqlDataReader = cmdSource.ExecuteReader
-                bc.BatchSize = "100"
+                bc.BatchSize = "0"
                 bc.WriteToServer(dr)
                 dr.Close()
                 srcConnection.Close()
@@ -187,7 +187,7 @@ Partial Public Class Form1
                 bc.DestinationTableName = "arcadia_acct_invoice3_stock"
 
                 Dim dr As SqlDataReader = cmdSource.ExecuteReader
-                bc.BatchSize = "100"
+                bc.BatchSize = "0"
                 bc.WriteToServer(dr)
                 dr.Close()
                 srcConnection.Close()
@@ -415,11 +415,14 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
 
     ''' <summary>
     ''' Lowers the item's stock by the sold quantity, inserts the sale locally as already sent, then
-    ''' sets the online row's internet value.
+    ''' sets the online row's internet value. The stock update and the insert share one local
+    ''' transaction, so an insert that fails leaves the stock as it was.
     ''' </summary>
     Sub update_inventory_qty_and_insert_sales()
+        Dim connection2 As New SqlClient.SqlConnection(strconnection)
         Try
-
+            connection2.Open()
+            Dim sale As SqlClient.SqlTransaction = connection2.BeginTransaction()
 
             ' With no quantity, the stock update is skipped but the sale is still inserted.
             If unitqty = "" Then
@@ -434,25 +437,18 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
                 Dim totalaq = Decimal.Subtract(totalqtyy, unitqtyy)
 
 
-                Dim connection3 As New SqlClient.SqlConnection(strconnection)
-                connection3.Open()
-
-
                 ' Every row matching both companyxid and description2 gets the same new quantity.
                 Dim SQLtot2 As String = "update payroll_accountchart_accountid set inventory_qty =@inventory_qty where companyxid =@companyxid and description2 =@description2"
-                Dim commandtot2 As New SqlClient.SqlCommand(SQLtot2, connection3)
+                Dim commandtot2 As New SqlClient.SqlCommand(SQLtot2, connection2, sale)
                 add_text_parameter(commandtot2, "@inventory_qty", CStr(totalaq))
                 add_text_parameter(commandtot2, "@companyxid", varcompanyxid2)
                 add_text_parameter(commandtot2, "@description2", description2)
                 commandtot2.ExecuteNonQuery()
                 commandtot2.CommandTimeout = 0
-                connection3.Dispose()
 
             End If
 
 
-            Dim connection2 As New SqlClient.SqlConnection(strconnection)
-            connection2.Open()
             Dim SQL As String
             ' The marker value "1/1/1900" means no end date. That variant leaves end_sales out of
             ' the column list so the column takes its table default. @end_sales is still added as
@@ -491,13 +487,15 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
                & "@time_out,@time_out_date,'done')"
             End If
 
-            Dim command As New SqlClient.SqlCommand(SQL, connection2)
+            Dim command As New SqlClient.SqlCommand(SQL, connection2, sale)
             add_sales_parameters(command)
             Dim DR As SqlClient.SqlDataReader
-            ' The insert runs when ExecuteReader is called. Disposing the connection also closes
-            ' the unread reader.
+            ' The insert runs when ExecuteReader is called. The reader is closed before the
+            ' commit.
             DR = command.ExecuteReader
             command.CommandTimeout = 50
+            DR.Close()
+            sale.Commit()
 
             connection2.Dispose()
 
@@ -518,6 +516,9 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
 
         Catch ex As Exception
 
+        Finally
+            ' Closing rolls back a transaction not committed, with the stock update in it.
+            connection2.Dispose()
         End Try
 
     End Sub
