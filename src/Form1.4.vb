@@ -14,7 +14,7 @@ Partial Public Class Form1
     ''' </summary>
     Sub downloadsales_main()
         ' Any failure, such as a connection error, a missing column or a bad conversion, falls
-        ' into the empty Catch. Nothing is reported and the record is left for a later call.
+        ' into the Catch, which writes it to the console, and the record is left for a later call.
         Try
             ' This turns off the cross-thread check for every control, so this routine can read
             ' ucn.Text when run off the UI thread.
@@ -45,9 +45,10 @@ Partial Public Class Form1
             ' record.
             If downloadreader.Read Then
 
-                ' A NULL column leaves its form field unchanged. That field then still holds
-                ' whatever an earlier record set.
+                ' A NULL column sets its form field to Nothing, so no field keeps what an earlier
+                ' record set.
                 If IsDBNull(downloadreader("sn")) Then
+                    sn2 = Nothing
                 Else
                     sn2 = downloadreader("sn")
                 End If
@@ -61,146 +62,175 @@ Partial Public Class Form1
                 End If
 
                 If IsDBNull(downloadreader("companyx")) Then
+                    companyx = Nothing
                 Else
                     companyx = downloadreader("companyx")
                 End If
 
                 If IsDBNull(downloadreader("companyxgroup")) Then
+                    companyxgroup = Nothing
                 Else
                     companyxgroup = downloadreader("companyxgroup")
                 End If
 
                 If IsDBNull(downloadreader("expensenumber")) Then
+                    expensenumber = Nothing
                 Else
                     expensenumber = downloadreader("expensenumber")
                 End If
 
                 If IsDBNull(downloadreader("inventory")) Then
+                    inventory = Nothing
                 Else
                     inventory = downloadreader("inventory")
                 End If
 
                 If IsDBNull(downloadreader("forload")) Then
+                    forload = Nothing
                 Else
                     forload = downloadreader("forload")
                 End If
 
                 If IsDBNull(downloadreader("mainsn2")) Then
+                    mainsn2 = Nothing
                 Else
                     mainsn2 = downloadreader("mainsn2")
                 End If
 
                 If IsDBNull(downloadreader("mainsn")) Then
+                    mainsn = Nothing
                 Else
                     mainsn = downloadreader("mainsn")
                 End If
 
                 If IsDBNull(downloadreader("withholding")) Then
+                    withholding = Nothing
                 Else
                     withholding = downloadreader("withholding")
                 End If
 
                 If IsDBNull(downloadreader("contactperson")) Then
+                    contactperson = Nothing
                 Else
                     contactperson = downloadreader("contactperson")
                 End If
 
                 If IsDBNull(downloadreader("picturecode")) Then
+                    picturecode = Nothing
                 Else
                     picturecode = downloadreader("picturecode")
                 End If
 
                 If IsDBNull(downloadreader("otherinvoicenumber")) Then
+                    otherinvoicenumber = Nothing
                 Else
                     otherinvoicenumber = downloadreader("otherinvoicenumber")
                 End If
 
                 If IsDBNull(downloadreader("incomedescription")) Then
+                    incomedescription = Nothing
                 Else
                     incomedescription = downloadreader("incomedescription")
                 End If
 
                 If IsDBNull(downloadreader("dmonth")) Then
+                    dmonth = Nothing
                 Else
                     dmonth = downloadreader("dmonth")
                 End If
 
                 If IsDBNull(downloadreader("dyear")) Then
+                    dyear = Nothing
                 Else
                     dyear = downloadreader("dyear")
                 End If
 
                 If IsDBNull(downloadreader("incomeaccount")) Then
+                    incomeaccount = Nothing
                 Else
                     incomeaccount = downloadreader("incomeaccount")
                 End If
 
                 If IsDBNull(downloadreader("account_type")) Then
+                    account_type = Nothing
                 Else
                     account_type = downloadreader("account_type")
                 End If
 
                 If IsDBNull(downloadreader("account_description")) Then
+                    account_description = Nothing
                 Else
                     account_description = downloadreader("account_description")
                 End If
 
                 If IsDBNull(downloadreader("account_no")) Then
+                    account_no = Nothing
                 Else
                     account_no = downloadreader("account_no")
                 End If
 
                 If IsDBNull(downloadreader("status")) Then
+                    status = Nothing
                 Else
                     status = downloadreader("status")
                 End If
 
                 If IsDBNull(downloadreader("last_item")) Then
+                    last_item = Nothing
                 Else
                     last_item = downloadreader("last_item")
                 End If
 
                 If IsDBNull(downloadreader("last_title")) Then
+                    last_title = Nothing
                 Else
                     last_title = downloadreader("last_title")
                 End If
 
                 If IsDBNull(downloadreader("last_dgroup")) Then
+                    last_dgroup = Nothing
                 Else
                     last_dgroup = downloadreader("last_dgroup")
                 End If
 
                 If IsDBNull(downloadreader("clientcode")) Then
+                    clientcode = Nothing
                 Else
                     clientcode = downloadreader("clientcode")
                 End If
 
                 If IsDBNull(downloadreader("expatriates")) Then
+                    expatriates = Nothing
                 Else
                     expatriates = downloadreader("expatriates")
                 End If
 
                 If IsDBNull(downloadreader("nationality")) Then
+                    nationality = Nothing
                 Else
                     nationality = downloadreader("nationality")
                 End If
 
                 If IsDBNull(downloadreader("subfileno")) Then
+                    subfileno = Nothing
                 Else
                     subfileno = downloadreader("subfileno")
                 End If
 
                 If IsDBNull(downloadreader("users")) Then
+                    users = Nothing
                 Else
                     users = downloadreader("users")
                 End If
 
                 If IsDBNull(downloadreader("title")) Then
+                    title = Nothing
                 Else
                     title = downloadreader("title")
                 End If
 
                 If IsDBNull(downloadreader("dgroup")) Then
+                    dgroup = Nothing
                 Else
                     dgroup = downloadreader("dgroup")
                 End If
@@ -214,132 +244,160 @@ Partial Public Class Form1
                 End If
 
                 If IsDBNull(downloadreader("unitqty")) Then
+                    unitqty = Nothing
                 Else
                     unitqty = downloadreader("unitqty")
                 End If
 
                 If IsDBNull(downloadreader("description")) Then
+                    description = Nothing
                 Else
                     description = downloadreader("description")
                 End If
 
                 If IsDBNull(downloadreader("unitprice")) Then
+                    unitprice = Nothing
                 Else
                     unitprice = downloadreader("unitprice")
                 End If
 
                 If IsDBNull(downloadreader("tax")) Then
+                    tax = Nothing
                 Else
                     tax = downloadreader("tax")
                 End If
                 If IsDBNull(downloadreader("incometype")) Then
+                    incometype = Nothing
                 Else
                     incometype = downloadreader("incometype")
                 End If
 
                 If IsDBNull(downloadreader("groupname")) Then
+                    groupname = Nothing
                 Else
                     groupname = downloadreader("groupname")
                 End If
 
                 If IsDBNull(downloadreader("amount")) Then
+                    amount = Nothing
                 Else
                     amount = downloadreader("amount")
                 End If
 
                 If IsDBNull(downloadreader("officer")) Then
+                    officer = Nothing
                 Else
                     officer = downloadreader("officer")
                 End If
 
                 If IsDBNull(downloadreader("subtotal")) Then
+                    subtotal = Nothing
                 Else
                     subtotal = downloadreader("subtotal")
                 End If
 
                 If IsDBNull(downloadreader("totalvat")) Then
+                    totalvat = Nothing
                 Else
                     totalvat = downloadreader("totalvat")
                 End If
 
                 If IsDBNull(downloadreader("amountinwords")) Then
+                    amountinwords = Nothing
                 Else
                     amountinwords = downloadreader("amountinwords")
                 End If
 
                 If IsDBNull(downloadreader("invoicenote")) Then
+                    invoicenote = Nothing
                 Else
                     invoicenote = downloadreader("invoicenote")
                 End If
 
                 If IsDBNull(downloadreader("previousbalance")) Then
+                    previousbalance = Nothing
                 Else
                     previousbalance = downloadreader("previousbalance")
                 End If
 
                 If IsDBNull(downloadreader("invoiceno")) Then
+                    invoiceno = Nothing
                 Else
                     invoiceno = downloadreader("invoiceno")
                 End If
                 If IsDBNull(downloadreader("companyname")) Then
+                    varCompanyName = Nothing
                 Else
                     varCompanyName = downloadreader("companyname")
                 End If
                 If IsDBNull(downloadreader("companyaddress")) Then
+                    companyaddress = Nothing
                 Else
                     companyaddress = downloadreader("companyaddress")
                 End If
                 If IsDBNull(downloadreader("clientname")) Then
+                    clientname = Nothing
                 Else
                     clientname = downloadreader("clientname")
                 End If
                 If IsDBNull(downloadreader("clientaddress")) Then
+                    clientaddress = Nothing
                 Else
                     clientaddress = downloadreader("clientaddress")
                 End If
                 If IsDBNull(downloadreader("unittotal")) Then
+                    unittotal = Nothing
                 Else
                     unittotal = downloadreader("unittotal")
                 End If
 
                 If IsDBNull(downloadreader("vat")) Then
+                    vat = Nothing
                 Else
                     vat = downloadreader("vat")
                 End If
 
                 If IsDBNull(downloadreader("name")) Then
+                    Namex = Nothing
                 Else
                     Namex = downloadreader("name")
                 End If
 
                 If IsDBNull(downloadreader("type")) Then
+                    Type = Nothing
                 Else
                     Type = downloadreader("type")
                 End If
 
                 If IsDBNull(downloadreader("picture")) Then
+                    picture = Nothing
                 Else
                     picture = downloadreader("picture")
                 End If
 
                 If IsDBNull(downloadreader("othernote")) Then
+                    othernote = Nothing
                 Else
                     othernote = downloadreader("othernote")
                 End If
 
                 If IsDBNull(downloadreader("tin")) Then
+                    tin = Nothing
                 Else
                     tin = downloadreader("tin")
                 End If
                 If IsDBNull(downloadreader("bankinfo")) Then
+                    bankinfo = Nothing
                 Else
                     bankinfo = downloadreader("bankinfo")
                 End If
                 If IsDBNull(downloadreader("type2")) Then
+                    type2 = Nothing
                 Else
                     type2 = downloadreader("type2")
                 End If
                 If IsDBNull(downloadreader("ddate")) Then
+                    ddate = Nothing
                 Else
                     ' Implicit conversion to String formats dates and numbers with the current
                     ' culture.
@@ -347,96 +405,115 @@ Partial Public Class Form1
                 End If
 
                 If IsDBNull(downloadreader("description2")) Then
+                    description2 = Nothing
                 Else
                     description2 = downloadreader("description2")
                 End If
 
                 If IsDBNull(downloadreader("sales_expenses")) Then
+                    sales_expenses = Nothing
                 Else
                     sales_expenses = downloadreader("sales_expenses")
                 End If
 
                 If IsDBNull(downloadreader("expenseid")) Then
+                    expenseid = Nothing
                 Else
                     expenseid = downloadreader("expenseid")
                 End If
 
                 If IsDBNull(downloadreader("expense_amount")) Then
+                    expense_amount = Nothing
                 Else
                     expense_amount = downloadreader("expense_amount")
                 End If
 
                 If IsDBNull(downloadreader("total_qty")) Then
+                    total_qty = Nothing
                 Else
                     total_qty = downloadreader("total_qty")
                 End If
 
                 If IsDBNull(downloadreader("totalpayable")) Then
+                    totalpayable = Nothing
                 Else
                     totalpayable = downloadreader("totalpayable")
                 End If
 
                 If IsDBNull(downloadreader("totalpaid")) Then
+                    totalpaid = Nothing
                 Else
                     totalpaid = downloadreader("totalpaid")
                 End If
 
                 If IsDBNull(downloadreader("balance")) Then
+                    balance = Nothing
                 Else
                     balance = downloadreader("balance")
                 End If
 
                 If IsDBNull(downloadreader("expiry_date")) Then
+                    expiry_date = Nothing
                 Else
                     expiry_date = downloadreader("expiry_date")
                 End If
 
                 If IsDBNull(downloadreader("note")) Then
+                    note = Nothing
                 Else
                     note = downloadreader("note")
                 End If
 
                 If IsDBNull(downloadreader("start_date")) Then
+                    start_date = Nothing
                 Else
                     start_date = downloadreader("start_date")
                 End If
 
                 If IsDBNull(downloadreader("client_name")) Then
+                    client_name = Nothing
                 Else
                     client_name = downloadreader("client_name")
                 End If
 
                 If IsDBNull(downloadreader("time_in")) Then
+                    time_in = Nothing
                 Else
                     time_in = downloadreader("time_in")
                 End If
 
                 If IsDBNull(downloadreader("time_out")) Then
+                    time_out = Nothing
                 Else
                     time_out = downloadreader("time_out")
                 End If
 
                 If IsDBNull(downloadreader("time_out_date")) Then
+                    time_out_date = Nothing
                 Else
                     time_out_date = downloadreader("time_out_date")
                 End If
 
                 If IsDBNull(downloadreader("end_sales")) Then
+                    end_sales = Nothing
                 Else
                     end_sales = downloadreader("end_sales")
                 End If
 
                 If IsDBNull(downloadreader("printer_status")) Then
+                    varprinter_status = Nothing
                 Else
                     varprinter_status = downloadreader("printer_status")
                 End If
 
                 If IsDBNull(downloadreader("printer")) Then
+                    varprinter = Nothing
                 Else
                     varprinter = downloadreader("printer")
                 End If
 
                 If IsDBNull(downloadreader("internet")) Then
+                    varinternet = Nothing
                 Else
                     ' This holds the same internet list the filter checked.
                     varinternet = downloadreader("internet")
@@ -447,12 +524,11 @@ Partial Public Class Form1
                 connection492lyy = New SqlConnection(Class1.strconnection)
                 connection492lyy.Open()
                 ' The online record's description2 is the key into the local account chart,
-                ' together with the company. If this record's description2 was NULL, the value
-                ' left over from an earlier record is used.
+                ' together with the company. A NULL description2 is sent as an empty string.
                 strquery492lyy = "select * from payroll_accountchart_accountid where companyxid = @companyxid and description2 = @description2"
                 recordinsert492lyy = New SqlCommand(strquery492lyy, connection492lyy)
                 recordinsert492lyy.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
-                recordinsert492lyy.Parameters.AddWithValue("@description2", description2)
+                recordinsert492lyy.Parameters.AddWithValue("@description2", If(description2, ""))
                 searchrecord492lyy = recordinsert492lyy.ExecuteReader
                 ' This is set after ExecuteReader, so it only affects later executions of this
                 ' command, not the query above.
@@ -467,7 +543,7 @@ Partial Public Class Form1
                         totalqtyy = CDec("0")
                     Else
                         ' CDec throws on text that is not a number, and that error ends the run in
-                        ' the empty Catch.
+                        ' the Catch.
                         totalqtyy = CDec(searchrecord492lyy("inventory_qty"))
                     End If
                     ' The update works from totalqtyy and the form fields loaded above, so every
@@ -478,9 +554,10 @@ Partial Public Class Form1
                 ' Closing the connection also closes searchrecord492lyy.
                 connection492lyy.Close()
             End If
+            connection2.Close()
 
         Catch ds As Exception
-
+            Console.WriteLine("An error occurred: " & ds.Message)
         End Try
 
     End Sub

@@ -269,6 +269,7 @@ Partial Public Class Form1
                 Form1_Load(sender, e)
                 WindowState = FormWindowState.Normal
             End If
+            cn15.Close()
         End If
 
     End Sub

@@ -37,24 +37,28 @@ Partial Public Class Form1
             ' is.
             If dr7_3.Read Then
 
-                ' A NULL column leaves its field unchanged, so it keeps whatever an earlier call
-                ' stored there. Only item and totalpaid are reset on NULL.
+                ' A NULL column sets its field to Nothing, so no field keeps what an earlier call
+                ' stored there; item and totalpaid get their own defaults.
                 If IsDBNull(dr7_3("companyx")) Then
+                    companyx = Nothing
                 Else
                     companyx = dr7_3("companyx")
                 End If
 
                 If IsDBNull(dr7_3("companyxid")) Then
+                    companyxid = Nothing
                 Else
                     companyxid = dr7_3("companyxid")
                 End If
 
                 If IsDBNull(dr7_3("companyxgroup")) Then
+                    companyxgroup = Nothing
                 Else
                     companyxgroup = dr7_3("companyxgroup")
                 End If
 
                 If IsDBNull(dr7_3("sn")) Then
+                    sn2x = Nothing
                 Else
                     ' The same sn value feeds both sn2x and inventory_snl.
                     sn2x = dr7_3("sn")
@@ -62,6 +66,7 @@ Partial Public Class Form1
                 End If
 
                 If IsDBNull(dr7_3("costing")) Then
+                    costingx = Nothing
                 Else
                     ' costingx is declared without a type, so it holds the column value as an
                     ' Object rather than converting it to String like the other fields.
@@ -69,136 +74,163 @@ Partial Public Class Form1
                 End If
 
                 If IsDBNull(dr7_3("expensenumber")) Then
+                    expensenumberx = Nothing
                 Else
                     expensenumberx = dr7_3("expensenumber")
                 End If
 
                 If IsDBNull(dr7_3("inventory")) Then
+                    inventoryx = Nothing
                 Else
                     inventoryx = dr7_3("inventory")
                 End If
 
                 If IsDBNull(dr7_3("forload")) Then
+                    forloadx = Nothing
                 Else
                     forloadx = dr7_3("forload")
                 End If
 
                 If IsDBNull(dr7_3("mainsn2")) Then
+                    mainsn2x = Nothing
                 Else
                     mainsn2x = dr7_3("mainsn2")
                 End If
 
                 If IsDBNull(dr7_3("mainsn")) Then
+                    mainsnx = Nothing
                 Else
                     mainsnx = dr7_3("mainsn")
                 End If
 
                 If IsDBNull(dr7_3("withholding")) Then
+                    withholdingx = Nothing
                 Else
                     withholdingx = dr7_3("withholding")
                 End If
 
                 If IsDBNull(dr7_3("contactperson")) Then
+                    contactpersonx = Nothing
                 Else
                     contactpersonx = dr7_3("contactperson")
                 End If
 
                 If IsDBNull(dr7_3("picturecode")) Then
+                    picturecodex = Nothing
                 Else
                     picturecodex = dr7_3("picturecode")
                 End If
 
                 If IsDBNull(dr7_3("otherinvoicenumber")) Then
+                    otherinvoicenumberx = Nothing
                 Else
                     otherinvoicenumberx = dr7_3("otherinvoicenumber")
                 End If
 
                 If IsDBNull(dr7_3("incomedescription")) Then
+                    incomedescriptionx = Nothing
                 Else
                     incomedescriptionx = dr7_3("incomedescription")
                 End If
 
                 If IsDBNull(dr7_3("dmonth")) Then
+                    dmonthx = Nothing
                 Else
                     dmonthx = dr7_3("dmonth")
                 End If
 
                 If IsDBNull(dr7_3("dyear")) Then
+                    dyearx = Nothing
                 Else
                     dyearx = dr7_3("dyear")
                 End If
 
                 If IsDBNull(dr7_3("incomeaccount")) Then
+                    incomeaccountx = Nothing
                 Else
                     incomeaccountx = dr7_3("incomeaccount")
                 End If
 
                 If IsDBNull(dr7_3("account_type")) Then
+                    account_typex = Nothing
                 Else
                     account_typex = dr7_3("account_type")
                 End If
 
                 If IsDBNull(dr7_3("account_description")) Then
+                    account_descriptionx = Nothing
                 Else
                     account_descriptionx = dr7_3("account_description")
                 End If
 
                 If IsDBNull(dr7_3("account_no")) Then
+                    account_nox = Nothing
                 Else
                     account_nox = dr7_3("account_no")
                 End If
 
                 If IsDBNull(dr7_3("status")) Then
+                    statusx = Nothing
                 Else
                     statusx = dr7_3("status")
                 End If
 
                 If IsDBNull(dr7_3("last_item")) Then
+                    last_itemx = Nothing
                 Else
                     last_itemx = dr7_3("last_item")
                 End If
 
                 If IsDBNull(dr7_3("last_title")) Then
+                    last_titlex = Nothing
                 Else
                     last_titlex = dr7_3("last_title")
                 End If
 
                 If IsDBNull(dr7_3("last_dgroup")) Then
+                    last_dgroupx = Nothing
                 Else
                     last_dgroupx = dr7_3("last_dgroup")
                 End If
 
                 If IsDBNull(dr7_3("clientcode")) Then
+                    clientcodex = Nothing
                 Else
                     clientcodex = dr7_3("clientcode")
                 End If
 
                 If IsDBNull(dr7_3("expatriates")) Then
+                    expatriatesx = Nothing
                 Else
                     expatriatesx = dr7_3("expatriates")
                 End If
 
                 If IsDBNull(dr7_3("nationality")) Then
+                    nationalityx = Nothing
                 Else
                     nationalityx = dr7_3("nationality")
                 End If
 
                 If IsDBNull(dr7_3("subfileno")) Then
+                    subfilenox = Nothing
                 Else
                     subfilenox = dr7_3("subfileno")
                 End If
 
                 If IsDBNull(dr7_3("users")) Then
+                    usersx = Nothing
                 Else
                     usersx = dr7_3("users")
                 End If
 
                 If IsDBNull(dr7_3("title")) Then
+                    titlex = Nothing
                 Else
                     titlex = dr7_3("title")
                 End If
 
                 If IsDBNull(dr7_3("dgroup")) Then
+                    dgroupx = Nothing
                 Else
                     dgroupx = dr7_3("dgroup")
                 End If
@@ -212,176 +244,211 @@ Partial Public Class Form1
                 End If
 
                 If IsDBNull(dr7_3("unitqty")) Then
+                    unitqtyx = Nothing
                 Else
                     unitqtyx = dr7_3("unitqty")
                 End If
 
                 If IsDBNull(dr7_3("description")) Then
+                    descriptionx = Nothing
                 Else
                     descriptionx = dr7_3("description")
                 End If
 
                 If IsDBNull(dr7_3("unitprice")) Then
+                    unitpricex = Nothing
                 Else
                     unitpricex = dr7_3("unitprice")
                 End If
 
                 If IsDBNull(dr7_3("tax")) Then
+                    taxx = Nothing
                 Else
                     taxx = dr7_3("tax")
                 End If
 
                 If IsDBNull(dr7_3("incometype")) Then
+                    incometypex = Nothing
                 Else
                     incometypex = dr7_3("incometype")
                 End If
 
                 If IsDBNull(dr7_3("groupname")) Then
+                    groupnamex = Nothing
                 Else
                     groupnamex = dr7_3("groupname")
                 End If
 
                 If IsDBNull(dr7_3("amount")) Then
+                    amountx = Nothing
                 Else
                     amountx = dr7_3("amount")
                 End If
 
                 If IsDBNull(dr7_3("officer")) Then
+                    officerx = Nothing
                 Else
                     officerx = dr7_3("officer")
                 End If
 
                 If IsDBNull(dr7_3("subtotal")) Then
+                    subtotalx = Nothing
                 Else
                     subtotalx = dr7_3("subtotal")
                 End If
 
                 If IsDBNull(dr7_3("totalvat")) Then
+                    totalvatx = Nothing
                 Else
                     totalvatx = dr7_3("totalvat")
                 End If
 
                 If IsDBNull(dr7_3("amountinwords")) Then
+                    amountinwordsx = Nothing
                 Else
                     amountinwordsx = dr7_3("amountinwords")
                 End If
 
                 If IsDBNull(dr7_3("invoicenote")) Then
+                    invoicenotex = Nothing
                 Else
                     invoicenotex = dr7_3("invoicenote")
                 End If
 
                 If IsDBNull(dr7_3("previousbalance")) Then
+                    previousbalancex = Nothing
                 Else
                     previousbalancex = dr7_3("previousbalance")
                 End If
 
                 If IsDBNull(dr7_3("invoiceno")) Then
+                    invoicenox = Nothing
                 Else
                     invoicenox = dr7_3("invoiceno")
                 End If
 
                 If IsDBNull(dr7_3("CompanyName")) Then
+                    CompanyNamex = Nothing
                 Else
                     CompanyNamex = dr7_3("CompanyName")
                 End If
 
                 If IsDBNull(dr7_3("companyaddress")) Then
+                    companyaddressx = Nothing
                 Else
                     companyaddressx = dr7_3("companyaddress")
                 End If
 
                 If IsDBNull(dr7_3("clientname")) Then
+                    clientnamex = Nothing
                 Else
                     clientnamex = dr7_3("clientname")
                 End If
 
                 If IsDBNull(dr7_3("clientaddress")) Then
+                    clientaddressx = Nothing
                 Else
                     clientaddressx = dr7_3("clientaddress")
                 End If
 
                 If IsDBNull(dr7_3("unittotal")) Then
+                    unittotalx = Nothing
                 Else
                     unittotalx = dr7_3("unittotal")
                 End If
 
                 If IsDBNull(dr7_3("vat")) Then
+                    vatx = Nothing
                 Else
                     vatx = dr7_3("vat")
                 End If
 
                 If IsDBNull(dr7_3("Name")) Then
+                    Namex = Nothing
                 Else
                     Namex = dr7_3("Name")
                 End If
 
                 If IsDBNull(dr7_3("Type")) Then
+                    Typex = Nothing
                 Else
                     Typex = dr7_3("Type")
                 End If
 
                 If IsDBNull(dr7_3("picture")) Then
+                    picturex = Nothing
                 Else
                     picturex = dr7_3("picture")
                 End If
 
                 If IsDBNull(dr7_3("othernote")) Then
+                    othernotex = Nothing
                 Else
                     othernotex = dr7_3("othernote")
                 End If
 
                 If IsDBNull(dr7_3("tin")) Then
+                    tinx = Nothing
                 Else
                     tinx = dr7_3("tin")
                 End If
 
                 If IsDBNull(dr7_3("bankinfo")) Then
+                    bankinfox = Nothing
                 Else
                     bankinfox = dr7_3("bankinfo")
                 End If
 
                 If IsDBNull(dr7_3("type2")) Then
+                    type2x = Nothing
                 Else
                     type2x = dr7_3("type2")
                 End If
 
                 If IsDBNull(dr7_3("ddate")) Then
+                    ddatex = Nothing
                 Else
                     ddatex = dr7_3("ddate")
                 End If
 
                 If IsDBNull(dr7_3("description2")) Then
+                    description2x = Nothing
                 Else
                     description2x = dr7_3("description2")
                 End If
 
                 If IsDBNull(dr7_3("expense_number")) Then
+                    expense_numberx = Nothing
                 Else
                     expense_numberx = dr7_3("expense_number")
                 End If
 
                 If IsDBNull(dr7_3("expense_amount")) Then
+                    expense_amountx = Nothing
                 Else
                     expense_amountx = dr7_3("expense_amount")
                 End If
 
                 If IsDBNull(dr7_3("total_qty")) Then
+                    total_qtyx = Nothing
                 Else
                     total_qtyx = dr7_3("total_qty")
                 End If
 
                 If IsDBNull(dr7_3("expiry_date")) Then
+                    expiry_datex = Nothing
                 Else
                     expiry_datex = dr7_3("expiry_date")
                 End If
 
                 If IsDBNull(dr7_3("expiry")) Then
+                    expiryx = Nothing
                 Else
                     expiryx = dr7_3("expiry")
                 End If
 
                 If IsDBNull(dr7_3("totalpayable")) Then
+                    totalpayablex = Nothing
                 Else
                     totalpayablex = dr7_3("totalpayable")
                 End If
@@ -394,16 +461,19 @@ Partial Public Class Form1
                 End If
 
                 If IsDBNull(dr7_3("balance")) Then
+                    balancex = Nothing
                 Else
                     balancex = dr7_3("balance")
                 End If
 
                 If IsDBNull(dr7_3("barcode")) Then
+                    barcodex = Nothing
                 Else
                     barcodex = dr7_3("barcode")
                 End If
 
                 If IsDBNull(dr7_3("internet")) Then
+                    varinternet = Nothing
                 Else
                     ' This is the row's own list of terminal codes, the column filtered on in the
                     ' query above. It goes to varinternet, not an x-suffixed field.
@@ -417,14 +487,13 @@ Partial Public Class Form1
                 connection492lyy.Open()
 
                 ' The account row is matched on the same company filter plus the invoice row's
-                ' description2. If description2 was NULL, description2x still holds its earlier
-                ' value.
+                ' description2; a NULL one is sent as an empty string.
                 strquery492lyy = "select * from payroll_accountchart_accountid where companyxid = @companyxid and description2 = @description2"
                 recordinsert492lyy = New SqlCommand(strquery492lyy, connection492lyy)
                 recordinsert492lyy.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
-                recordinsert492lyy.Parameters.AddWithValue("@description2", description2x)
-                searchrecord492lyy = recordinsert492lyy.ExecuteReader
+                recordinsert492lyy.Parameters.AddWithValue("@description2", If(description2x, ""))
                 recordinsert492lyy.CommandTimeout = 0
+                searchrecord492lyy = recordinsert492lyy.ExecuteReader
                 If searchrecord492lyy.Read Then
                     If IsDBNull(searchrecord492lyy("inventory_qty")) Then
                         ' The string "0" converts to Decimal 0, so an account with a NULL quantity
@@ -440,8 +509,9 @@ Partial Public Class Form1
                 End If
                 connection492lyy.Close()
             End If
+            connection.Close()
         Catch ex As Exception
-
+            Console.WriteLine("An error occurred: " & ex.Message)
         End Try
 
     End Sub

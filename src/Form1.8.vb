@@ -15,12 +15,15 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' Adds the queued quantity to stock, writes a local stock line already flagged 'done', then
-    ''' tags the row sn2x in the online database. No transaction spans the three steps, so any step
-    ''' that succeeds stays committed if a later one throws. The outer Catch also swallows the
-    ''' error, so the caller cannot tell how far it got.
+    ''' tags the row sn2x in the online database. The two local steps share one transaction, so a
+    ''' failed insert leaves the stock as it was; the online tag follows them. The Catch writes the
+    ''' error to the console.
     ''' </summary>
     Public Sub update_inventory_qty_and_insert_stock()
+        Dim cn2 As New SqlConnection(strconnection)
         Try
+            cn2.Open()
+            Dim stock As SqlTransaction = cn2.BeginTransaction()
             ' VB string equality treats Nothing as "", so both a missing and an empty quantity
             ' skip the stock update. The stock line below is still inserted either way.
             If unitqtyx = "" Then
@@ -32,24 +35,19 @@ Partial Public Class Form1
                 ' The new stock is the old total plus the increment. For example, totalqtyy 12 and
                 ' unitqtyx "5" give 17, which is written as the text "17".
                 Dim fieldvalue13 As Decimal = totalqtyy + unitqty3
-                Dim cn22 As New SqlConnection(strconnection)
-                cn22.Open()
                 Dim updateinventoryqty As String = "update payroll_accountchart_accountid set inventory_qty =@inventory_qty where companyxid =@companyxid and description2 =@description2"
-                Dim updateinventoryqty1 As New SqlCommand(updateinventoryqty, cn22)
+                Dim updateinventoryqty1 As New SqlCommand(updateinventoryqty, cn2, stock)
                 updateinventoryqty1.Parameters.AddWithValue("@inventory_qty", CStr(fieldvalue13))
                 updateinventoryqty1.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                 updateinventoryqty1.Parameters.AddWithValue("@description2", description2x)
                 updateinventoryqty1.ExecuteNonQuery()
                 updateinventoryqty1.CommandTimeout = 0
-                cn22.Dispose()
 
             End If
-            Dim cn2 As New SqlConnection(strconnection)
-            cn2.Open()
             ' The internet column has no parameter. It is fixed to 'done' so the new local line is
             ' never picked up as pending.
             Dim strsql2 As String = "insert into arcadia_acct_invoice3_stock (companyx,companyxid,companyxgroup,costing,expensenumber,inventory,forload,mainsn2,mainsn,withholding,contactperson,picturecode,otherinvoicenumber,incomedescription,dmonth,dyear,incomeaccount,account_type,account_description,account_no,status,last_item,last_title,last_dgroup,clientcode,expatriates,nationality,subfileno,users,title,dgroup,item,unitqty,description,unitprice,tax,incometype,groupname,amount,officer,subtotal,totalvat,amountinwords,invoicenote,previousbalance,invoiceno,CompanyName,companyaddress,clientname,clientaddress,unittotal,vat,Name,Type,picture,othernote,tin,bankinfo,type2,ddate,description2,expense_number,expense_amount,total_qty,expiry_date,expiry,totalpayable,totalpaid,balance,barcode,internet)" & "values (@companyx,@companyxid,@companyxgroup,@costing,@expensenumber,@inventory,@forload,@mainsn2,@mainsn,@withholding,@contactperson,@picturecode,@otherinvoicenumber,@incomedescription,@dmonth,@dyear,@incomeaccount,@account_type,@account_description,@account_no,@status,@last_item,@last_title,@last_dgroup,@clientcode,@expatriates,@nationality,@subfileno,@users,@title,@dgroup,@item,@unitqty,@description,@unitprice,@tax,@incometype,@groupname,@amount,@officer,@subtotal,@totalvat,@amountinwords,@invoicenote,@previousbalance,@invoiceno,@CompanyName,@companyaddress,@clientname,@clientaddress,@unittotal,@vat,@Name,@Type,@picture,@othernote,@tin,@bankinfo,@type2,@ddate,@description2,@expense_number,@expense_amount,@total_qty,@expiry_date,@expiry,@totalpayable,@totalpaid,@balance,@barcode,'done')"
-            Dim cm2 As New SqlCommand(strsql2, cn2)
+            Dim cm2 As New SqlCommand(strsql2, cn2, stock)
             cm2.Parameters.AddWithValue("@companyx", If(companyx, ""))
             cm2.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
             cm2.Parameters.AddWithValue("@companyxgroup", If(companyxgroup, ""))
@@ -127,6 +125,8 @@ Partial Public Class Form1
             ' This executes the insert. The returned reader carries no rows and is never read.
             Dim dr As SqlDataReader = cm2.ExecuteReader
             cm2.CommandTimeout = 0
+            dr.Close()
+            stock.Commit()
             cn2.Dispose()
 
             ' This updates the online copy. The row is chosen by sn2x, not by anything produced by
@@ -146,7 +146,10 @@ Partial Public Class Form1
 
 
         Catch ex As Exception
-
+            Console.WriteLine("An error occurred: " & ex.Message)
+        Finally
+            ' Closing rolls back a transaction not committed, with the stock update in it.
+            cn2.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -351,9 +354,10 @@ Partial Public Class Form1
         End Try
     End Sub
     ''' <summary>
-    ''' Handles only the first local row still marked 'update' on each call. If the online database
-    ''' has a row with the same companyxid and description2, the local row is marked 'done'.
-    ''' Otherwise it stays 'update' and the next call picks it up again.
+    ''' Goes through the local rows still marked 'update' until one has a row with the same
+    ''' companyxid and description2 online: its price and cost are written there and the local row
+    ''' is marked 'done'. A row with no online match stays 'update' for a later call, and the rows
+    ''' after it are still handled.
     ''' </summary>
     Public Sub changeinventory_price_online()
         Try
@@ -364,29 +368,28 @@ Partial Public Class Form1
             Dim cm As New SqlCommand(strsql, cn)
             cm.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
             Dim dr As SqlDataReader = cm.ExecuteReader()
-            If dr.Read Then
-                ' A DBNull column skips the assignment. The field then keeps the value from the
-                ' previous call rather than being cleared.
+            While dr.Read
+                ' A DBNull column clears the field, so no value of an earlier row is used.
                 If IsDBNull(dr("sn")) Then
-
+                    sn2 = Nothing
                 Else
                     sn2 = dr("sn")
 
                 End If
                 If IsDBNull(dr("description2")) Then
-
+                    description2 = Nothing
                 Else
                     description2 = dr("description2")
 
                 End If
                 If IsDBNull(dr("price")) Then
-
+                    price = Nothing
                 Else
                     price = dr("price")
 
                 End If
                 If IsDBNull(dr("costprice")) Then
-
+                    costprice = Nothing
                 Else
                     costprice = dr("costprice")
 
@@ -396,25 +399,34 @@ Partial Public Class Form1
                 Dim strsql1 As String = "select * from payroll_accountchart_accountid where companyxid =@companyxid and description2 =@description2 "
                 Dim cm1 As New SqlCommand(strsql1, cn1)
                 cm1.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
-                cm1.Parameters.AddWithValue("@description2", description2)
+                cm1.Parameters.AddWithValue("@description2", If(description2, ""))
                 Dim dr1 As SqlDataReader = cm1.ExecuteReader()
                 If dr1.Read Then
+                    dr1.Close()
+                    Dim price_online As New SqlCommand("update payroll_accountchart_accountid set price =@price, costprice =@costprice where companyxid =@companyxid and description2 =@description2", cn1)
+                    price_online.Parameters.AddWithValue("@price", If(price, ""))
+                    price_online.Parameters.AddWithValue("@costprice", If(costprice, ""))
+                    price_online.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                    price_online.Parameters.AddWithValue("@description2", If(description2, ""))
+                    price_online.ExecuteNonQuery()
+                    cn1.Dispose()
                     Dim cn3 As New SqlConnection(strconnection)
                     cn3.Open()
                     Dim new320 As String = "update payroll_accountchart_accountid set internet='done' where sn =@sn"
                     Dim card320 As New SqlCommand(new320, cn3)
-                    ' This targets the row by the sn just read. If that column was DBNull, sn2
-                    ' still holds the value from an earlier call.
+                    ' This targets the row by the sn just read.
                     card320.Parameters.AddWithValue("@sn", If(sn2, ""))
                     card320.ExecuteNonQuery()
                     card320.CommandTimeout = 0
                     cn3.Dispose()
+                    cn.Dispose()
                     Return
 
                 End If
                 cn1.Dispose()
 
-            End If
+            End While
+            cn.Dispose()
         Catch ex As Exception
 
         End Try

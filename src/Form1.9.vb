@@ -18,8 +18,9 @@ Partial Public Class Form1
     ''''''START upload_Client'''''''''''''''''''
     Sub upload_client()
         ' Sends every pending local record of company varcompanyxid2 to the cloud table. Each
-        ' record is deleted there, inserted again, and then marked done locally. Any exception
-        ' ends the whole pass silently. A record that was not yet marked done stays pending and is
+        ' record is deleted there, inserted again, and then marked done locally. A NULL column
+        ' clears its variable, so no value of the previous record is sent. Any exception ends the
+        ' whole pass silently. A record that was not yet marked done stays pending and is
         ' sent again on the next call.
         Try
             ' This is a shared property, so it turns the cross-thread check off for every control
@@ -48,116 +49,146 @@ Partial Public Class Form1
 
                 'CLIENTS
                 If IsDBNull(Datareader5.Item("sn")) Then
+                    sn = Nothing
                 Else
                     ' sn is not part of the cloud insert. It is kept only to mark this local row
                     ' as done at the end.
                     sn = Datareader5.Item("sn")
                 End If
                 If IsDBNull(Datareader5.Item("fornational")) Then
+                    fornational = Nothing
                 Else
                     fornational = Datareader5.Item("fornational")
                 End If
                 If IsDBNull(Datareader5.Item("business_type")) Then
+                    business_type = Nothing
                 Else
                     business_type = Datareader5.Item("business_type")
                 End If
 
                 If IsDBNull(Datareader5.Item("cfileno")) Then
+                    cfileno = Nothing
                 Else
                     cfileno = Datareader5.Item("cfileno")
                 End If
                 If IsDBNull(Datareader5.Item("CompanyName")) Then
+                    companyname = Nothing
                 Else
                     companyname = Datareader5.Item("companyname")
                 End If
                 If IsDBNull(Datareader5.Item("sex")) Then
+                    sex = Nothing
                 Else
                     sex = Datareader5.Item("sex")
                 End If
 
                 If IsDBNull(Datareader5.Item("caccount")) Then
+                    caccount = Nothing
                 Else
                     caccount = Datareader5.Item("caccount")
                 End If
                 If IsDBNull(Datareader5.Item("caccountno")) Then
+                    caccountno = Nothing
                 Else
                     caccountno = Datareader5.Item("caccountno")
                 End If
 
                 If IsDBNull(Datareader5.Item("caddress")) Then
+                    caddress = Nothing
                 Else
                     caddress = Datareader5.Item("caddress")
                 End If
                 If IsDBNull(Datareader5.Item("cperson")) Then
+                    cperson = Nothing
                 Else
                     cperson = Datareader5.Item("cperson")
                 End If
                 If IsDBNull(Datareader5.Item("cphone")) Then
+                    cphone = Nothing
                 Else
                     cphone = Datareader5.Item("cphone")
                 End If
                 If IsDBNull(Datareader5.Item("camountpaid")) Then
+                    camountpaid = Nothing
                 Else
                     camountpaid = Datareader5.Item("camountpaid")
                 End If
                 If IsDBNull(Datareader5.Item("ccode")) Then
+                    ccode = Nothing
                 Else
                     ccode = Datareader5.Item("ccode")
                 End If
                 If IsDBNull(Datareader5.Item("creferredby")) Then
+                    creferredby = Nothing
                 Else
                     creferredby = Datareader5.Item("creferredby")
                 End If
 
                 If IsDBNull(Datareader5.Item("payment")) Then
+                    payment = Nothing
                 Else
                     payment = Datareader5.Item("payment")
                 End If
                 'SERVICES
                 If IsDBNull(Datareader5.Item("service")) Then
+                    service = Nothing
                 Else
                     service = Datareader5.Item("service")
                 End If
                 If IsDBNull(Datareader5.Item("Type")) Then
+                    typevalue = Nothing
                 Else
                     typevalue = Datareader5.Item("type")
                 End If
-
+                If IsDBNull(Datareader5.Item("dmonth")) Then
+                    dmonth = Nothing
+                Else
+                    dmonth = Datareader5.Item("dmonth")
+                End If
                 If IsDBNull(Datareader5.Item("monthno")) Then
+                    monthno = Nothing
                 Else
                     monthno = Datareader5.Item("monthno")
                 End If
                 If IsDBNull(Datareader5.Item("forddate")) Then
+                    forksdate = Nothing
                 Else
                     forksdate = Datareader5.Item("forddate")
                 End If
                 If IsDBNull(Datareader5.Item("paymentfor")) Then
+                    paymentfor = Nothing
                 Else
                     paymentfor = Datareader5.Item("paymentfor")
                 End If
 
                 If IsDBNull(Datareader5.Item("balance")) Then
+                    balance = Nothing
                 Else
                     balance = Datareader5.Item("balance")
                 End If
                 If IsDBNull(Datareader5.Item("status")) Then
+                    status = Nothing
                 Else
                     status = Datareader5.Item("status")
                 End If
                 If IsDBNull(Datareader5.Item("status2")) Then
+                    status2 = Nothing
                 Else
                     status2 = Datareader5.Item("status2")
                 End If
 
                 If IsDBNull(Datareader5.Item("reference")) Then
+                    reference = Nothing
                 Else
                     reference = Datareader5.Item("reference")
                 End If
                 If IsDBNull(Datareader5.Item("referenceno")) Then
+                    referenceno = Nothing
                 Else
                     referenceno = Datareader5.Item("referenceno")
                 End If
                 If IsDBNull(Datareader5.Item("status3")) Then
+                    status3 = Nothing
                 Else
                     status3 = Datareader5.Item("status3")
                 End If
@@ -165,40 +196,48 @@ Partial Public Class Form1
 
                 'OFFICERS
                 If IsDBNull(Datareader5.Item("oname")) Then
+                    oname = Nothing
                 Else
                     oname = Datareader5.Item("oname")
                 End If
                 If IsDBNull(Datareader5.Item("oposition")) Then
+                    oposition = Nothing
                 Else
                     oposition = Datareader5.Item("oposition")
                 End If
 
                 If IsDBNull(Datareader5.Item("oemail")) Then
+                    oemail = Nothing
                 Else
                     oemail = Datareader5.Item("oemail")
                 End If
 
                 If IsDBNull(Datareader5.Item("ophone")) Then
+                    ophone = Nothing
                 Else
                     ophone = Datareader5.Item("ophone")
                 End If
                 If IsDBNull(Datareader5.Item("oaddress")) Then
+                    oaddress = Nothing
                 Else
                     oaddress = Datareader5.Item("oaddress")
                 End If
                 'DOCUMENTS
                 If IsDBNull(Datareader5.Item("ddate")) Then
+                    ddate = Nothing
                 Else
                     ddate = Datareader5.Item("ddate")
                 End If
 
                 If IsDBNull(Datareader5.Item("dposition")) Then
+                    dposition = Nothing
                 Else
                     dposition = Datareader5.Item("dposition")
                 End If
 
 
                 If IsDBNull(Datareader5.Item("email")) Then
+                    email = Nothing
                 Else
                     email = Datareader5.Item("email")
                 End If
@@ -426,7 +465,10 @@ Partial Public Class Form1
                 Else
                     typevalue = Datareader5.Item("type")
                 End If
-
+                If IsDBNull(Datareader5.Item("dmonth")) Then
+                Else
+                    dmonth = Datareader5.Item("dmonth")
+                End If
                 If IsDBNull(Datareader5.Item("monthno")) Then
                 Else
                     monthno = Datareader5.Item("monthno")
@@ -509,12 +551,16 @@ Partial Public Class Form1
 
 
                 'delete
-                Dim sqlconnectiondelete0 As New SqlConnection(connection_setting("sql.remote.example/remote_db"))
+                Dim sqlconnectiondelete0 As New SqlConnection(Class1.strconnection)
                 sqlconnectiondelete0.Open()
                 Dim stringvaraactiondelete0 As String
                 Dim sqlcommanddelete0 As SqlCommand
-                stringvaraactiondelete0 = "delete from arcadiaclient where sn ='" & snlclient & "'"
+                ' The local copy of the same file is replaced, as upload_client replaces the cloud
+                ' one; the cloud record stays for its tag below.
+                stringvaraactiondelete0 = "delete from arcadiaclient where companyxid = @companyxid and cfileno = @cfileno "
                 sqlcommanddelete0 = New SqlCommand(stringvaraactiondelete0, sqlconnectiondelete0)
+                sqlcommanddelete0.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                sqlcommanddelete0.Parameters.AddWithValue("@cfileno", If(cfileno, ""))
                 sqlcommanddelete0.ExecuteNonQuery()
                 sqlcommanddelete0.CommandTimeout = 0
                 sqlconnectiondelete0.Dispose()
@@ -571,6 +617,7 @@ Partial Public Class Form1
                     sqlconnectiondelete.Dispose()
                     sqlconnectiondelete.Dispose()
                 End If
+                sqlconnectioninsert11.Dispose()
 
             Loop
 
