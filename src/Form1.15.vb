@@ -29,6 +29,8 @@ Partial Public Class Form1
         ' Turns off the cross-thread check, so this code, which runs off the UI thread, can read
         ' ucn.Text without an InvalidOperationException being raised.
         Control.CheckForIllegalCrossThreadCalls = False
+        ' Closed in Finally, so a step that throws leaves none of them open.
+        Dim conn, conn2, SQLConnection1 As SqlConnection
         Try
 
             Using MyConn As New SqlConnection(strconnection)
@@ -41,7 +43,7 @@ Partial Public Class Form1
                 MyConn.Close()
             End Using
 
-            Dim conn As New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
+            conn = New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
             Dim cmd2 As New SqlCommand("searchfordownload", conn)
             cmd2.CommandType = CommandType.StoredProcedure
             cmd2.Parameters.Add("@companyxidx", SqlDbType.VarChar).Value = varcompanyxid2.Trim
@@ -88,7 +90,7 @@ Partial Public Class Form1
                 End Using
 
                 'bulkupload
-                Dim conn2 As New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
+                conn2 = New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
                 conn2.Open()
                 ' SqlBulkCopy below has no column mappings, so columns are matched by ordinal.
                 ' SELECT * must return the columns in the same order as
@@ -102,7 +104,7 @@ Partial Public Class Form1
 
                 ' A separate destination connection is needed because the reader on conn2 stays
                 ' open while WriteToServer streams its rows into the local server.
-                Dim SQLConnection1 = New SqlConnection(strconnection)
+                SQLConnection1 = New SqlConnection(strconnection)
                 SQLConnection1.Open()
 
                 Using bulkCopy As SqlBulkCopy = New SqlBulkCopy(SQLConnection1)
@@ -153,6 +155,10 @@ Partial Public Class Form1
 
         Catch ex As Exception
 
+        Finally
+            For Each opened In {conn, conn2, SQLConnection1}
+                If opened IsNot Nothing Then opened.Dispose()
+            Next
         End Try
 
     End Sub
@@ -405,6 +411,8 @@ Partial Public Class Form1
     ''' company comes from the field, so the caller sets it before each call.
     ''' </summary>
     Public Sub first_stock_download_sub()
+        ' Closed in Finally, so a step that throws leaves none of them open.
+        Dim conn0, conn1, SQLConnection1, conn9, conn6 As SqlConnection
         Try
             Control.CheckForIllegalCrossThreadCalls = False
 
@@ -412,7 +420,7 @@ Partial Public Class Form1
 
             Else
 
-                Dim conn0 As New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
+                conn0 = New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
                 conn0.Open()
                 Dim cmd50 As New SqlCommand("fileupload_checkstock", conn0)
                 cmd50.CommandType = CommandType.StoredProcedure
@@ -457,7 +465,7 @@ Partial Public Class Form1
                     End If
 
 
-                    Dim conn1 As New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
+                    conn1 = New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
                     'start searching
                     conn1.Open()
                     Dim cmd3 As New SqlCommand("fileupload_Stock_search", conn1)
@@ -466,7 +474,7 @@ Partial Public Class Form1
                     cmd3.Parameters.Add("@UCN", SqlDbType.VarChar).Value = ucn.Text
 
                     'bulkupload
-                    Dim SQLConnection1 = New SqlConnection(strconnection)
+                    SQLConnection1 = New SqlConnection(strconnection)
                     SQLConnection1.Open()
                     Dim myReader2 As SqlDataReader
 
@@ -487,7 +495,7 @@ Partial Public Class Form1
                         'now update the data
 
 
-                        Dim conn9 As New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
+                        conn9 = New SqlConnection(connection_setting("SQL5109.site4now.net/<database>"))
 
                         conn9.Open()
                         Dim cmd6 As New SqlCommand("fileupload_StockForLoad", conn9)
@@ -504,7 +512,7 @@ Partial Public Class Form1
 
 
                         ' insert the host table
-                        Dim conn6 As New SqlConnection(strconnection)
+                        conn6 = New SqlConnection(strconnection)
 
                         conn6.Open()
                         cmd6 = New SqlCommand("fileupload_StockInternet", conn6)
@@ -532,6 +540,10 @@ Partial Public Class Form1
 
         Catch ex As Exception
 
+        Finally
+            For Each opened In {conn0, conn1, SQLConnection1, conn9, conn6}
+                If opened IsNot Nothing Then opened.Dispose()
+            Next
         End Try
     End Sub
 

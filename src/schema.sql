@@ -846,7 +846,7 @@ update payroll_accountchart_accountid set forload = NULL, pricechange = NULL whe
 GO
 
 -- Price Upload: set the item's price; pricechange = the sender's code, so every other
--- terminal's Price Download takes it (pricechange NOT LIKE '%' + ucn + '%').
+-- terminal's Price Download takes it (ucn not yet a word of pricechange).
 CREATE PROCEDURE UpdatePrice @Description2 nvarchar(255), @Price nvarchar(255), @Companyxid nvarchar(255), @ucn nvarchar(255) AS
 update payroll_accountchart_accountid set price = @Price, pricechange = @ucn where companyxid = @Companyxid and description2 = @Description2;
 GO
@@ -854,7 +854,7 @@ GO
 -- First Download Stocks: find, claim (rows with no internet / rows with internet
 -- = @ForGlobalUCN), return the claimed batch, release the claim.
 CREATE PROCEDURE fileupload_checkstock @CompanyXID nvarchar(255), @InternetSearch nvarchar(255) AS
-select top 1 internet from arcadia_acct_invoice3_stock where companyxid = @CompanyXID and (internet NOT LIKE '%' + @InternetSearch + '%' OR internet IS NULL) order by sn;
+select top 1 internet from arcadia_acct_invoice3_stock where companyxid = @CompanyXID and ((' ' + internet + ' ' NOT LIKE '% ' + @InternetSearch + ' %' AND @InternetSearch <> '') OR internet IS NULL) order by sn;
 GO
 CREATE PROCEDURE fileupload_updatestock @UCN nvarchar(255), @CompanyXID nvarchar(255), @ForGlobalUCN nvarchar(255) AS
 update arcadia_acct_invoice3_stock set forload = @UCN, internet = ISNULL(@ForGlobalUCN, '') + ' ' + @UCN where companyxid = @CompanyXID and internet IS NULL;
@@ -871,7 +871,7 @@ GO
 
 -- Download Bulk Inventory: the same four steps on the inventory.
 CREATE PROCEDURE fileupload_checkinventory @CompanyXID nvarchar(255), @InternetSearch nvarchar(255) AS
-select top 1 internet from payroll_accountchart_accountid where companyxid = @CompanyXID and (internet NOT LIKE '%' + @InternetSearch + '%' OR internet IS NULL) order by sn;
+select top 1 internet from payroll_accountchart_accountid where companyxid = @CompanyXID and ((' ' + internet + ' ' NOT LIKE '% ' + @InternetSearch + ' %' AND @InternetSearch <> '') OR internet IS NULL) order by sn;
 GO
 CREATE PROCEDURE fileupload_updateinventory @UCN nvarchar(255), @CompanyXID nvarchar(255), @ForGlobalUCN nvarchar(255) AS
 update payroll_accountchart_accountid set forload = @UCN, internet = ISNULL(@ForGlobalUCN, '') + ' ' + @UCN where companyxid = @CompanyXID and internet IS NULL;
