@@ -35,10 +35,13 @@ Public Class InventoryTests
         SeedCompany()
         Exec(LocalDb, Item, Company, "Soap", 3, "done", Nothing, Nothing)
         Exec(OnlineDb, Item, Company, "Soap", 5, "T2", Nothing, Nothing)
+        ' Tagged by terminal T12 only: T1 has not taken it.
+        Exec(OnlineDb, Item, Company, "Salt", 2, "T12", Nothing, Nothing)
         Dim form = StartForm()
         Try
             Assert.True(form.btn_bulk_download_inventory.Checked)
             WaitFor(Function() Text(LocalDb, "select internet from payroll_accountchart_accountid where description2='Soap' and price=5") = "downloaded", "the downloaded item")
+            WaitFor(Function() Text(LocalDb, "select internet from payroll_accountchart_accountid where description2='Salt'") = "downloaded", "the item tagged T12")
             Dim local = Rows(LocalDb, "select price, forload from payroll_accountchart_accountid where description2='Soap'")
             Assert.Equal(1, local.Rows.Count)
             Assert.Equal("done", local.Rows(0)("forload"))
@@ -75,10 +78,15 @@ Public Class InventoryTests
         Exec(LocalDb, Item, Company, "Salt", 2, "downloaded", "done", Nothing)
         Exec(OnlineDb, Item, Company, "Soap", 7.5, "T2 T1", "done", "T2")
         Exec(OnlineDb, Item, Company, "Salt", 4, "T2 T1", "done", "T2 T1")
+        Exec(LocalDb, Item, Company, "Rice", 3, "downloaded", "done", Nothing)
+        Exec(OnlineDb, Item, Company, "Rice", 6, "T12", "done", "T12")
         Dim form = StartForm()
         Try
             Ui(form, Sub() form.chprice2.Checked = True)
             WaitFor(Function() Text(OnlineDb, "select pricechange from payroll_accountchart_accountid where description2='Soap'") = "T2 T1", "the online row tagged")
+            ' A price changed by T12 only is one T1 has not taken.
+            WaitFor(Function() Text(OnlineDb, "select pricechange from payroll_accountchart_accountid where description2='Rice'") = "T12 T1", "the price of T12 tagged")
+            Assert.Equal(6.0, CDbl(Scalar(LocalDb, "select price from payroll_accountchart_accountid where description2='Rice'")))
             Assert.Equal(7.5, CDbl(Scalar(LocalDb, "select price from payroll_accountchart_accountid where description2='Soap'")))
             Assert.Null(Text(LocalDb, "select pricechange from payroll_accountchart_accountid where description2='Soap'"))
             Assert.Equal(2.0, CDbl(Scalar(LocalDb, "select price from payroll_accountchart_accountid where description2='Salt'")))
@@ -93,11 +101,14 @@ Public Class InventoryTests
         ClearDatabases()
         SeedCompany()
         Exec(LocalDb, "insert into password (companyxid,transaction_description,username,password,internet) values (@p0,'Administrator','admin','new',NULL)", Company)
+        Exec(LocalDb, "insert into password (companyxid,transaction_description,username,password,internet) values (@p0,NULL,'clerk','pw',NULL)", Company)
         Exec(OnlineDb, "insert into password (companyxid,transaction_description,username,password,internet) values (@p0,'Administrator','admin','old','T1')", Company)
         Dim form = StartForm()
         Try
             Ui(form, Sub() form.upload_company_info.Checked = True)
-            WaitFor(Function() Text(LocalDb, "select internet from password where username='admin'") = "done", "the local user marked done")
+            WaitFor(Function() Text(LocalDb, "select internet from password where username='clerk'") = "done", "the local users marked done")
+            ' The clerk's empty description is not the admin's, read just before.
+            Assert.Equal("", Text(OnlineDb, "select transaction_description from password where username='clerk'"))
             Dim online = Rows(OnlineDb, "select password, internet from password where companyxid=@p0 and username='admin'", Company)
             Assert.Equal(1, online.Rows.Count)
             Assert.Equal("new", online.Rows(0)("password"))
@@ -111,9 +122,12 @@ Public Class InventoryTests
     Sub J31_Upload_Download_GL_sends_local_journal_rows_and_takes_other_terminals_rows_once()
         ClearDatabases()
         SeedCompany()
-        Dim journal = "insert into account_generaljournal (companyxid,journaldescription,debit,credit,internet) values (@p0,@p1,@p2,@p3,@p4)"
-        Exec(LocalDb, journal, Company, "Sale 1", 10, 0, "update")
-        Exec(OnlineDb, journal, Company, "Sale 2", 0, 10, "T2")
+        Dim journal = "insert into account_generaljournal (companyxid,journaldescription,debit,credit,internet,description) values (@p0,@p1,@p2,@p3,@p4,@p5)"
+        Exec(LocalDb, journal, Company, "Sale 1", 10, 0, "update", Nothing)
+        ' Left claimed by a failed run for another company: not this company's upload.
+        Exec(LocalDb, journal, "C9", "Other 1", 10, 0, Terminal, Nothing)
+        Exec(OnlineDb, journal, Company, "Sale 2", 0, 10, "T2", "Cash")
+        Exec(OnlineDb, journal, Company, "Sale 4", 0, 5, "T12", Nothing)
         Dim onlineSn = Scalar(OnlineDb, "select sn from account_generaljournal where journaldescription='Sale 2'").ToString()
         Dim form = StartForm()
         Try
@@ -121,6 +135,9 @@ Public Class InventoryTests
             Assert.True(form.transactions.Checked)
             WaitFor(Function() Text(LocalDb, "select internet from account_generaljournal where journaldescription='Sale 1'") = "done", "the local journal row marked done")
             WaitFor(Function() Text(OnlineDb, "select internet from account_generaljournal where journaldescription='Sale 2'") = "T2 T1", "the online journal row tagged")
+            WaitFor(Function() Text(OnlineDb, "select internet from account_generaljournal where journaldescription='Sale 4'") = "T12 T1", "the row of T12 tagged")
+            Assert.Equal("", Text(LocalDb, "select description from account_generaljournal where journaldescription='Sale 4'"))
+            Assert.Equal(Terminal, Text(LocalDb, "select internet from account_generaljournal where journaldescription='Other 1'"))
             Assert.Equal("T1", Text(OnlineDb, "select internet from account_generaljournal where journaldescription='Sale 1'"))
             Dim local = Rows(LocalDb, "select download_sn, credit, internet from account_generaljournal where journaldescription='Sale 2'")
             Assert.Equal(1, local.Rows.Count)

@@ -15,7 +15,8 @@ Public Class MailPrintTests
         For Each file In Mails()
             IO.File.Delete(file)
         Next
-        For Each item In {({"Apples", 2, 5}), ({"Bread", 5, 5}), ({"Cheese", 9, 5})}
+        ' The last item has no description.
+        For Each item In {({"Apples", 2, 5}), ({"Bread", 5, 5}), ({"Cheese", 9, 5}), ({Nothing, 1, 5})}
             Exec(LocalDb, "insert into payroll_accountchart_accountid (companyxid,description2,inventory_qty,inventory_warning_qty) values (@p0,@p1,@p2,@p3)",
                  Company, item(0), item(1), item(2))
         Next
@@ -41,8 +42,9 @@ Public Class MailPrintTests
             Assert.Single(files)
             Dim text = File.ReadAllText(files(0))
             Assert.Contains("Low stock report", text)
-            Assert.Contains("Apples", text)
-            Assert.Contains("Bread", text)
+            ' Each low item once; the item with no description is not given Cheese's.
+            Assert.Single(System.Text.RegularExpressions.Regex.Matches(text, "Apples"))
+            Assert.Single(System.Text.RegularExpressions.Regex.Matches(text, "Bread"))
             Assert.DoesNotContain("Cheese", text)
             Assert.Equal(1, CInt(Scalar(LocalDb, "select count(*) from account_usersettings where location='check_low_stock' and companyxid=@p0", Company)))
         Finally
@@ -98,12 +100,14 @@ Public Class MailPrintTests
             Assert.Equal(2, Unprinted("arcadia_acct_invoice3", "INV-B"))
             AddLine("arcadia_acct_invoice3", "INV-B", 3, 3)
             WaitFor(Function() Unprinted("arcadia_acct_invoice3", "INV-B") = 0, "INV-B printed")
+            ' Two reprints wait at once: printing one leaves the other to print.
             AddLine("arcadia_acct_invoice3_reprint", "INV-R", 1, 1)
-            WaitFor(Function() Unprinted("arcadia_acct_invoice3_reprint", "INV-R") = 0, "the reprint printed")
+            AddLine("arcadia_acct_invoice3_reprint", "INV-S", 1, 1)
+            WaitFor(Function() Unprinted("arcadia_acct_invoice3_reprint", "INV-R") = 0 AndAlso Unprinted("arcadia_acct_invoice3_reprint", "INV-S") = 0, "the reprints printed")
             Threading.Thread.Sleep(2000)
             Dim lines = printed.ToString().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(l) l.StartsWith("PrintToPrinter")).ToArray()
             Dim header = "PrintToPrinter pos_invoice_main_80 copies=1 server=server2 database=tellerio_accounting table=arcadia_acct_invoice1 rows="
-            Assert.Equal({header & "2", header & "3", header & "1"}, lines.Select(Function(l) l.TrimEnd()).ToArray())
+            Assert.Equal({header & "2", header & "3", header & "1", header & "1"}, lines.Select(Function(l) l.TrimEnd()).ToArray())
             Assert.Equal(1, CInt(Scalar(LocalDb, "select count(*) from account_usersettings where location='cloud_print' and homepage=@p0", Terminal)))
         Finally
             If form IsNot Nothing Then CloseForm(form)

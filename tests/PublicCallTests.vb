@@ -30,6 +30,12 @@ Public Class PublicCallTests
             Assert.Equal("successfull", AnswerMessageBox())
             Assert.Contains("server=server2;", strconnection)
             Assert.Equal("close", AnswerMessageBox())
+            ' A server that cannot be reached is reported in a message.
+            form.BeginInvoke(Sub()
+                                 strconnection = "server=localhost,1;database=tellerio_accounting;Connection Timeout=5"
+                                 form.TestSqlConnectionAsync()
+                             End Sub)
+            Assert.NotEqual("successfull", AnswerMessageBox())
         Finally
             CloseForm(form)
         End Try

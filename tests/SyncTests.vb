@@ -51,14 +51,24 @@ Public Class SyncTests
         SeedLine(OnlineDb, "arcadia_acct_invoice3", "INV1", "T2", 3)
         SeedLine(OnlineDb, "arcadia_acct_invoice3_reprint", "INV2", "T2")
         SeedLine(OnlineDb, "arcadia_acct_invoice3", "OWN1", "T1")
+        ' Tagged by terminal T12 only: T1 has not taken it.
+        SeedLine(OnlineDb, "arcadia_acct_invoice3", "INV3", "T12", 2)
+        ' Lines with a NULL column after lines that had it: no earlier value is used.
+        Exec(OnlineDb, "insert into arcadia_acct_invoice3 (companyxid,status,item,unitqty,amount,invoiceno,end_sales,internet) values (@p0,'Sale','Item one',4,100,'INV4','1/1/1900','T2')", Company)
+        Exec(OnlineDb, "insert into arcadia_acct_invoice3_reprint (companyxid,description2,item,unitqty,amount,invoiceno,end_sales,internet) values (@p0,'ITEM1','Item one',1,100,'INV5','1/1/1900','T2')", Company)
         Dim form = StartForm()
         Try
             Ui(form, Sub() form.Check_download_sales.Checked = True)
-            WaitFor(Function() Internet(OnlineDb, "arcadia_acct_invoice3_reprint", "INV2") = "T2 T1", "the online reprint tagged")
+            WaitFor(Function() Internet(OnlineDb, "arcadia_acct_invoice3_reprint", "INV5") = "T2 T1", "the online reprints tagged")
+            WaitFor(Function() Internet(OnlineDb, "arcadia_acct_invoice3", "INV3") = "T12 T1", "the sale of T12 tagged")
             Assert.Equal("T2 T1", Internet(OnlineDb, "arcadia_acct_invoice3", "INV1"))
+            Assert.Equal("T2 T1", Internet(OnlineDb, "arcadia_acct_invoice3_reprint", "INV2"))
             Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3", "INV1"))
             Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3_reprint", "INV2"))
-            Assert.Equal(7.0, Qty())
+            Assert.Equal("", Convert.ToString(Scalar(LocalDb, "select status from arcadia_acct_invoice3_reprint where invoiceno='INV5'")))
+            Threading.Thread.Sleep(3000)
+            ' INV4 names no item, so only INV1 and INV3 come off ITEM1.
+            Assert.Equal(5.0, Qty())
             Assert.Equal("", Internet(LocalDb, "arcadia_acct_invoice3", "OWN1"))
         Finally
             CloseForm(form)
@@ -89,13 +99,16 @@ Public Class SyncTests
         SeedCompany()
         Exec(LocalDb, "insert into payroll_accountchart_accountid (companyxid,description2,inventory_qty) values (@p0,'ITEM1','10')", Company)
         SeedStock(OnlineDb, "arcadia_acct_invoice3_stock", "S1", "T2")
+        SeedStock(OnlineDb, "arcadia_acct_invoice3_stock", "S2", "T12", "M2")
         Dim form = StartForm()
         Try
             Ui(form, Sub() form.check_download_stock.Checked = True)
             WaitFor(Function() Internet(LocalDb, "arcadia_acct_invoice3_stock", "S1") = "downloaded", "the stock line copied down")
+            ' Tagged by terminal T12 only: T1 has not taken it.
+            WaitFor(Function() Internet(LocalDb, "arcadia_acct_invoice3_stock", "S2") = "downloaded", "the stock line of T12 copied down")
             Assert.Equal("T2 T1", Internet(OnlineDb, "arcadia_acct_invoice3_stock", "S1"))
-            Assert.Equal("done", CStr(Scalar(OnlineDb, "select forload from arcadia_acct_invoice3_stock")))
-            Assert.Equal(15.0, Qty())
+            Assert.Equal("done", CStr(Scalar(OnlineDb, "select forload from arcadia_acct_invoice3_stock where invoiceno='S1'")))
+            Assert.Equal(20.0, Qty())
         Finally
             CloseForm(form)
         End Try
@@ -109,10 +122,15 @@ Public Class SyncTests
         SeedLine(OnlineDb, "arcadia_acct_invoice3_deleted", "D2", "T2")
         SeedStock(LocalDb, "arcadia_acct_invoice3_stock_deleted", "SD1", "update")
         SeedStock(OnlineDb, "arcadia_acct_invoice3_stock_deleted", "SD2", "T2")
+        ' Online deletions no terminal has taken yet (no internet value).
+        SeedLine(OnlineDb, "arcadia_acct_invoice3_deleted", "D3", Nothing)
+        SeedStock(OnlineDb, "arcadia_acct_invoice3_stock_deleted", "SD3", Nothing)
         Dim form = StartForm()
         Try
             Ui(form, Sub() form.reversed_transaction_chk.Checked = True)
             WaitFor(Function() Internet(LocalDb, "arcadia_acct_invoice3_stock_deleted", "SD2") = "downloaded", "the deleted stock line copied down")
+            WaitFor(Function() Internet(LocalDb, "arcadia_acct_invoice3_stock_deleted", "SD3") = "downloaded" AndAlso
+                               Internet(LocalDb, "arcadia_acct_invoice3_deleted", "D3") = "downloaded", "the deletions with no internet value copied down")
             Assert.Equal("done", Internet(LocalDb, "arcadia_acct_invoice3_deleted", "D1"))
             Assert.Equal("T1", Internet(OnlineDb, "arcadia_acct_invoice3_deleted", "D1"))
             Assert.Equal("downloaded", Internet(LocalDb, "arcadia_acct_invoice3_deleted", "D2"))

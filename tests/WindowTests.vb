@@ -194,6 +194,16 @@ Public Class WindowTests
             Assert.All(boxes, Sub(box) Assert.True(box.Checked, box.Name))
             Ui(form, Sub() form.CheckBox1.Checked = False)
             Assert.All(boxes, Sub(box) Assert.False(box.Checked, box.Name))
+            ' The loops they started stop once their passes under way have ended.
+            Threading.Thread.Sleep(5000)
+            Exec(LocalDb, "insert into arcadia_acct_invoice3 (companyxid,status,invoiceno,internet) values (@p0,'Sale','INV1','update')", Company)
+            Exec(LocalDb, "insert into arcadia_acct_invoice3_deleted (companyxid,status,invoiceno,internet) values (@p0,'Sale','D1','update')", Company)
+            Exec(LocalDb, "insert into account_generaljournal (companyxid,journaldescription,internet) values (@p0,'Sale 1','update')", Company)
+            Exec(LocalDb, "insert into password (companyxid,transaction_description,username,internet) values (@p0,'Administrator','admin','update')", Company)
+            Threading.Thread.Sleep(5000)
+            For Each table In {"arcadia_acct_invoice3", "arcadia_acct_invoice3_deleted", "account_generaljournal", "password"}
+                Assert.Equal("update", CStr(Scalar(LocalDb, "select internet from " & table)))
+            Next
         Finally
             CloseForm(form)
         End Try
