@@ -16,7 +16,7 @@ Public Class MailPrintTests
             IO.File.Delete(file)
         Next
         ' The last item has no description.
-        For Each item In {({"Apples", 2, 5}), ({"Bread", 5, 5}), ({"Cheese", 9, 5}), ({Nothing, 1, 5})}
+        For Each item In {({"Apples", 2, 5}), ({"Bread", 5, 5}), ({"Cheese", 9, 5}), New Object() {Nothing, 1, 5}}
             Exec(LocalDb, "insert into payroll_accountchart_accountid (companyxid,description2,inventory_qty,inventory_warning_qty) values (@p0,@p1,@p2,@p3)",
                  Company, item(0), item(1), item(2))
         Next
