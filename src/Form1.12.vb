@@ -498,8 +498,8 @@ Partial Public Class Form1
         End Try
     End Sub
     ''' <summary>
-    ''' Upload in three steps. Local rows marked 'update' are first tagged with ucn.Text. The
-    ''' company's tagged rows are bulk-copied online. All rows with that tag are then marked 'done'.
+    ''' Upload in three steps. The company's local rows marked 'update' are first tagged with
+    ''' ucn.Text, then bulk-copied online, then marked 'done'.
     ''' </summary>
     Sub upload_company()
 

@@ -242,8 +242,7 @@ Partial Public Class Form1
 
             Dim conn7 As SqlConnection = New SqlConnection(strconnection)
             conn7.Open()
-            ' Only this company's printed rows are deleted; rows of other companies marked at the
-            ' previous step stay until their own run deletes them.
+            ' This company's printed rows are deleted.
             Dim stm7 As String = "delete from arcadia_acct_invoice3_reprint where companyxid =@companyxid and printer_status ='printed'"
             Dim cmd7 As SqlCommand = New SqlCommand(stm7, conn7)
             cmd7.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))

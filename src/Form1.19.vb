@@ -91,7 +91,9 @@ Partial Public Class Form1
                 ' 0 never alerts.
                 If _varwarning_qty >= _varquantity And _varwarning_qty <> 0 Then
 
-                    ' The first line has no leading newline; later lines are appended after one.
+                    ' The text is empty here, as it is cleared after each item's insert below, so
+                    ' the first branch gives this item's line; the second appends to text left
+                    ' over by a pass that failed.
                     If _varemailcontent = "" Then
                         _varemailcontent = _vardescription2 & "  ------    Warning Qty: " & _varwarning_qty & " ------  Inventory qty: " & _varquantity
                     Else
