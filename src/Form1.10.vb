@@ -288,7 +288,7 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' Copies remote access_control_review rows for company varcompanyxid2 into the local table,
-    ''' replacing matching local rows, and then stamps each remote row's internet column.
+    ''' replacing matching local rows, and then stamps each remote row's access_level.
     ''' </summary>
     Sub download_access_control_review()
         ' Any exception ends the pass without a message. Remote rows handled before it keep their
@@ -416,8 +416,9 @@ Partial Public Class Form1
                 ' The local copy gets the literal access_level 'done'.
                 ' upload_access_control_review only picks NULL or 'update', so it does not send
                 ' this row straight back to the remote side.
-                Dim str311 As String = "insert into access_control_review (companyxid, companyx, companyxgroup, access, select_company, select_user, access_type, access_level, access_code, module_name, transaction_description, transaction_page, sub_module) values (@companyxid, @companyx, @companyxgroup, @access, @select_company, @select_user, @access_type, 'done', @access_code, @module_name, @transaction_description, @transaction_page, @sub_module)"
+                Dim str311 As String = "insert into access_control_review (companyxid, companyx, companyxgroup, access, select_company, select_user, username, access_type, access_level, access_code, module_name, transaction_description, transaction_page, sub_module) values (@companyxid, @companyx, @companyxgroup, @access, @select_company, @select_user, @username, @access_type, 'done', @access_code, @module_name, @transaction_description, @transaction_page, @sub_module)"
                 Dim cmd311 As SqlCommand = New SqlCommand(str311, cn311)
+                cmd311.Parameters.AddWithValue("@username", sqlreader3("username"))
                 cmd311.Parameters.AddWithValue("@companyxid", If(ac_companyxid, ""))
                 cmd311.Parameters.AddWithValue("@companyx", If(ac_companyx, ""))
                 cmd311.Parameters.AddWithValue("@companyxgroup", If(ac_companyxgroup, ""))
@@ -582,8 +583,9 @@ Partial Public Class Form1
                 cn311.Open()
                 ' Unlike the download, access_level is copied as read, so a row read as 'update'
                 ' still holds 'update' on the remote side.
-                Dim str311 As String = "insert into access_control_review (companyxid, companyx, companyxgroup, access, select_company, select_user, access_type, access_level, access_code, module_name, transaction_description, transaction_page, sub_module) values (@companyxid, @companyx, @companyxgroup, @access, @select_company, @select_user, @access_type, @access_level, @access_code, @module_name, @transaction_description, @transaction_page, @sub_module)"
+                Dim str311 As String = "insert into access_control_review (companyxid, companyx, companyxgroup, access, select_company, select_user, username, access_type, access_level, access_code, module_name, transaction_description, transaction_page, sub_module) values (@companyxid, @companyx, @companyxgroup, @access, @select_company, @select_user, @username, @access_type, @access_level, @access_code, @module_name, @transaction_description, @transaction_page, @sub_module)"
                 Dim cmd311 As SqlCommand = New SqlCommand(str311, cn311)
+                cmd311.Parameters.AddWithValue("@username", sqlreader2("username"))
                 cmd311.Parameters.AddWithValue("@companyxid", If(ac_companyxid, ""))
                 cmd311.Parameters.AddWithValue("@companyx", If(ac_companyx, ""))
                 cmd311.Parameters.AddWithValue("@companyxgroup", If(ac_companyxgroup, ""))

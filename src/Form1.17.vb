@@ -788,8 +788,8 @@ Partial Public Class Form1
                         reader2 = command2.ExecuteReader
                         ' The string is converted to the Integer 500. No transaction option is
                         ' set, so batches written before a failure stay in the table; the rows stay
-                        ' claimed and come down again on the next pass, and
-                        ' fileupload_inventoryInternet then removes the older copies.
+                        ' claimed and come down again with the rows of a later pass that claims
+                        ' more, and fileupload_inventoryInternet then removes the older copies.
                         copy.BatchSize = "500"
                         copy.WriteToServer(reader2)
                         reader2.Close()

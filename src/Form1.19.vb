@@ -91,9 +91,8 @@ Partial Public Class Form1
                 ' 0 never alerts.
                 If _varwarning_qty >= _varquantity And _varwarning_qty <> 0 Then
 
-                    ' The text is empty here, as it is cleared after each item's insert below, so
-                    ' the first branch gives this item's line; the second appends to text left
-                    ' over by a pass that failed.
+                    ' The text is empty here, as it is cleared after each item's insert below and
+                    ' at the end of every pass, so the first branch gives this item's line.
                     If _varemailcontent = "" Then
                         _varemailcontent = _vardescription2 & "  ------    Warning Qty: " & _varwarning_qty & " ------  Inventory qty: " & _varquantity
                     Else
@@ -143,6 +142,8 @@ Partial Public Class Form1
         Catch ex As Exception
             Console.WriteLine("An error occurred: " & ex.Message)
         Finally
+            ' A pass that failed leaves no text for the next one.
+            _varemailcontent = ""
             If connection IsNot Nothing Then connection.Close()
         End Try
     End Function

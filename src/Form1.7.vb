@@ -46,7 +46,6 @@ Partial Public Class Form1
                 End If
 
                 If IsDBNull(dr7_3("companyxid")) Then
-                    companyxid = Nothing
                 Else
                     companyxid = dr7_3("companyxid")
                 End If

@@ -39,7 +39,7 @@ Partial Public Class Form1
                 Dim updateinventoryqty1 As New SqlCommand(updateinventoryqty, cn2, stock)
                 updateinventoryqty1.Parameters.AddWithValue("@inventory_qty", CStr(fieldvalue13))
                 updateinventoryqty1.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
-                updateinventoryqty1.Parameters.AddWithValue("@description2", description2x)
+                updateinventoryqty1.Parameters.AddWithValue("@description2", If(description2x, ""))
                 updateinventoryqty1.ExecuteNonQuery()
                 updateinventoryqty1.CommandTimeout = 0
 
@@ -112,7 +112,7 @@ Partial Public Class Form1
             cm2.Parameters.AddWithValue("@ddate", If(ddatex, ""))
             ' This is the same key the quantity update matched on, so the new line and the updated
             ' chart row share description2.
-            cm2.Parameters.AddWithValue("@description2", description2x)
+            cm2.Parameters.AddWithValue("@description2", If(description2x, ""))
             cm2.Parameters.AddWithValue("@expense_number", If(expense_numberx, ""))
             cm2.Parameters.AddWithValue("@expense_amount", If(expense_amountx, ""))
             cm2.Parameters.AddWithValue("@total_qty", If(total_qtyx, ""))

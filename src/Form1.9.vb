@@ -556,8 +556,9 @@ Partial Public Class Form1
                 Dim stringvaraactiondelete0 As String
                 Dim sqlcommanddelete0 As SqlCommand
                 ' The local copy of the same file is replaced, as upload_client replaces the cloud
-                ' one; the cloud record stays for its tag below.
-                stringvaraactiondelete0 = "delete from arcadiaclient where companyxid = @companyxid and cfileno = @cfileno "
+                ' one; a local row still waiting to upload is kept. The cloud record stays for
+                ' its tag below.
+                stringvaraactiondelete0 = "delete from arcadiaclient where companyxid = @companyxid and cfileno = @cfileno and internet <> 'update' "
                 sqlcommanddelete0 = New SqlCommand(stringvaraactiondelete0, sqlconnectiondelete0)
                 sqlcommanddelete0.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                 sqlcommanddelete0.Parameters.AddWithValue("@cfileno", If(cfileno, ""))
