@@ -91,13 +91,9 @@ Partial Public Class Form1
                 ' 0 never alerts.
                 If _varwarning_qty >= _varquantity And _varwarning_qty <> 0 Then
 
-                    ' The text is empty here, as it is cleared after each item's insert below and
-                    ' at the end of every pass, so the first branch gives this item's line.
-                    If _varemailcontent = "" Then
-                        _varemailcontent = _vardescription2 & "  ------    Warning Qty: " & _varwarning_qty & " ------  Inventory qty: " & _varquantity
-                    Else
-                        _varemailcontent = _varemailcontent & Environment.NewLine & _vardescription2 & "  ------   Warning Qty: " & _varwarning_qty & " ------ Inventory qty: " & _varquantity
-                    End If
+                    ' The text holds this item's line only: it is cleared after each item's insert
+                    ' below and at the end of every pass.
+                    _varemailcontent = _vardescription2 & "  ------    Warning Qty: " & _varwarning_qty & " ------  Inventory qty: " & _varquantity
 
 
                     ' A separate connection is used because the reader still holds the first one.
@@ -138,11 +134,10 @@ Partial Public Class Form1
             If _varemailcontent <> "" Then
                 sendmail()
             End If
-            _varemailcontent = ""
         Catch ex As Exception
             Console.WriteLine("An error occurred: " & ex.Message)
         Finally
-            ' A pass that failed leaves no text for the next one.
+            ' Every pass, sent or failed, leaves no text for the next one.
             _varemailcontent = ""
             If connection IsNot Nothing Then connection.Close()
         End Try
