@@ -45,7 +45,7 @@ Partial Public Class Form1
     End Function
 
     Public Async Function low_stock() As Task
-        Dim connection As SqlConnection = Nothing
+        Dim connection, connection2, connection3 As SqlConnection
         Try
             Dim command As SqlCommand
             Dim reader As SqlDataReader
@@ -97,7 +97,7 @@ Partial Public Class Form1
 
 
                     ' A separate connection is used because the reader still holds the first one.
-                    Dim connection2 As New SqlConnection(Class1.strconnection)
+                    connection2 = New SqlConnection(Class1.strconnection)
                     connection2.Open()
                     ' Marking 'done' keeps this item out of the select on later runs.
                     Dim sql2 = "update payroll_accountchart_accountid set email_status='done', email_date=@email_date where companyxid =@companyxid and sn =@sn "
@@ -110,7 +110,7 @@ Partial Public Class Form1
                     connection2.Dispose()
 
 
-                    Dim connection3 As New SqlConnection(Class1.strconnection)
+                    connection3 = New SqlConnection(Class1.strconnection)
                     connection3.Open()
                     ' Each inserted row holds this item's line only: the text is cleared after
                     ' the insert, so extractmail gathers every item once.
@@ -139,16 +139,18 @@ Partial Public Class Form1
         Finally
             ' Every pass, sent or failed, leaves no text for the next one.
             _varemailcontent = ""
-            If connection IsNot Nothing Then connection.Close()
+            For Each opened In {connection, connection2, connection3}
+                If opened IsNot Nothing Then opened.Dispose()
+            Next
         End Try
     End Function
 
     Private Async Function extractmail() As Task
-
+        Dim connection3, connection, connection2 As SqlConnection
         Try
 
             Await Task.Run(Sub()
-                               Dim connection3 As New SqlConnection(Class1.strconnection)
+                               connection3 = New SqlConnection(Class1.strconnection)
                                connection3.Open()
                                ' Clearing printer_status for the whole company lets rows marked
                                ' 'batch' but still 'Not Sent' be gathered again.
@@ -160,7 +162,7 @@ Partial Public Class Form1
                                connection3.Close()
 
 
-                               Dim connection As New SqlConnection(Class1.strconnection)
+                               connection = New SqlConnection(Class1.strconnection)
                                connection.Open()
                                Dim sql = "select * from arcadia_acct_invoice3_mailer where companyxid =@companyxid and email_status ='Not Sent' and (printer_status !='batch' or printer_status is null) "
                                Dim command As New SqlCommand(sql, connection)
@@ -176,7 +178,7 @@ Partial Public Class Form1
 
                                    ' A separate connection is used because the reader is still
                                    ' open on the first one.
-                                   Dim connection2 As New SqlConnection(Class1.strconnection)
+                                   connection2 = New SqlConnection(Class1.strconnection)
                                    connection2.Open()
                                    Dim sql2 = "update arcadia_acct_invoice3_mailer set printer_status ='batch' where companyxid =@companyxid and sn =@sn "
                                    Dim command2 As New SqlCommand(sql2, connection2)
@@ -192,6 +194,10 @@ Partial Public Class Form1
         Catch ex As Exception
             ' The caller sends nothing from a batch that could not be read whole.
             Throw
+        Finally
+            For Each opened In {connection3, connection, connection2}
+                If opened IsNot Nothing Then opened.Dispose()
+            Next
         End Try
 
     End Function

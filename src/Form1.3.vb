@@ -420,6 +420,7 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
     ''' </summary>
     Sub update_inventory_qty_and_insert_sales()
         Dim connection2 As New SqlClient.SqlConnection(strconnection)
+        Dim connection22 As SqlClient.SqlConnection = Nothing
         Try
             connection2.Open()
             Dim sale As SqlClient.SqlTransaction = connection2.BeginTransaction()
@@ -500,7 +501,7 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
             connection2.Dispose()
 
             ' Reached only after the local insert succeeds.
-            Dim connection22 As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
+            connection22 = New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
             connection22.Open()
             Dim SQL2 As String = "update arcadia_acct_invoice3 set internet=@internet where sn =@sn "
             Dim online_command2 As New SqlClient.SqlCommand(SQL2, connection22)
@@ -515,10 +516,11 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
             connection22.Dispose()
 
         Catch ex As Exception
-
+            Console.WriteLine("An error occurred: " & ex.Message)
         Finally
             ' Closing rolls back a transaction not committed, with the stock update in it.
             connection2.Dispose()
+            If connection22 IsNot Nothing Then connection22.Dispose()
         End Try
 
     End Sub
@@ -529,10 +531,11 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
     ''' Unlike the sale path, stock is not changed.
     ''' </summary>
     Sub update_inventory_qty_and_insert_sales_print()
+        Dim connectionA1, connection22 As SqlClient.SqlConnection
         Try
 
 
-            Dim connectionA1 As New SqlClient.SqlConnection(strconnection)
+            connectionA1 = New SqlClient.SqlConnection(strconnection)
             connectionA1.Open()
 
             Dim SQL As String
@@ -581,7 +584,7 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
 
 
             ' Skipped when the local insert throws, because both steps share one Try.
-            Dim connection22 As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
+            connection22 = New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
             connection22.Open()
             Dim SQL2 As String = "update arcadia_acct_invoice3_reprint set internet=@internet where sn =@sn "
             Dim online_command2 As New SqlClient.SqlCommand(SQL2, connection22)
@@ -596,7 +599,11 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
             connection22.Dispose()
 
         Catch ex As Exception
-
+            Console.WriteLine("An error occurred: " & ex.Message)
+        Finally
+            For Each opened In {connectionA1, connection22}
+                If opened IsNot Nothing Then opened.Dispose()
+            Next
         End Try
 
     End Sub

@@ -15,13 +15,14 @@ Partial Public Class Form1
     Sub downloadsales_main()
         ' Any failure, such as a connection error, a missing column or a bad conversion, falls
         ' into the Catch, which writes it to the console, and the record is left for a later call.
+        Dim connection2 As SqlConnection = Nothing
         Try
             ' This turns off the cross-thread check for every control, so this routine can read
             ' ucn.Text when run off the UI thread.
             Control.CheckForIllegalCrossThreadCalls = False
             ' This is the online database. The local lookup below uses Class1.strconnection
             ' instead.
-            Dim connection2 As New SqlConnection(connection_setting("SQL5109.site4now.net/YOUR_DATABASE"))
+            connection2 = New SqlConnection(connection_setting("SQL5109.site4now.net/YOUR_DATABASE"))
             connection2.Open()
             Dim download_option As SqlCommand
             Dim downloadreader As SqlDataReader
@@ -558,6 +559,9 @@ Partial Public Class Form1
 
         Catch ds As Exception
             Console.WriteLine("An error occurred: " & ds.Message)
+        Finally
+            ' A record that throws no longer leaves the online connection and its reader open.
+            If connection2 IsNot Nothing Then connection2.Close()
         End Try
 
     End Sub

@@ -8,11 +8,12 @@ Partial Public Class Form1
     ''' on for inventory update and printing. If no row matches, nothing is changed.
     ''' </summary>
     Public Sub downloadsales_main_print()
+        Dim conn As SqlConnection = Nothing
         Try
             ' This runs on the download_sales worker thread, and ucn.Text is read below. This
             ' setting stops the cross-thread check from throwing on that read.
             Control.CheckForIllegalCrossThreadCalls = False
-            Dim conn As New SqlConnection(connection_setting("sqlserver.example/sales_db"))
+            conn = New SqlConnection(connection_setting("sqlserver.example/sales_db"))
             conn.Open()
             Dim cmd0 As SqlCommand
             Dim DataReader0 As SqlDataReader
@@ -458,6 +459,9 @@ Partial Public Class Form1
 
         Catch ex As Exception
             Console.WriteLine("An error occurred: " & ex.Message)
+        Finally
+            ' A row that throws no longer leaves the connection and its reader open.
+            If conn IsNot Nothing Then conn.Close()
         End Try
     End Sub
 
