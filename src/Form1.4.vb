@@ -555,12 +555,11 @@ Partial Public Class Form1
                 ' Closing the connection also closes searchrecord492lyy.
                 connection492lyy.Close()
             End If
-            connection2.Close()
 
         Catch ds As Exception
             Console.WriteLine("An error occurred: " & ds.Message)
         Finally
-            ' A record that throws no longer leaves the online connection and its reader open.
+            ' Closes the online connection and its reader whether the record went through or threw.
             If connection2 IsNot Nothing Then connection2.Close()
         End Try
 

@@ -455,12 +455,11 @@ Partial Public Class Form1
                 update_inventory_qty_and_insert_sales_print()
 
             End If
-            conn.Close()
 
         Catch ex As Exception
             Console.WriteLine("An error occurred: " & ex.Message)
         Finally
-            ' A row that throws no longer leaves the connection and its reader open.
+            ' Closes the connection and its reader whether the row went through or threw.
             If conn IsNot Nothing Then conn.Close()
         End Try
     End Sub
