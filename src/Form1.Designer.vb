@@ -199,7 +199,7 @@ Partial Class Form1
         Me.download_new_stock = New System.ComponentModel.BackgroundWorker()
         Me.Upload_sales = New System.ComponentModel.BackgroundWorker()
         Me.Upload_ecommerce = New System.ComponentModel.BackgroundWorker()
-        Me.upload_inventoy_summary = New System.ComponentModel.BackgroundWorker()
+        Me.upload_inventory_summary = New System.ComponentModel.BackgroundWorker()
         Me.Client_upload = New System.ComponentModel.BackgroundWorker()
         Me.Client_download = New System.ComponentModel.BackgroundWorker()
         Me.Upload_user = New System.ComponentModel.BackgroundWorker()
@@ -2213,10 +2213,10 @@ Partial Class Form1
         Me.Upload_ecommerce.WorkerReportsProgress = True
         Me.Upload_ecommerce.WorkerSupportsCancellation = True
         '
-        'upload_inventoy_summary
+        'upload_inventory_summary
         '
-        Me.upload_inventoy_summary.WorkerReportsProgress = True
-        Me.upload_inventoy_summary.WorkerSupportsCancellation = True
+        Me.upload_inventory_summary.WorkerReportsProgress = True
+        Me.upload_inventory_summary.WorkerSupportsCancellation = True
         '
         'Client_upload
         '

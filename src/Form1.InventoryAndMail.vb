@@ -296,7 +296,7 @@ Partial Public Class Form1
                 ' CancelAsync only requests a stop, so passes already running can still be writing
                 ' when delete_all_online runs.
                 printsave_backgroundworker.CancelAsync()
-                upload_inventoy_summary.CancelAsync()
+                upload_inventory_summary.CancelAsync()
                 download_inventory.CancelAsync()
                 company_info_upload.CancelAsync()
                 Upload_user.CancelAsync()

@@ -37,7 +37,7 @@ Partial Class Form1
     Friend WithEvents type3x As TextBox
     Friend WithEvents Upload_sales As System.ComponentModel.BackgroundWorker
     Friend WithEvents Upload_ecommerce As System.ComponentModel.BackgroundWorker
-    Friend WithEvents upload_inventoy_summary As System.ComponentModel.BackgroundWorker
+    Friend WithEvents upload_inventory_summary As System.ComponentModel.BackgroundWorker
     Friend WithEvents Client_upload As System.ComponentModel.BackgroundWorker
     Friend WithEvents Client_download As System.ComponentModel.BackgroundWorker
     Friend WithEvents Upload_user As System.ComponentModel.BackgroundWorker

@@ -317,7 +317,7 @@ Partial Public Class Form1
                             ' and printsave_reprint_backgroundworker are not asked to stop.
                             printsave_backgroundworker.CancelAsync()
 
-                            upload_inventoy_summary.CancelAsync()
+                            upload_inventory_summary.CancelAsync()
 
                             download_inventory.CancelAsync()
 

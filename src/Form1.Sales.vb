@@ -223,7 +223,7 @@ Partial Public Class Form1
             ' checks that flag. CancelAsync throws if a worker does not allow cancellation, and
             ' the Catch then skips every call after it, so the order decides which workers still
             ' get the request.
-            upload_inventoy_summary.CancelAsync()
+            upload_inventory_summary.CancelAsync()
             download_inventory.CancelAsync()
             Upload_sales.CancelAsync()
             download_sales.CancelAsync()

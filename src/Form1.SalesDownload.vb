@@ -522,38 +522,38 @@ Partial Public Class Form1
 
                 ' The stock account lives in the local database, not the online one. The online
                 ' reader is still open here, so two connections are held at once.
-                connection492lyy = New SqlConnection(Class1.strconnection)
-                connection492lyy.Open()
+                connection_lookup = New SqlConnection(Class1.strconnection)
+                connection_lookup.Open()
                 ' The online record's description2 is the key into the local account chart,
                 ' together with the company. A NULL description2 is sent as an empty string.
-                strquery492lyy = "select * from payroll_accountchart_accountid where companyxid = @companyxid and description2 = @description2"
-                recordinsert492lyy = New SqlCommand(strquery492lyy, connection492lyy)
-                recordinsert492lyy.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
-                recordinsert492lyy.Parameters.AddWithValue("@description2", If(description2, ""))
-                searchrecord492lyy = recordinsert492lyy.ExecuteReader
+                strquery_lookup = "select * from payroll_accountchart_accountid where companyxid = @companyxid and description2 = @description2"
+                recordinsert_lookup = New SqlCommand(strquery_lookup, connection_lookup)
+                recordinsert_lookup.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                recordinsert_lookup.Parameters.AddWithValue("@description2", If(description2, ""))
+                searchrecord_lookup = recordinsert_lookup.ExecuteReader
                 ' This is set after ExecuteReader, so it only affects later executions of this
                 ' command, not the query above.
-                recordinsert492lyy.CommandTimeout = 0
+                recordinsert_lookup.CommandTimeout = 0
 
                 ' Only the first matching account is used. With no match, no inventory or sales
                 ' change is made for this record.
-                If searchrecord492lyy.Read = True Then
+                If searchrecord_lookup.Read = True Then
 
-                    If IsDBNull(searchrecord492lyy("inventory_qty")) Then
+                    If IsDBNull(searchrecord_lookup("inventory_qty")) Then
                         ' A NULL stock quantity is treated as zero before the update.
                         totalqtyy = CDec("0")
                     Else
                         ' CDec throws on text that is not a number, and that error ends the run in
                         ' the Catch.
-                        totalqtyy = CDec(searchrecord492lyy("inventory_qty"))
+                        totalqtyy = CDec(searchrecord_lookup("inventory_qty"))
                     End If
                     ' The update works from totalqtyy and the form fields loaded above, so every
                     ' assignment must come before this call.
                     Call update_inventory_qty_and_insert_sales()
                 End If
 
-                ' Closing the connection also closes searchrecord492lyy.
-                connection492lyy.Close()
+                ' Closing the connection also closes searchrecord_lookup.
+                connection_lookup.Close()
             End If
 
         Catch ds As Exception

@@ -828,7 +828,7 @@ Partial Public Class Form1
     ''' Returns True only when the named printer is valid after switching; otherwise the previous
     ''' default is restored and the result is False.
     ''' </summary>
-    Public Function SetDefaulPrinter(ByVal strPrinterName As String) As Boolean
+    Public Function SetDefaultPrinter(ByVal strPrinterName As String) As Boolean
         Dim objPD As New Printing.PrintDocument
         ' The current default is saved first so it can be restored if the new name turns out
         ' invalid.

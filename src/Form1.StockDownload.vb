@@ -482,31 +482,31 @@ Partial Public Class Form1
                 ' The first reader is still open on its connection, which cannot run a second
                 ' command while that reader is active. The account lookup therefore opens its own
                 ' connection from Class1.strconnection.
-                connection492lyy = New SqlConnection(Class1.strconnection)
-                connection492lyy.Open()
+                connection_lookup = New SqlConnection(Class1.strconnection)
+                connection_lookup.Open()
 
                 ' The account row is matched on the same company filter plus the invoice row's
                 ' description2; a NULL one is sent as an empty string.
-                strquery492lyy = "select * from payroll_accountchart_accountid where companyxid = @companyxid and description2 = @description2"
-                recordinsert492lyy = New SqlCommand(strquery492lyy, connection492lyy)
-                recordinsert492lyy.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
-                recordinsert492lyy.Parameters.AddWithValue("@description2", If(description2x, ""))
-                recordinsert492lyy.CommandTimeout = 0
-                searchrecord492lyy = recordinsert492lyy.ExecuteReader
-                If searchrecord492lyy.Read Then
-                    If IsDBNull(searchrecord492lyy("inventory_qty")) Then
+                strquery_lookup = "select * from payroll_accountchart_accountid where companyxid = @companyxid and description2 = @description2"
+                recordinsert_lookup = New SqlCommand(strquery_lookup, connection_lookup)
+                recordinsert_lookup.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                recordinsert_lookup.Parameters.AddWithValue("@description2", If(description2x, ""))
+                recordinsert_lookup.CommandTimeout = 0
+                searchrecord_lookup = recordinsert_lookup.ExecuteReader
+                If searchrecord_lookup.Read Then
+                    If IsDBNull(searchrecord_lookup("inventory_qty")) Then
                         ' The string "0" converts to Decimal 0, so an account with a NULL quantity
                         ' starts from zero.
                         totalqtyy = "0"
                     Else
                         ' The column value is converted to Decimal on assignment.
-                        totalqtyy = searchrecord492lyy("inventory_qty")
+                        totalqtyy = searchrecord_lookup("inventory_qty")
                     End If
                     ' This runs only when an account row matches. With no match, no quantity is
                     ' read and no stock update or insertion is triggered for this invoice row.
                     update_inventory_qty_and_insert_stock()
                 End If
-                connection492lyy.Close()
+                connection_lookup.Close()
             End If
             connection.Close()
         Catch ex As Exception

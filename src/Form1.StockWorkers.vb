@@ -207,9 +207,9 @@ Partial Public Class Form1
     Private Sub upload_new_stock_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles upload_new_stock.RunWorkerCompleted
         Try
             CheckForIllegalCrossThreadCalls = False
-            If upload_inventoy_summary.IsBusy Then
+            If upload_inventory_summary.IsBusy Then
             Else
-                upload_inventoy_summary.RunWorkerAsync()
+                upload_inventory_summary.RunWorkerAsync()
 
             End If
 
@@ -273,7 +273,7 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' This is the first link of the chain Upload_sales, then upload_new_stock, then
-    ''' upload_inventoy_summary. Each link starts the next only if the next is idle.
+    ''' upload_inventory_summary. Each link starts the next only if the next is idle.
     ''' </summary>
     Private Sub Upload_sales_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles Upload_sales.RunWorkerCompleted
         Try
@@ -433,7 +433,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub upload_inventoy_summary_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles upload_inventoy_summary.DoWork
+    Private Sub upload_inventory_summary_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles upload_inventory_summary.DoWork
         Try
 
             CheckForIllegalCrossThreadCalls = False
@@ -446,7 +446,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub upload_inventoy_summary_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles upload_inventoy_summary.RunWorkerCompleted
+    Private Sub upload_inventory_summary_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles upload_inventory_summary.RunWorkerCompleted
         Try
             insert_new_inventory_online()
 

@@ -227,17 +227,17 @@ Partial Public Class Form1
                 End If
                 ' A second connection is needed because searchrecord is still open on the first.
                 ' Without MARS, another command on that connection would fail.
-                connection492lyy = New SqlConnection(strconnection)
-                connection492lyy.Open()
+                connection_lookup = New SqlConnection(strconnection)
+                connection_lookup.Open()
 
-                strquery492lyy = "select * from account_generaljournal where companyxid = @companyxid and download_sn = @download_sn"
+                strquery_lookup = "select * from account_generaljournal where companyxid = @companyxid and download_sn = @download_sn"
 
-                recordinsert492lyy = New SqlCommand(strquery492lyy, connection492lyy)
-                recordinsert492lyy.Parameters.AddWithValue("@companyxid", varcompanyxid2 & "")
-                recordinsert492lyy.Parameters.AddWithValue("@download_sn", trans_sn & "")
-                searchrecord492lyy = recordinsert492lyy.ExecuteReader()
-                recordinsert492lyy.CommandTimeout = 0
-                If searchrecord492lyy.Read Then
+                recordinsert_lookup = New SqlCommand(strquery_lookup, connection_lookup)
+                recordinsert_lookup.Parameters.AddWithValue("@companyxid", varcompanyxid2 & "")
+                recordinsert_lookup.Parameters.AddWithValue("@download_sn", trans_sn & "")
+                searchrecord_lookup = recordinsert_lookup.ExecuteReader()
+                recordinsert_lookup.CommandTimeout = 0
+                If searchrecord_lookup.Read Then
 
                 Else
 
@@ -302,7 +302,7 @@ Partial Public Class Form1
 
                     connection2.Dispose()
 
-                connection492lyy.Close()
+                connection_lookup.Close()
 
             End If
             ' Any failure in this method lands in the empty Catch. If the remote row was not

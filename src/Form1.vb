@@ -130,17 +130,17 @@ Partial Public Class Form1
     Private account_description As String
     Private subtotal As String
 
-    'searchrecord492lyy variable declaration
-    Dim connection492lyy As SqlConnection
+    'searchrecord_lookup variable declaration
+    Dim connection_lookup As SqlConnection
     ''' <summary>
     ''' The connection above and these command, reader and query fields are form-level, so every
     ''' method and every BackgroundWorker that uses them shares one instance. While a SqlDataReader
     ''' is open its connection can run no other command unless MultipleActiveResultSets is enabled,
     ''' so a reader must be closed before the connection is used again.
     ''' </summary>
-    Dim recordinsert492lyy As SqlCommand
-    Dim searchrecord492lyy As SqlDataReader
-    Dim strquery492lyy As String
+    Dim recordinsert_lookup As SqlCommand
+    Dim searchrecord_lookup As SqlDataReader
+    Dim strquery_lookup As String
 
     ''' <summary>
     ''' A single As String at the end of a comma list applies to every name in the list, so all of

@@ -1,6 +1,6 @@
 Imports System.Reflection
 
-''' <summary>J10-J20: the admin items behind the master password panel and the Administrator password.</summary>
+''' <summary>The admin items behind the master password panel and the Administrator password.</summary>
 <Collection("Form1")>
 Public Class AdminTests
     Private Const WrongPassword As String = "guess"
@@ -24,7 +24,7 @@ Public Class AdminTests
     End Function
 
     <Fact>
-    Sub J10_login_hides_the_password_panel_only_for_the_master_password_also_by_Enter()
+    Sub login_hides_the_password_panel_only_for_the_master_password_also_by_Enter()
         ClearDatabases()
         SeedCompany()
         Dim form = StartForm()
@@ -46,7 +46,7 @@ Public Class AdminTests
     End Sub
 
     <Fact>
-    Sub J11_Delete_all_Sales_Record_needs_the_master_password()
+    Sub Delete_all_Sales_Record_needs_the_master_password()
         ClearDatabases()
         SeedCompany()
         Exec(LocalDb, "insert into arcadia_acct_invoice3 (companyxid,invoiceno) values (@p0,'INV1')", Company)
@@ -64,7 +64,7 @@ Public Class AdminTests
     End Sub
 
     <Fact>
-    Sub J12_Delete_all_Stocks_needs_the_master_password()
+    Sub Delete_all_Stocks_needs_the_master_password()
         ClearDatabases()
         SeedCompany()
         Exec(LocalDb, "insert into arcadia_acct_invoice3_stock (companyxid,invoiceno) values (@p0,'ST1')", Company)
@@ -81,7 +81,7 @@ Public Class AdminTests
     End Sub
 
     <Fact>
-    Sub J13_Delete_all_Inventory_needs_the_master_password()
+    Sub Delete_all_Inventory_needs_the_master_password()
         ClearDatabases()
         SeedCompany()
         Exec(LocalDb, "insert into payroll_accountchart_accountid (companyxid,description2) values (@p0,'Soap')", Company)
@@ -99,7 +99,7 @@ Public Class AdminTests
     End Sub
 
     <Fact>
-    Sub J14_Delete_All_User_Settings_needs_the_master_password()
+    Sub Delete_All_User_Settings_needs_the_master_password()
         ClearDatabases()
         SeedCompany()
         Dim form = StartForm()
@@ -115,7 +115,7 @@ Public Class AdminTests
     End Sub
 
     <Fact>
-    Sub J15_Delete_other_online_updates_except_stamps_the_exempt_computer_on_the_online_rows()
+    Sub Delete_other_online_updates_except_stamps_the_exempt_computer_on_the_online_rows()
         ClearDatabases()
         SeedCompany()
         Exec(OnlineDb, "insert into payroll_accountchart_accountid (companyxid,description2,internet) values (@p0,'Soap','T1 T2')", Company)
@@ -152,7 +152,7 @@ Public Class AdminTests
     End Sub
 
     <Fact>
-    Sub J16_Reupload_Company_Info_and_Usernames_mark_the_online_rows_for_update()
+    Sub Reupload_Company_Info_and_Usernames_mark_the_online_rows_for_update()
         ClearDatabases()
         SeedCompany()
         Exec(OnlineDb, "insert into payroll_companyinfo (companyxid,internet) values (@p0,'T1 T2')", Company)
@@ -174,7 +174,7 @@ Public Class AdminTests
     End Sub
 
     <Fact>
-    Sub J17_Delete_entire_record_shows_the_admin_panel_and_X_hides_it()
+    Sub Delete_entire_record_shows_the_admin_panel_and_X_hides_it()
         ClearDatabases()
         SeedCompany()
         Dim form = StartForm()
@@ -191,7 +191,7 @@ Public Class AdminTests
     End Sub
 
     ''' <summary>
-    ''' J18/J19: a wrong Administrator password does nothing; the right one asks three times, a No
+    ''' A wrong Administrator password does nothing; the right one asks three times, a No
     ''' stops, three Yes run the procedure on db.
     ''' </summary>
     Private Sub DeleteAllRecords(button As Func(Of Form1, Button), db As String, question As String)
@@ -225,17 +225,17 @@ Public Class AdminTests
     End Sub
 
     <Fact>
-    Sub J18_Delete_all_records_on_this_system_runs_delete_all_after_the_password_and_three_Yes()
+    Sub Delete_all_records_on_this_system_runs_delete_all_after_the_password_and_three_Yes()
         DeleteAllRecords(Function(f) f.Button7, LocalDb, "Do you want to empty all records on this system")
     End Sub
 
     <Fact>
-    Sub J19_Delete_all_records_on_the_cloud_runs_delete_all_online_after_the_password_and_three_Yes()
+    Sub Delete_all_records_on_the_cloud_runs_delete_all_online_after_the_password_and_three_Yes()
         DeleteAllRecords(Function(f) f.Button10, OnlineDb, "Do you want to empty all records on the cloud")
     End Sub
 
     <Fact>
-    Sub J20_New_Records_stays_ticked_only_with_the_master_password_and_an_exempt_computer()
+    Sub New_Records_stays_ticked_only_with_the_master_password_and_an_exempt_computer()
         ClearDatabases()
         SeedCompany()
         Dim form = StartForm()

@@ -1,4 +1,4 @@
-''' <summary>J26-J31: inventory, price, company info and general-ledger sync loops.</summary>
+''' <summary>Inventory, price, company info and general-ledger sync loops.</summary>
 <Collection("Form1")>
 Public Class InventoryTests
     Private Const Item As String = "insert into payroll_accountchart_accountid (companyxid,description,description2,price,inventory_qty,internet,forload,pricechange) values (@p0,@p1,@p1,@p2,10,@p3,@p4,@p5)"
@@ -9,7 +9,7 @@ Public Class InventoryTests
     End Function
 
     <Fact>
-    Sub J26_Upload_Inventory_sends_waiting_items_online_and_replaces_the_older_online_row()
+    Sub Upload_Inventory_sends_waiting_items_online_and_replaces_the_older_online_row()
         ClearDatabases()
         SeedCompany()
         Exec(LocalDb, Item, Company, "Soap", 3, "update", Nothing, Nothing)
@@ -30,7 +30,7 @@ Public Class InventoryTests
     End Sub
 
     <Fact>
-    Sub J27_Download_Bulk_Inventory_takes_another_terminals_item_and_tags_the_online_row()
+    Sub Download_Bulk_Inventory_takes_another_terminals_item_and_tags_the_online_row()
         ClearDatabases()
         SeedCompany()
         Exec(LocalDb, Item, Company, "Soap", 3, "done", Nothing, Nothing)
@@ -53,7 +53,7 @@ Public Class InventoryTests
     End Sub
 
     <Fact>
-    Sub J28_Price_Upload_sets_the_changed_price_online_for_the_other_terminals()
+    Sub Price_Upload_sets_the_changed_price_online_for_the_other_terminals()
         ClearDatabases()
         SeedCompany()
         Exec(LocalDb, Item, Company, "Soap", 9.5, "done", Nothing, "update")
@@ -71,7 +71,7 @@ Public Class InventoryTests
     End Sub
 
     <Fact>
-    Sub J29_Price_Download_takes_only_prices_not_yet_taken_and_leaves_them_unmarked_locally()
+    Sub Price_Download_takes_only_prices_not_yet_taken_and_leaves_them_unmarked_locally()
         ClearDatabases()
         SeedCompany()
         Exec(LocalDb, Item, Company, "Soap", 5, "downloaded", "done", Nothing)
@@ -97,7 +97,7 @@ Public Class InventoryTests
     End Sub
 
     <Fact>
-    Sub J30_Company_Info_Sync_sends_the_password_table_online()
+    Sub Company_Info_Sync_sends_the_password_table_online()
         ClearDatabases()
         SeedCompany()
         Exec(LocalDb, "insert into password (companyxid,transaction_description,username,password,internet) values (@p0,'Administrator','admin','new',NULL)", Company)
@@ -119,7 +119,7 @@ Public Class InventoryTests
     End Sub
 
     <Fact>
-    Sub J31_Upload_Download_GL_sends_local_journal_rows_and_takes_other_terminals_rows_once()
+    Sub Upload_Download_GL_sends_local_journal_rows_and_takes_other_terminals_rows_once()
         ClearDatabases()
         SeedCompany()
         Dim journal = "insert into account_generaljournal (companyxid,journaldescription,debit,credit,internet,description) values (@p0,@p1,@p2,@p3,@p4,@p5)"
@@ -150,7 +150,7 @@ Public Class InventoryTests
     End Sub
 
     <Fact>
-    Sub J31_a_journal_row_already_downloaded_is_not_copied_again_and_the_rows_after_it_follow()
+    Sub a_journal_row_already_downloaded_is_not_copied_again_and_the_rows_after_it_follow()
         ClearDatabases()
         SeedCompany()
         Dim journal = "insert into account_generaljournal (download_sn,companyxid,journaldescription,credit,internet) values (@p0,@p1,@p2,10,@p3)"

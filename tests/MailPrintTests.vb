@@ -1,6 +1,6 @@
 Imports System.IO
 
-''' <summary>J35 "Low Stock" (mail through the mail stand-in) and J36 "Cloud Printing" (Crystal stand-in).</summary>
+''' <summary>"Low Stock" (mail through the mail stand-in) and "Cloud Printing" (Crystal stand-in).</summary>
 <Collection("Form1")>
 Public Class MailPrintTests
     Private Shared ReadOnly NewMail As String =
@@ -28,7 +28,7 @@ Public Class MailPrintTests
     End Function
 
     <Fact>
-    Sub J35_Low_stock_mails_the_items_at_or_under_their_warning_level()
+    Sub Low_stock_mails_the_items_at_or_under_their_warning_level()
         ClearDatabases()
         SeedCompany()
         SeedItems()
@@ -53,7 +53,7 @@ Public Class MailPrintTests
     End Sub
 
     <Fact>
-    Sub J35_Wrong_mail_password_sends_nothing_and_leaves_the_rows_Not_Sent()
+    Sub Wrong_mail_password_sends_nothing_and_leaves_the_rows_Not_Sent()
         ClearDatabases()
         SeedCompany()
         SeedItems()
@@ -80,7 +80,7 @@ Public Class MailPrintTests
     End Function
 
     <Fact>
-    Sub J36_Cloud_printing_prints_each_complete_invoice_and_each_reprint()
+    Sub Cloud_printing_prints_each_complete_invoice_and_each_reprint()
         ClearDatabases()
         SeedCompany()
         ' INV-B (first) still misses its third line; INV-A is complete.

@@ -9,16 +9,16 @@ Public Class PublicCallTests
     End Function
 
     <Fact>
-    Sub P1_SetDefaulPrinter_takes_a_known_queue_and_refuses_an_unknown_one()
+    Sub SetDefaultPrinter_takes_a_known_queue_and_refuses_an_unknown_one()
         Using form As New Form1()
-            Assert.True(form.SetDefaulPrinter("PDF"))
-            Assert.False(form.SetDefaulPrinter("NoSuchPrinter"))
+            Assert.True(form.SetDefaultPrinter("PDF"))
+            Assert.False(form.SetDefaultPrinter("NoSuchPrinter"))
             Assert.Equal("PDF", New PrinterSettings().PrinterName)
         End Using
     End Sub
 
     <Fact>
-    Sub P2_call_server_then_TestSqlConnectionAsync_reaches_the_local_database()
+    Sub call_server_then_TestSqlConnectionAsync_reaches_the_local_database()
         ClearDatabases()
         Dim form = StartForm()
         Try
@@ -42,7 +42,7 @@ Public Class PublicCallTests
     End Sub
 
     <Fact>
-    Sub P3_randomnumber_makes_a_five_character_invoice_number()
+    Sub randomnumber_makes_a_five_character_invoice_number()
         Using form As New Form1()
             form.randomnumber()
             Dim first = InvoiceNo(form)
@@ -51,7 +51,7 @@ Public Class PublicCallTests
     End Sub
 
     <Fact>
-    Sub P4_subclearing_empties_the_invoice_fields()
+    Sub subclearing_empties_the_invoice_fields()
         Using form As New Form1()
             form.randomnumber()
             form.amountword.Text = "ten"

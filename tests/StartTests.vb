@@ -1,8 +1,8 @@
-''' <summary>J01-J09: start, window and tool strip.</summary>
+''' <summary>Start, window and tool strip.</summary>
 <Collection("Form1")>
 Public Class StartTests
     <Fact>
-    Sub J01_Start_loads_the_company_restores_the_option_boxes_and_keeps_to_the_tray()
+    Sub Start_loads_the_company_restores_the_option_boxes_and_keeps_to_the_tray()
         ClearDatabases()
         SeedCompany("reverse_sales")
         Exec(LocalDb, "insert into account_usersettings (homepage,location,companyxid) values ('x','web_ftp',NULL)")
@@ -24,7 +24,7 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Sub J01_Start_without_a_company_row_leaves_the_company_boxes_empty()
+    Sub Start_without_a_company_row_leaves_the_company_boxes_empty()
         ClearDatabases()
         Dim form = StartForm()
         Try

@@ -1,4 +1,4 @@
-''' <summary>J22-J25, J32-J34: the sales and stock sync boxes and the deleted sales and stock cycle.</summary>
+''' <summary>The sales and stock sync boxes and the deleted sales and stock cycle.</summary>
 <Collection("Form1")>
 Public Class SyncTests
     ''' <summary>A sales line (also a reprint or stock line: the three tables share these columns).</summary>
@@ -21,7 +21,7 @@ Public Class SyncTests
     End Function
 
     <Fact>
-    Sub J22_First_Upload_Sales_copies_local_sales_and_reprints_online()
+    Sub First_Upload_Sales_copies_local_sales_and_reprints_online()
         ClearDatabases()
         SeedCompany()
         SeedLine(LocalDb, "arcadia_acct_invoice3", "INV1", "update")
@@ -44,7 +44,7 @@ Public Class SyncTests
     End Sub
 
     <Fact>
-    Sub J23_First_Download_Sales_copies_other_terminals_sales_down_and_reduces_stock()
+    Sub First_Download_Sales_copies_other_terminals_sales_down_and_reduces_stock()
         ClearDatabases()
         SeedCompany()
         Exec(LocalDb, "insert into payroll_accountchart_accountid (companyxid,description2,inventory_qty) values (@p0,'ITEM1','10')", Company)
@@ -76,7 +76,7 @@ Public Class SyncTests
     End Sub
 
     <Fact>
-    Sub J24_First_Upload_Stock_copies_local_stock_lines_online()
+    Sub First_Upload_Stock_copies_local_stock_lines_online()
         ClearDatabases()
         SeedCompany()
         SeedStock(LocalDb, "arcadia_acct_invoice3_stock", "S1", "update")
@@ -94,7 +94,7 @@ Public Class SyncTests
     End Sub
 
     <Fact>
-    Sub J25_First_Download_Stocks_copies_other_terminals_stock_down_and_adds_it()
+    Sub First_Download_Stocks_copies_other_terminals_stock_down_and_adds_it()
         ClearDatabases()
         SeedCompany()
         Exec(LocalDb, "insert into payroll_accountchart_accountid (companyxid,description2,inventory_qty) values (@p0,'ITEM1','10')", Company)
@@ -115,7 +115,7 @@ Public Class SyncTests
     End Sub
 
     <Fact>
-    Sub J32_Upload_Transactions_sends_and_fetches_deleted_sales_and_deleted_stock()
+    Sub Upload_Transactions_sends_and_fetches_deleted_sales_and_deleted_stock()
         ClearDatabases()
         SeedCompany("check_download_stock")
         SeedLine(LocalDb, "arcadia_acct_invoice3_deleted", "D1", "update")
@@ -145,7 +145,7 @@ Public Class SyncTests
     End Sub
 
     <Fact>
-    Sub J33_Delete_Reversed_Sales_removes_the_deleted_invoice_lines()
+    Sub Delete_Reversed_Sales_removes_the_deleted_invoice_lines()
         ClearDatabases()
         SeedCompany()
         Exec(LocalDb, "insert into arcadia_acct_invoice3 (companyxid,mainsn,invoiceno,internet) values (@p0,'M1','INV1','done'),(@p0,'M1','INV1','done'),(@p0,'M2','INV3','done')", Company)
@@ -161,7 +161,7 @@ Public Class SyncTests
     End Sub
 
     <Fact>
-    Sub J34_Delete_Reversed_Stock_removes_the_deleted_stock_lines_and_their_quantity()
+    Sub Delete_Reversed_Stock_removes_the_deleted_stock_lines_and_their_quantity()
         ClearDatabases()
         SeedCompany()
         Exec(LocalDb, "insert into payroll_accountchart_accountid (companyxid,description2,inventory_qty) values (@p0,'ITEM1','10')", Company)

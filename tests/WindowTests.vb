@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports System.Reflection
 
-''' <summary>J02-J09 and J21: the tray icon, the tool strip, the buttons and menus of the window.</summary>
+''' <summary>The tray icon, the tool strip, the buttons and menus of the window.</summary>
 <Collection("Form1")>
 Public Class WindowTests
     Private Shared Function State(form As Form1) As FormWindowState
@@ -20,7 +20,7 @@ Public Class WindowTests
     End Function
 
     <Fact>
-    Sub J02_Tray_icon_click_minimizes_and_double_click_brings_the_window_up()
+    Sub Tray_icon_click_minimizes_and_double_click_brings_the_window_up()
         Dim form = Started()
         Try
             Dim icon = TrayIcon(form)
@@ -38,7 +38,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Sub J03_Minimize_minimizes_the_window()
+    Sub Minimize_minimizes_the_window()
         Dim form = Started()
         Try
             Ui(form, Sub() form.WindowState = FormWindowState.Normal)
@@ -50,7 +50,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Sub J04_Save_refuses_an_empty_UCN_or_company_then_saves_the_settings_and_loads_again()
+    Sub Save_refuses_an_empty_UCN_or_company_then_saves_the_settings_and_loads_again()
         ClearDatabases()
         SeedCompany()
         ' A first save: no UCN yet (a stored one is read back into the box by the reload).
@@ -103,7 +103,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Sub J05_Clear_Printer_History_marks_every_invoice_and_reprint_printed()
+    Sub Clear_Printer_History_marks_every_invoice_and_reprint_printed()
         Dim form = Started()
         Try
             For Each table In {"arcadia_acct_invoice3", "arcadia_acct_invoice3_reprint"}
@@ -122,7 +122,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Sub J06_Enable_advanced_settings_shows_the_password_panel_until_the_right_text()
+    Sub Enable_advanced_settings_shows_the_password_panel_until_the_right_text()
         Dim form = Started()
         Try
             Ui(form, Sub() form.ToolStripLabel3.PerformClick())
@@ -140,13 +140,13 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Sub J07_Pause_turns_Connect_red_and_asks_the_workers_to_stop()
+    Sub Pause_turns_Connect_red_and_asks_the_workers_to_stop()
         Dim form = Started()
         Try
             Ui(form, Sub() form.Button2.PerformClick())
             Assert.Equal(Color.Red, form.Button1.BackColor)
             Assert.Equal("File Uploading Stoped.....", form.Button1.Text)
-            For Each worker In {form.upload_inventoy_summary, form.download_inventory, form.Upload_sales, form.download_sales,
+            For Each worker In {form.upload_inventory_summary, form.download_inventory, form.Upload_sales, form.download_sales,
                                 form.upload_new_stock, form.download_new_stock, form.glcode_update, form.Client_upload,
                                 form.Client_download, form.Upload_user, form.Download_user}
                 Assert.True(worker.CancellationPending)
@@ -157,7 +157,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Sub J08_Set_file_control_and_Show_Set_File_show_the_settings_panel_and_X_hides_it()
+    Sub Set_file_control_and_Show_Set_File_show_the_settings_panel_and_X_hides_it()
         Dim form = Started()
         Try
             Assert.False(form.set_file.Visible)
@@ -173,7 +173,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Sub J09_Exit_closes_the_window()
+    Sub Exit_closes_the_window()
         Dim form = Started()
         Try
             Ui(form, Sub() form.ExitToolStripMenuItem.PerformClick())
@@ -184,7 +184,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Sub J21_Check_All_Sales_Items_ticks_and_clears_its_eleven_boxes()
+    Sub Check_All_Sales_Items_ticks_and_clears_its_eleven_boxes()
         Dim form = Started()
         Try
             Dim boxes = {form.Check_upload_stock, form.Check_upload_sales, form.upload_company_info, form.transactions,
