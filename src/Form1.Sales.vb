@@ -41,26 +41,26 @@ Partial Public Class Form1
             add_text_parameter(cmdSource, "@companyxid", varcompanyxid2)
             add_text_parameter(cmdSource, "@internet", ucn.Text)
 
-            ' srcConnection is the destination of the copy. The reader keeps connectionBtm3 busy,
+            ' destConnection is the destination of the copy. The reader keeps connectionBtm3 busy,
             ' so the writer needs a separate connection.
-            Dim srcConnection As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
+            Dim destConnection As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
 
-            srcConnection.Open()
+            destConnection.Open()
 
 
             ' With no ColumnMappings, SqlBulkCopy matches columns by position. The local SELECT *
             ' column order must therefore match the online table's column order.
-            Using bc As New SqlBulkCopy(srcConnection)
+            Using bc As New SqlBulkCopy(destConnection)
                 bc.DestinationTableName = "arcadia_acct_invoice3"
 
                 Dim dr As SqlDataReader = cmdSource.ExecuteReader
-                ' The string is converted to the Integer 0: all tagged rows go in one batch, which
+                ' With a BatchSize of 0, all tagged rows go in one batch, which
                 ' the server keeps whole or not at all. So a failed copy leaves no rows online for
                 ' the next run, which sends the still-tagged rows again, to duplicate.
-                bc.BatchSize = "0"
+                bc.BatchSize = 0
                 bc.WriteToServer(dr)
                 dr.Close()
-                srcConnection.Close()
+                destConnection.Close()
             End Using
             connectionBtm3.Close()
 
@@ -72,10 +72,10 @@ Partial Public Class Form1
             ' same value. This match uses the tag alone, not companyxid, so the tag must belong to
             ' this batch only.
             Dim SQL As String = "update arcadia_acct_invoice3 set internet='done' where internet =@internet "
-            Dim online_command As New SqlClient.SqlCommand(SQL, connectionC22)
-            add_text_parameter(online_command, "@internet", ucn.Text)
-            online_command.ExecuteNonQuery()
-            online_command.CommandTimeout = 0
+            Dim done_command As New SqlClient.SqlCommand(SQL, connectionC22)
+            add_text_parameter(done_command, "@internet", ucn.Text)
+            done_command.ExecuteNonQuery()
+            done_command.CommandTimeout = 0
             connectionC22.Dispose()
 
         Catch ex As Exception
@@ -113,21 +113,21 @@ Partial Public Class Form1
             add_text_parameter(cmdSource, "@companyxid", varcompanyxid2)
             add_text_parameter(cmdSource, "@internet", ucn.Text)
 
-            Dim srcConnection As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
+            Dim destConnection As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
 
-            srcConnection.Open()
+            destConnection.Open()
 
 
-            ' The reader holds connectionBtm3, so the writer uses srcConnection, which points at
+            ' The reader holds connectionBtm3, so the writer uses destConnection, which points at
             ' the online database.
-            Using bc As New SqlBulkCopy(srcConnection)
+            Using bc As New SqlBulkCopy(destConnection)
                 bc.DestinationTableName = "arcadia_acct_invoice3_reprint"
 
                 Dim dr As SqlDataReader = cmdSource.ExecuteReader
-                bc.BatchSize = "0"
+                bc.BatchSize = 0
                 bc.WriteToServer(dr)
                 dr.Close()
-                srcConnection.Close()
+                destConnection.Close()
             End Using
             connectionBtm3.Close()
 
@@ -136,10 +136,10 @@ Partial Public Class Form1
 
             ' If the copy threw, this step is skipped and the rows stay tagged for a retry.
             Dim SQL As String = "update arcadia_acct_invoice3_reprint set internet='done' where internet =@internet "
-            Dim online_command As New SqlClient.SqlCommand(SQL, connectionC22)
-            add_text_parameter(online_command, "@internet", ucn.Text)
-            online_command.ExecuteNonQuery()
-            online_command.CommandTimeout = 0
+            Dim done_command As New SqlClient.SqlCommand(SQL, connectionC22)
+            add_text_parameter(done_command, "@internet", ucn.Text)
+            done_command.ExecuteNonQuery()
+            done_command.CommandTimeout = 0
             connectionC22.Dispose()
 
         Catch ex As Exception
@@ -176,21 +176,21 @@ Partial Public Class Form1
             add_text_parameter(cmdSource, "@companyxid", varcompanyxid2)
             add_text_parameter(cmdSource, "@internet", ucn.Text)
 
-            Dim srcConnection As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
+            Dim destConnection As New SqlClient.SqlConnection(connection_setting("SQL5109.site4now.net/db_example"))
 
-            srcConnection.Open()
+            destConnection.Open()
 
 
             ' Columns are copied by position, so the local and online stock tables must keep the
             ' same column order.
-            Using bc As New SqlBulkCopy(srcConnection)
+            Using bc As New SqlBulkCopy(destConnection)
                 bc.DestinationTableName = "arcadia_acct_invoice3_stock"
 
                 Dim dr As SqlDataReader = cmdSource.ExecuteReader
-                bc.BatchSize = "0"
+                bc.BatchSize = 0
                 bc.WriteToServer(dr)
                 dr.Close()
-                srcConnection.Close()
+                destConnection.Close()
             End Using
             connectionBtm3.Close()
 
@@ -199,10 +199,10 @@ Partial Public Class Form1
 
             ' Matches on the tag alone, across all companies.
             Dim SQL As String = "update arcadia_acct_invoice3_stock set internet='done' where internet =@internet "
-            Dim online_command As New SqlClient.SqlCommand(SQL, connectioncc22)
-            add_text_parameter(online_command, "@internet", ucn.Text)
-            online_command.ExecuteNonQuery()
-            online_command.CommandTimeout = 0
+            Dim done_command As New SqlClient.SqlCommand(SQL, connectioncc22)
+            add_text_parameter(done_command, "@internet", ucn.Text)
+            done_command.ExecuteNonQuery()
+            done_command.CommandTimeout = 0
             connectioncc22.Dispose()
 
         Catch ex As Exception
@@ -340,9 +340,9 @@ Partial Public Class Form1
             ' Puts every local row, for every company, back into the 'update' state that the
             ' upload routines collect.
             Dim SQLC1 As String = "update payroll_accountchart_accountid set internet='update' "
-            Dim commanddd As New SqlClient.SqlCommand(SQLC1, connectionc22)
-            commanddd.ExecuteNonQuery()
-            commanddd.CommandTimeout = 0
+            Dim command As New SqlClient.SqlCommand(SQLC1, connectionc22)
+            command.ExecuteNonQuery()
+            command.CommandTimeout = 0
             connectionc22.Dispose()
 
             connectionc22.Dispose()

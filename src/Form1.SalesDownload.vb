@@ -541,7 +541,7 @@ Partial Public Class Form1
 
                     If IsDBNull(searchrecord_lookup("inventory_qty")) Then
                         ' A NULL stock quantity is treated as zero before the update.
-                        totalqtyy = CDec("0")
+                        totalqtyy = 0
                     Else
                         ' CDec throws on text that is not a number, and that error ends the run in
                         ' the Catch.

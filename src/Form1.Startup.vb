@@ -76,7 +76,7 @@ Partial Public Class Form1
             Dim cmd As SqlCommand
             Dim reader As SqlDataReader
 
-            Dim type As String
+            Dim image_name As String
             Dim filetype As String
             Dim imid As String
             Dim itemcode As String
@@ -94,7 +94,7 @@ Partial Public Class Form1
                 If IsDBNull(reader("imagename")) = True Then
 
                 Else
-                    type = reader("imagename")
+                    image_name = reader("imagename")
                 End If
                 If IsDBNull(reader("type")) = True Then
 
@@ -166,7 +166,7 @@ Partial Public Class Form1
 
                     ' Stored path relative to the site, e.g. image name "p1.jpg" gives
                     ' "img\p1.jpg".
-                    ftpadd2 = "img\" + type
+                    ftpadd2 = "img\" + image_name
 
 
                     ' This connection goes to the online profile database, not strconnection, so
@@ -217,7 +217,7 @@ Partial Public Class Form1
                 ' The URL is the companyxid4 text joined directly to the image name, so it must
                 ' end with a slash; the result is cast to FtpWebRequest, so a non-ftp address
                 ' throws here and is swallowed.
-                Dim request As FtpWebRequest = WebRequest.Create(companyxid4.Text + type)
+                Dim request As FtpWebRequest = WebRequest.Create(companyxid4.Text + image_name)
 
 
                 request.Credentials = New NetworkCredential(user_name.Text, password.Text)
@@ -227,7 +227,7 @@ Partial Public Class Form1
                 ' The local path is the companyxid3 text joined directly to the image name, so
                 ' that text must already end with a path separator; a missing file throws and the
                 ' attachment stays pending.
-                Dim bFile() As Byte = System.IO.File.ReadAllBytes(companyxid3.Text + type)
+                Dim bFile() As Byte = System.IO.File.ReadAllBytes(companyxid3.Text + image_name)
 
                 Dim reqStrm As System.IO.Stream = request.GetRequestStream
                 reqStrm.Write(bFile, 0, bFile.Length)
@@ -716,30 +716,30 @@ Partial Public Class Form1
             End If
             connection2.Dispose()
 
-            Dim connectiontfgf As SqlConnection = New SqlConnection(strconnection)
-            connectiontfgf.Open()
-            Dim sqlqtfgf As String
-            Dim cmdtfgf As SqlCommand
-            Dim readertfgf As SqlDataReader
+            Dim connection_period As SqlConnection = New SqlConnection(strconnection)
+            connection_period.Open()
+            Dim sqlq_period As String
+            Dim cmd_period As SqlCommand
+            Dim reader_period As SqlDataReader
 
-            sqlqtfgf = "select * from accountingperiod where companyxid =@companyxid"
-            cmdtfgf = New SqlCommand(sqlqtfgf, connectiontfgf)
-            cmdtfgf.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+            sqlq_period = "select * from accountingperiod where companyxid =@companyxid"
+            cmd_period = New SqlCommand(sqlq_period, connection_period)
+            cmd_period.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
 
 
-            readertfgf = cmdtfgf.ExecuteReader
+            reader_period = cmd_period.ExecuteReader
 
             ' If several period rows exist, the last one read wins; the columns are assigned
             ' without a null check.
-            While readertfgf.Read 'show record###
+            While reader_period.Read 'show record###
 
-                currentperiod.Text = readertfgf("currentperiod")
-                currentyear.Text = readertfgf("currentyear")
-                periodname.Text = readertfgf("periodname")
-                periodof.Text = readertfgf("periodof")
+                currentperiod.Text = reader_period("currentperiod")
+                currentyear.Text = reader_period("currentyear")
+                periodname.Text = reader_period("periodname")
+                periodof.Text = reader_period("periodof")
 
             End While
-            connectiontfgf.Dispose()
+            connection_period.Dispose()
 
             Dim connectiontg As SqlConnection = New SqlConnection(strconnection)
             connectiontg.Open()
