@@ -33,7 +33,7 @@ Partial Public Class Form1
 
             Dim Datareader5 As SqlDataReader
 
-            Dim sn, fornational, business_type, cfileno, companyname, sex, caccount, caccountno, caddress, cperson, cphone, camountpaid, ccode, creferredby, payment, service, typevalue, dmonth, monthno, forksdate, paymentfor, balance, status, status2, reference, referenceno, status3, oname, oposition, oemail, ophone, oaddress, ddate, dposition, email, internet As String
+            Dim sn, fornational, business_type, cfileno, companyname, sex, caccount, caccountno, caddress, cperson, cphone, camountpaid, ccode, creferredby, payment, service, typevalue, dmonth, monthno, forddate, paymentfor, balance, status, status2, reference, referenceno, status3, oname, oposition, oemail, ophone, oaddress, ddate, dposition, email, internet As String
             sqlcon.Open()
             ' Pending means internet is NULL (never sent) or 'update' (changed since sending).
             ' Rows set to 'done', or stamped with a workstation tag by downloading_client_main,
@@ -151,9 +151,9 @@ Partial Public Class Form1
                     monthno = Datareader5.Item("monthno")
                 End If
                 If IsDBNull(Datareader5.Item("forddate")) Then
-                    forksdate = Nothing
+                    forddate = Nothing
                 Else
-                    forksdate = Datareader5.Item("forddate")
+                    forddate = Datareader5.Item("forddate")
                 End If
                 If IsDBNull(Datareader5.Item("paymentfor")) Then
                     paymentfor = Nothing
@@ -274,7 +274,7 @@ Partial Public Class Form1
                 ' Index 1 is varcompanyxid2, not the row's own companyxid. The last entry,
                 ' ucn.Text, fills internet. The cloud copy is therefore already stamped with this
                 ' workstation's tag, and downloading_client skips it here.
-                Dim insertvalues() As String = {fornational, varcompanyxid2, companyx, companyxgroup, business_type, cfileno, companyname, sex, caccount, caccountno, caddress, cperson, cphone, camountpaid, ccode, creferredby, payment, service, typevalue, dmonth, monthno, forksdate, paymentfor, balance, status, status2, reference, referenceno, status3, oname, oposition, oemail, ophone, oaddress, ddate, dposition, email, ucn.Text}
+                Dim insertvalues() As String = {fornational, varcompanyxid2, companyx, companyxgroup, business_type, cfileno, companyname, sex, caccount, caccountno, caddress, cperson, cphone, camountpaid, ccode, creferredby, payment, service, typevalue, dmonth, monthno, forddate, paymentfor, balance, status, status2, reference, referenceno, status3, oname, oposition, oemail, ophone, oaddress, ddate, dposition, email, ucn.Text}
                 For insertindex As Integer = 0 To insertvalues.Length - 1
                     ' A Nothing value becomes "", so a field that was never read is stored as an
                     ' empty string rather than NULL. AddWithValue with String values sends every
@@ -348,10 +348,10 @@ Partial Public Class Form1
                 If IsDBNull(Datareader1.Item("internet")) Then
                 Else
 
-                    Dim varintery As String = Datareader1.Item("internet")
+                    Dim varinternet_cloud As String = Datareader1.Item("internet")
                     ' InStr returns 0 when ucn.Text is not one of the space-separated words of the
                     ' internet text; an empty ucn.Text counts as found.
-                    If InStr(" " & varintery & " ", " " & ucn.Text & " ") > 0 OrElse ucn.Text = "" Then
+                    If InStr(" " & varinternet_cloud & " ", " " & ucn.Text & " ") > 0 OrElse ucn.Text = "" Then
                     Else
                         ' downloading_client_main catches its own exceptions, so a failed record
                         ' does not stop this loop. The next row is still checked.
@@ -381,7 +381,7 @@ Partial Public Class Form1
 
             Dim Datareader5 As SqlDataReader
 
-            Dim sn, fornational, business_type, cfileno, companyname, sex, caccount, caccountno, caddress, cperson, cphone, camountpaid, ccode, creferredby, payment, service, typevalue, dmonth, monthno, forksdate, paymentfor, balance, status, status2, reference, referenceno, status3, oname, oposition, oemail, ophone, oaddress, ddate, dposition, email, internet As String
+            Dim sn, fornational, business_type, cfileno, companyname, sex, caccount, caccountno, caddress, cperson, cphone, camountpaid, ccode, creferredby, payment, service, typevalue, dmonth, monthno, forddate, paymentfor, balance, status, status2, reference, referenceno, status3, oname, oposition, oemail, ophone, oaddress, ddate, dposition, email, internet As String
             sqlcon.Open()
             ' Because of the sn filter, the loop below normally handles one record, the one
             ' downloading_client just checked.
@@ -475,7 +475,7 @@ Partial Public Class Form1
                 End If
                 If IsDBNull(Datareader5.Item("forddate")) Then
                 Else
-                    forksdate = Datareader5.Item("forddate")
+                    forddate = Datareader5.Item("forddate")
                 End If
                 If IsDBNull(Datareader5.Item("paymentfor")) Then
                 Else
@@ -578,7 +578,7 @@ Partial Public Class Form1
                 ' The local copy gets ucn.Text in internet. That value is neither NULL nor
                 ' 'update', so upload_client does not send the downloaded record back to the
                 ' cloud.
-                Dim insertvalues() As String = {fornational, varcompanyxid2, companyx, companyxgroup, business_type, cfileno, companyname, sex, caccount, caccountno, caddress, cperson, cphone, camountpaid, ccode, creferredby, payment, service, typevalue, dmonth, monthno, forksdate, paymentfor, balance, status, status2, reference, referenceno, status3, oname, oposition, oemail, ophone, oaddress, ddate, dposition, email, ucn.Text}
+                Dim insertvalues() As String = {fornational, varcompanyxid2, companyx, companyxgroup, business_type, cfileno, companyname, sex, caccount, caccountno, caddress, cperson, cphone, camountpaid, ccode, creferredby, payment, service, typevalue, dmonth, monthno, forddate, paymentfor, balance, status, status2, reference, referenceno, status3, oname, oposition, oemail, ophone, oaddress, ddate, dposition, email, ucn.Text}
                 For insertindex As Integer = 0 To insertvalues.Length - 1
                     sqlcommandinsert0.Parameters.AddWithValue("@p" & insertindex, If(insertvalues(insertindex), ""))
                 Next
@@ -590,35 +590,35 @@ Partial Public Class Form1
                 sqlconnectioninsert0.Dispose()
 
                 'LOOP
-                Dim sqlconnectioninsert11 As New SqlConnection(connection_setting("sql.remote.example/remote_db"))
-                sqlconnectioninsert11.Open()
-                Dim stringvaraactioninsert11 As String
-                Dim sqlcommandinsert11 As SqlCommand
-                Dim datareaderinsert11 As SqlDataReader
+                Dim sqlconnectionselect11 As New SqlConnection(connection_setting("sql.remote.example/remote_db"))
+                sqlconnectionselect11.Open()
+                Dim stringvaraactionselect11 As String
+                Dim sqlcommandselect11 As SqlCommand
+                Dim datareaderselect11 As SqlDataReader
 
-                stringvaraactioninsert11 = "select * from arcadiaclient  where sn ='" & snlclient & "' "
-                sqlcommandinsert11 = New SqlCommand(stringvaraactioninsert11, sqlconnectioninsert11)
-                datareaderinsert11 = sqlcommandinsert11.ExecuteReader
-                If datareaderinsert11.Read Then
+                stringvaraactionselect11 = "select * from arcadiaclient  where sn ='" & snlclient & "' "
+                sqlcommandselect11 = New SqlCommand(stringvaraactionselect11, sqlconnectionselect11)
+                datareaderselect11 = sqlcommandselect11.ExecuteReader
+                If datareaderselect11.Read Then
                     ' internet is read fresh from the cloud, so tags that other workstations added
                     ' in the meantime are kept. For example, "WS1" becomes "WS1 WS2" after
                     ' workstation WS2 downloads the record.
-                    varinternet = datareaderinsert11.Item("internet")
-                    Dim sqlconnectiondelete As New SqlConnection(connection_setting("sql.remote.example/remote_db"))
-                    sqlconnectiondelete.Open()
-                    Dim stringvaraactiondelete As String
-                    Dim sqlcommanddelete As SqlCommand
-                    stringvaraactiondelete = "update arcadiaclient set internet = @internet where sn ='" & snlclient & "' "
-                    sqlcommanddelete = New SqlCommand(stringvaraactiondelete, sqlconnectiondelete)
+                    varinternet = datareaderselect11.Item("internet")
+                    Dim sqlconnectionupdate As New SqlConnection(connection_setting("sql.remote.example/remote_db"))
+                    sqlconnectionupdate.Open()
+                    Dim stringvaraactionupdate As String
+                    Dim sqlcommandupdate As SqlCommand
+                    stringvaraactionupdate = "update arcadiaclient set internet = @internet where sn ='" & snlclient & "' "
+                    sqlcommandupdate = New SqlCommand(stringvaraactionupdate, sqlconnectionupdate)
                     ' Tags are separated by a single space. downloading_client looks for this
                     ' workstation's tag as a whole word between them.
-                    sqlcommanddelete.Parameters.AddWithValue("@internet", varinternet & " " & ucn.Text)
-                    sqlcommanddelete.ExecuteNonQuery()
-                    sqlcommanddelete.CommandTimeout = 0
-                    sqlconnectiondelete.Dispose()
-                    sqlconnectiondelete.Dispose()
+                    sqlcommandupdate.Parameters.AddWithValue("@internet", varinternet & " " & ucn.Text)
+                    sqlcommandupdate.ExecuteNonQuery()
+                    sqlcommandupdate.CommandTimeout = 0
+                    sqlconnectionupdate.Dispose()
+                    sqlconnectionupdate.Dispose()
                 End If
-                sqlconnectioninsert11.Dispose()
+                sqlconnectionselect11.Dispose()
 
             Loop
 

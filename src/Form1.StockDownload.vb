@@ -495,9 +495,8 @@ Partial Public Class Form1
                 searchrecord_lookup = recordinsert_lookup.ExecuteReader
                 If searchrecord_lookup.Read Then
                     If IsDBNull(searchrecord_lookup("inventory_qty")) Then
-                        ' The string "0" converts to Decimal 0, so an account with a NULL quantity
-                        ' starts from zero.
-                        totalqtyy = "0"
+                        ' An account with a NULL quantity starts from zero.
+                        totalqtyy = 0
                     Else
                         ' The column value is converted to Decimal on assignment.
                         totalqtyy = searchrecord_lookup("inventory_qty")

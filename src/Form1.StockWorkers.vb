@@ -412,12 +412,12 @@ Partial Public Class Form1
                     cn1.Dispose()
                     Dim cn3 As New SqlConnection(strconnection)
                     cn3.Open()
-                    Dim new320 As String = "update payroll_accountchart_accountid set internet='done' where sn =@sn"
-                    Dim card320 As New SqlCommand(new320, cn3)
+                    Dim sql_mark_done As String = "update payroll_accountchart_accountid set internet='done' where sn =@sn"
+                    Dim cmd_mark_done As New SqlCommand(sql_mark_done, cn3)
                     ' This targets the row by the sn just read.
-                    card320.Parameters.AddWithValue("@sn", If(sn2, ""))
-                    card320.ExecuteNonQuery()
-                    card320.CommandTimeout = 0
+                    cmd_mark_done.Parameters.AddWithValue("@sn", If(sn2, ""))
+                    cmd_mark_done.ExecuteNonQuery()
+                    cmd_mark_done.CommandTimeout = 0
                     cn3.Dispose()
                     cn.Dispose()
                     Return
