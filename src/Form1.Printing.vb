@@ -424,40 +424,40 @@ Partial Public Class Form1
             '===================INSERT TO ONLINE===================================================================='===================INSERT TO ONLINE===================================================================='===================INSERT TO ONLINE===================================================================
 
             'EXPORT DATA TO ONLINE SERVER
-            Dim conionline223 As New SqlConnection(connection_setting("db.example/app_db"))
-            conionline223.Open()
+            Dim conionline As New SqlConnection(connection_setting("db.example/app_db"))
+            conionline.Open()
 
             ' Without column mappings, SqlBulkCopy pairs columns by ordinal, so the local and
             ' online tables must list their columns in the same order. All rows go in one batch,
             ' which the server keeps whole or not at all.
-            Using bulkCopylocal2 As SqlBulkCopy = New SqlBulkCopy(conionline223)
-                bulkCopylocal2.DestinationTableName = "account_generaljournal"
+            Using bulkCopyonline As SqlBulkCopy = New SqlBulkCopy(conionline)
+                bulkCopyonline.DestinationTableName = "account_generaljournal"
                 myreader_forrecount = cmdlookup1_forrecount.ExecuteReader()
-                bulkCopylocal2.BatchSize = "0"
-                bulkCopylocal2.WriteToServer(myreader_forrecount)
+                bulkCopyonline.BatchSize = 0
+                bulkCopyonline.WriteToServer(myreader_forrecount)
                 myreader_forrecount.Close()
 
-                conionline223.Close()
+                conionline.Close()
             End Using
             connote.Close()
 
 
-            Dim connote45435 As SqlConnection
-            connote45435 = New SqlConnection(strconnection)
-            connote45435.Open()
+            Dim connote_local As SqlConnection
+            connote_local = New SqlConnection(strconnection)
+            connote_local.Open()
 
             Dim sqlon24 As String
             ' Marks done the rows of the company that carry this ucn, the ones copied above. An
             ' exception earlier in the method skips it, and those rows stay claimed.
             sqlon24 = "update account_generaljournal set internet='done' where companyxid =@companyxid and internet =@ucn "
             Dim cmdon24 As SqlCommand
-            cmdon24 = New SqlCommand(sqlon24, connote45435)
+            cmdon24 = New SqlCommand(sqlon24, connote_local)
             cmdon24.Parameters.AddWithValue("@ucn", ucn.Text)
             cmdon24.Parameters.AddWithValue("@companyxid", If(varcompanyxid2_upload_transaction, ""))
             cmdon24.ExecuteNonQuery()
             cmdon24.CommandTimeout = 0
 
-            connote45435.Dispose()
+            connote_local.Dispose()
 
 
         Catch ex As Exception
@@ -474,15 +474,15 @@ Partial Public Class Form1
 
             If check_download_stock.Checked = True Then
 
-                Dim con22222 As New SqlConnection(connection_setting("db.example/app_db"))
-                con22222.Open()
+                Dim con_online As New SqlConnection(connection_setting("db.example/app_db"))
+                con_online.Open()
                 Dim cmds As System.Data.SqlClient.SqlCommand
                 Dim myreaders As System.Data.SqlClient.SqlDataReader
                 ' Finds one online row this terminal has not yet taken, meaning ucn is not one of
                 ' the space-separated words of its internet text. A code contained in another,
                 ' such as T1 inside T12, does not count as present.
                 Dim sqls As String = "SELECT  * FROM arcadia_acct_invoice3_stock_deleted where companyxid =@companyxid and  ((' ' + internet + ' ' NOT LIKE '% ' + @ucn + ' %' AND @ucn <> '') OR internet IS NULL)"
-                cmds = New SqlCommand(sqls, con22222)
+                cmds = New SqlCommand(sqls, con_online)
                 cmds.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                 cmds.Parameters.AddWithValue("@ucn", ucn.Text)
                 myreaders = cmds.ExecuteReader()
@@ -510,14 +510,14 @@ Partial Public Class Form1
                         End Using
                     End Using
 
-                    Dim conionline223 As New SqlConnection(connection_setting("db.example/app_db"))
-                    conionline223.Open()
+                    Dim conionline As New SqlConnection(connection_setting("db.example/app_db"))
+                    conionline.Open()
 
-                    Dim cmdly As SqlCommand
-                    Dim sqlly As String = "SELECT  * FROM arcadia_acct_invoice3_stock_deleted where companyxid =@companyxid and  forload=@ucn"
-                    cmdly = New SqlCommand(sqlly, conionline223)
-                    cmdly.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
-                    cmdly.Parameters.AddWithValue("@ucn", ucn.Text)
+                    Dim cmd_claimed As SqlCommand
+                    Dim sql_claimed As String = "SELECT  * FROM arcadia_acct_invoice3_stock_deleted where companyxid =@companyxid and  forload=@ucn"
+                    cmd_claimed = New SqlCommand(sql_claimed, conionline)
+                    cmd_claimed.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                    cmd_claimed.Parameters.AddWithValue("@ucn", ucn.Text)
 
 
                     Dim conlocal As New SqlConnection(strconnection)
@@ -527,48 +527,48 @@ Partial Public Class Form1
                     ' columns by ordinal.
                     Using bulkCopylocal As SqlBulkCopy = New SqlBulkCopy(conlocal)
                         bulkCopylocal.DestinationTableName = "arcadia_acct_invoice3_stock_deleted"
-                        Dim dataReaderlocal = cmdly.ExecuteReader()
-                        bulkCopylocal.BatchSize = "200"
-                        bulkCopylocal.WriteToServer(dataReaderlocal)
+                        Dim dataReaderonline = cmd_claimed.ExecuteReader()
+                        bulkCopylocal.BatchSize = 200
+                        bulkCopylocal.WriteToServer(dataReaderonline)
 
-                        dataReaderlocal.Close()
+                        dataReaderonline.Close()
                         conlocal.Close()
 
-                        Dim con22222_two As New SqlConnection(connection_setting("db.example/app_db"))
-                        con22222_two.Open()
+                        Dim con_online_two As New SqlConnection(connection_setting("db.example/app_db"))
+                        con_online_two.Open()
                         Dim sql2 As String
                         ' Releases the online claim once the rows are in the local table.
                         sql2 = "update arcadia_acct_invoice3_stock_deleted set forload='done' where companyxid =@companyxid and forload=@ucn"
                         Dim cmd2 As SqlCommand
-                        cmd2 = New SqlCommand(sql2, con22222_two)
+                        cmd2 = New SqlCommand(sql2, con_online_two)
                         cmd2.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                         cmd2.Parameters.AddWithValue("@ucn", ucn.Text)
                         cmd2.ExecuteNonQuery()
                         cmd2.CommandTimeout = 0
-                        con22222_two.Dispose()
+                        con_online_two.Dispose()
 
-                        Dim conue23 As New SqlConnection(strconnection)
-                        conue23.Open()
-                        Dim cmdon232 As SqlCommand
-                        Dim sqlon2323 As String
+                        Dim con_local As New SqlConnection(strconnection)
+                        con_local.Open()
+                        Dim cmdon_downloaded As SqlCommand
+                        Dim sqlon_downloaded As String
                         ' The local copies carry the appended text containing ucn, so they become
                         ' 'downloaded' here. Any other local row of this company whose internet
                         ' contains ucn is changed too.
-                        sqlon2323 = "update arcadia_acct_invoice3_stock_deleted set internet='downloaded' where companyxid =@companyxid and internet LIKE '%' + @ucn + '%'"
-                        cmdon232 = New SqlCommand(sqlon2323, conue23)
-                        cmdon232.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
-                        cmdon232.Parameters.AddWithValue("@ucn", ucn.Text)
-                        cmdon232.ExecuteNonQuery()
-                        cmdon232.CommandTimeout = 0
-                        conue23.Dispose()
+                        sqlon_downloaded = "update arcadia_acct_invoice3_stock_deleted set internet='downloaded' where companyxid =@companyxid and internet LIKE '%' + @ucn + '%'"
+                        cmdon_downloaded = New SqlCommand(sqlon_downloaded, con_local)
+                        cmdon_downloaded.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                        cmdon_downloaded.Parameters.AddWithValue("@ucn", ucn.Text)
+                        cmdon_downloaded.ExecuteNonQuery()
+                        cmdon_downloaded.CommandTimeout = 0
+                        con_local.Dispose()
 
                     End Using
                     forglobalucn = ""
 
-                    conionline223.Close()
+                    conionline.Close()
 
                 End If
-                con22222.Close()
+                con_online.Close()
             End If
         Catch ex As Exception
 
@@ -585,13 +585,13 @@ Partial Public Class Form1
 
             ' Gated by check_download_stock, the same box that controls download_deleted_stock.
             If check_download_stock.Checked = True Then
-                Dim con22222 As New SqlConnection(connection_setting("db.example/app_db"))
-                con22222.Open()
+                Dim con_online As New SqlConnection(connection_setting("db.example/app_db"))
+                con_online.Open()
 
                 Dim cmds As System.Data.SqlClient.SqlCommand
                 Dim myreaders As System.Data.SqlClient.SqlDataReader
                 Dim sqls As String = "SELECT  * FROM arcadia_acct_invoice3_deleted where companyxid =@companyxid and  ((' ' + internet + ' ' NOT LIKE '% ' + @ucn + ' %' AND @ucn <> '') OR internet IS NULL)"
-                cmds = New SqlCommand(sqls, con22222)
+                cmds = New SqlCommand(sqls, con_online)
                 cmds.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                 cmds.Parameters.AddWithValue("@ucn", ucn.Text)
                 myreaders = cmds.ExecuteReader()
@@ -614,14 +614,14 @@ Partial Public Class Form1
                     End Using
 
 
-                    Dim conionline223 As New SqlConnection(connection_setting("db.example/app_db"))
-                    conionline223.Open()
+                    Dim conionline As New SqlConnection(connection_setting("db.example/app_db"))
+                    conionline.Open()
 
-                    Dim cmdly As SqlCommand
-                    Dim sqlly As String = "SELECT  * FROM arcadia_acct_invoice3_deleted where companyxid =@companyxid and  forload=@ucn"
-                    cmdly = New SqlCommand(sqlly, conionline223)
-                    cmdly.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
-                    cmdly.Parameters.AddWithValue("@ucn", ucn.Text)
+                    Dim cmd_claimed As SqlCommand
+                    Dim sql_claimed As String = "SELECT  * FROM arcadia_acct_invoice3_deleted where companyxid =@companyxid and  forload=@ucn"
+                    cmd_claimed = New SqlCommand(sql_claimed, conionline)
+                    cmd_claimed.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                    cmd_claimed.Parameters.AddWithValue("@ucn", ucn.Text)
 
 
                     Dim conlocal As New SqlConnection(strconnection)
@@ -629,45 +629,45 @@ Partial Public Class Form1
 
                     Using bulkCopylocal As SqlBulkCopy = New SqlBulkCopy(conlocal)
                         bulkCopylocal.DestinationTableName = "arcadia_acct_invoice3_deleted"
-                        Dim dataReaderlocal = cmdly.ExecuteReader()
-                        bulkCopylocal.BatchSize = "200"
-                        bulkCopylocal.WriteToServer(dataReaderlocal)
+                        Dim dataReaderonline = cmd_claimed.ExecuteReader()
+                        bulkCopylocal.BatchSize = 200
+                        bulkCopylocal.WriteToServer(dataReaderonline)
 
-                        dataReaderlocal.Close()
+                        dataReaderonline.Close()
                         conlocal.Close()
 
 
-                        Dim con22222_two As New SqlConnection(connection_setting("db.example/app_db"))
-                        con22222_two.Open()
+                        Dim con_online_two As New SqlConnection(connection_setting("db.example/app_db"))
+                        con_online_two.Open()
                         Dim sql2 As String
                         sql2 = "update arcadia_acct_invoice3_deleted set forload='done' where companyxid =@companyxid and forload=@ucn"
                         Dim cmd2 As SqlCommand
-                        cmd2 = New SqlCommand(sql2, con22222_two)
+                        cmd2 = New SqlCommand(sql2, con_online_two)
                         cmd2.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
                         cmd2.Parameters.AddWithValue("@ucn", ucn.Text)
                         cmd2.ExecuteNonQuery()
                         cmd2.CommandTimeout = 0
-                        con22222_two.Dispose()
+                        con_online_two.Dispose()
 
-                        Dim conue23 As New SqlConnection(strconnection)
-                        conue23.Open()
-                        Dim cmdon232 As SqlCommand
-                        Dim sqlon2323 As String
-                        sqlon2323 = "update arcadia_acct_invoice3_deleted set internet='downloaded' where companyxid =@companyxid and internet LIKE '%' + @ucn + '%'"
-                        cmdon232 = New SqlCommand(sqlon2323, conue23)
-                        cmdon232.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
-                        cmdon232.Parameters.AddWithValue("@ucn", ucn.Text)
-                        cmdon232.ExecuteNonQuery()
-                        cmdon232.CommandTimeout = 0
-                        conue23.Dispose()
+                        Dim con_local As New SqlConnection(strconnection)
+                        con_local.Open()
+                        Dim cmdon_downloaded As SqlCommand
+                        Dim sqlon_downloaded As String
+                        sqlon_downloaded = "update arcadia_acct_invoice3_deleted set internet='downloaded' where companyxid =@companyxid and internet LIKE '%' + @ucn + '%'"
+                        cmdon_downloaded = New SqlCommand(sqlon_downloaded, con_local)
+                        cmdon_downloaded.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
+                        cmdon_downloaded.Parameters.AddWithValue("@ucn", ucn.Text)
+                        cmdon_downloaded.ExecuteNonQuery()
+                        cmdon_downloaded.CommandTimeout = 0
+                        con_local.Dispose()
 
                     End Using
                     forglobalucn = ""
 
-                    conionline223.Close()
+                    conionline.Close()
 
                 End If
-                con22222.Close()
+                con_online.Close()
             End If
 
             ' Starts whether or not the box is checked. If the worker is still running, the call
@@ -726,24 +726,24 @@ Partial Public Class Form1
             '===================INSERT TO ONLINE===================================================================='===================INSERT TO ONLINE===================================================================='===================INSERT TO ONLINE===================================================================
 
             'EXPORT DATA TO ONLINE SERVER
-            Dim conionline223 As New SqlConnection(connection_setting("db.example/app_db"))
-            conionline223.Open()
+            Dim conionline As New SqlConnection(connection_setting("db.example/app_db"))
+            conionline.Open()
 
             ' Columns are paired by ordinal here as well, so the local and online tables need the
             ' same column order.
-            Using bulkCopylocal2 As SqlBulkCopy = New SqlBulkCopy(conionline223)
-                bulkCopylocal2.DestinationTableName = "arcadia_acct_invoice3_stock_deleted"
+            Using bulkCopyonline As SqlBulkCopy = New SqlBulkCopy(conionline)
+                bulkCopyonline.DestinationTableName = "arcadia_acct_invoice3_stock_deleted"
                 myreader_forrecount = cmdlookup1_forrecount.ExecuteReader()
-                bulkCopylocal2.BatchSize = "0"
-                bulkCopylocal2.WriteToServer(myreader_forrecount)
+                bulkCopyonline.BatchSize = 0
+                bulkCopyonline.WriteToServer(myreader_forrecount)
 
                 myreader_forrecount.Close()
-                conionline223.Close()
+                conionline.Close()
             End Using
 
-            Dim connote45435 As SqlConnection
-            connote45435 = New SqlConnection(strconnection)
-            connote45435.Open()
+            Dim connote_local As SqlConnection
+            connote_local = New SqlConnection(strconnection)
+            connote_local.Open()
 
 
             Dim sqlon24 As String
@@ -751,13 +751,13 @@ Partial Public Class Form1
             ' carry this ucn.
             sqlon24 = "update arcadia_acct_invoice3_stock_deleted set  internet='done' where companyxid =@companyxid and internet=@ucn "
             Dim cmdon24 As SqlCommand
-            cmdon24 = New SqlCommand(sqlon24, connote45435)
+            cmdon24 = New SqlCommand(sqlon24, connote_local)
             cmdon24.Parameters.AddWithValue("@companyxid", If(varcompanyxid2, ""))
             cmdon24.Parameters.AddWithValue("@ucn", ucn.Text)
             cmdon24.ExecuteNonQuery()
             cmdon24.CommandTimeout = 0
 
-            connote45435.Dispose()
+            connote_local.Dispose()
 
 
             connote.Close()

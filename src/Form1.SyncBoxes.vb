@@ -538,9 +538,9 @@ Partial Public Class Form1
             Using adapter As New SqlClient.SqlBulkCopy(co5)
                 adapter.DestinationTableName = "payroll_companyinfo2"
                 dr4 = sql1.ExecuteReader
-                ' The string converts implicitly to the integer 0: one batch, which the server
-                ' keeps whole or not at all, so a failed copy leaves nothing online to duplicate.
-                adapter.BatchSize = "0"
+                ' 0 means one batch, which the server keeps whole or not at all, so a failed copy
+                ' leaves nothing online to duplicate.
+                adapter.BatchSize = 0
                 adapter.WriteToServer(dr4)
                 dr4.Close()
                 co5.Close()
