@@ -112,7 +112,7 @@ Partial Public Class Form1
                     myReader4 = cmd4.ExecuteReader()
 
                     ' Rows are sent to the local server in batches of 100.
-                    bulkCopy.BatchSize = "100"
+                    bulkCopy.BatchSize = 100
                     bulkCopy.WriteToServer(myReader4)
 
                     myReader4.Close()
@@ -209,11 +209,11 @@ Partial Public Class Form1
                         ' counts reach zero. Example: with 250 pending rows here and the other
                         ' tables empty, passes mark 100, 100 and 50, and the fourth pass counts 0
                         ' and exits.
-                        Using cmd10627261 As New SqlCommand("update top(100) payroll_accountchart_accountid set internet = 'update' where companyxid = @companyxid and (internet <>'update' OR internet IS NULL)", MyConn7)
-                            cmd10627261.Parameters.Add("@companyxid", SqlDbType.VarChar).Value = If(varcompanyxid2, "")
+                        Using cmd_mark_update As New SqlCommand("update top(100) payroll_accountchart_accountid set internet = 'update' where companyxid = @companyxid and (internet <>'update' OR internet IS NULL)", MyConn7)
+                            cmd_mark_update.Parameters.Add("@companyxid", SqlDbType.VarChar).Value = If(varcompanyxid2, "")
 
-                            cmd10627261.CommandTimeout = 0
-                            cmd10627261.ExecuteNonQuery()
+                            cmd_mark_update.CommandTimeout = 0
+                            cmd_mark_update.ExecuteNonQuery()
                             MyConn7.Close()
 
                         End Using
@@ -243,11 +243,11 @@ Partial Public Class Form1
                     Using MyConn7 As New SqlConnection(strconnection)
                         'Define your stored proc
                         MyConn7.Open()
-                        Using cmd10627261 As New SqlCommand("update top(100) arcadia_acct_invoice3 set internet = 'update' where companyxid = @companyxid and (internet <>'update' OR internet IS NULL)", MyConn7)
-                            cmd10627261.Parameters.Add("@companyxid", SqlDbType.VarChar).Value = If(varcompanyxid2, "")
+                        Using cmd_mark_update As New SqlCommand("update top(100) arcadia_acct_invoice3 set internet = 'update' where companyxid = @companyxid and (internet <>'update' OR internet IS NULL)", MyConn7)
+                            cmd_mark_update.Parameters.Add("@companyxid", SqlDbType.VarChar).Value = If(varcompanyxid2, "")
 
-                            cmd10627261.CommandTimeout = 0
-                            cmd10627261.ExecuteNonQuery()
+                            cmd_mark_update.CommandTimeout = 0
+                            cmd_mark_update.ExecuteNonQuery()
                             MyConn7.Close()
 
                         End Using
@@ -276,11 +276,11 @@ Partial Public Class Form1
                     Using MyConn7 As New SqlConnection(strconnection)
                         'Define your stored proc
                         MyConn7.Open()
-                        Using cmd10627261 As New SqlCommand("update top(100) arcadia_acct_invoice3_stock set internet = 'update' where companyxid = @companyxid and (internet <>'update' OR internet IS NULL)", MyConn7)
-                            cmd10627261.Parameters.Add("@companyxid", SqlDbType.VarChar).Value = If(varcompanyxid2, "")
+                        Using cmd_mark_update As New SqlCommand("update top(100) arcadia_acct_invoice3_stock set internet = 'update' where companyxid = @companyxid and (internet <>'update' OR internet IS NULL)", MyConn7)
+                            cmd_mark_update.Parameters.Add("@companyxid", SqlDbType.VarChar).Value = If(varcompanyxid2, "")
 
-                            cmd10627261.CommandTimeout = 0
-                            cmd10627261.ExecuteNonQuery()
+                            cmd_mark_update.CommandTimeout = 0
+                            cmd_mark_update.ExecuteNonQuery()
                             MyConn7.Close()
 
                         End Using
@@ -381,7 +381,7 @@ Partial Public Class Form1
                 myReader = cmd.ExecuteReader()
 
                 ' One batch, which the server keeps whole or not at all.
-                bulkCopy.BatchSize = "0"
+                bulkCopy.BatchSize = 0
                 bulkCopy.WriteToServer(myReader)
                 myReader.Close()
                 SQLConnection1.Close()
@@ -484,7 +484,7 @@ Partial Public Class Form1
                         bulkCopy.DestinationTableName = "arcadia_acct_invoice3_stock"
                         myReader2 = cmd3.ExecuteReader()
 
-                        bulkCopy.BatchSize = "200"
+                        bulkCopy.BatchSize = 200
                         bulkCopy.WriteToServer(myReader2)
 
                         myReader2.Close()

@@ -786,11 +786,11 @@ Partial Public Class Form1
                         ' payroll_accountchart_accountid.
                         copy.DestinationTableName = "payroll_accountchart_accountid"
                         reader2 = command2.ExecuteReader
-                        ' The string is converted to the Integer 500. No transaction option is
+                        ' No transaction option is
                         ' set, so batches written before a failure stay in the table; the rows stay
                         ' claimed and come down again with the rows of a later pass that claims
                         ' more, and fileupload_inventoryInternet then removes the older copies.
-                        copy.BatchSize = "500"
+                        copy.BatchSize = 500
                         copy.WriteToServer(reader2)
                         reader2.Close()
                         conn3.Close()

@@ -44,9 +44,8 @@ Partial Public Class Form1
 
                 ' Read from cmd3 and write to conn2
                 Dim reader As SqlDataReader = cmd3.ExecuteReader()
-                ' The string is converted to an integer. 0 sends all rows in one batch, which the
-                ' server keeps whole or not at all.
-                bulkCopy.BatchSize = "0"
+                ' 0 sends all rows in one batch, which the server keeps whole or not at all.
+                bulkCopy.BatchSize = 0
                 bulkCopy.WriteToServer(reader)
 
                 reader.Close()
@@ -630,7 +629,7 @@ Partial Public Class Form1
                 ' Read from cmd3 and write to conn2
                 Dim reader As SqlDataReader = cmd3.ExecuteReader()
                 ' All rows go in one batch, which the server keeps whole or not at all.
-                bulkCopy.BatchSize = "0"
+                bulkCopy.BatchSize = 0
                 bulkCopy.WriteToServer(reader)
 
                 reader.Close()
