@@ -168,7 +168,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Restarts first_upload_inventory_bw each time it completes, so its work repeats continuously.
     ''' </summary>
-    Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles first_upload_inventory_bw.RunWorkerCompleted
+    Private Sub first_upload_inventory_bw_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles first_upload_inventory_bw.RunWorkerCompleted
         Try
             first_upload_inventory_bw.RunWorkerAsync()
         Catch ex As Exception

@@ -439,7 +439,7 @@ Partial Public Class Form1
                         updatemail()
                     End Using
 
-                Catch exceptionFirst As Exception
+                Catch exceptionLast As Exception
 
                 End Try
             End Try
@@ -786,10 +786,10 @@ Partial Public Class Form1
                         ' payroll_accountchart_accountid.
                         copy.DestinationTableName = "payroll_accountchart_accountid"
                         reader2 = command2.ExecuteReader
-                        ' No transaction option is
-                        ' set, so batches written before a failure stay in the table; the rows stay
-                        ' claimed and come down again with the rows of a later pass that claims
-                        ' more, and fileupload_inventoryInternet then removes the older copies.
+                        ' No transaction option is set, so batches written before a failure stay in
+                        ' the table; the rows stay claimed and come down again with the rows of a
+                        ' later pass that claims more, and fileupload_inventoryInternet then removes
+                        ' the older copies.
                         copy.BatchSize = 500
                         copy.WriteToServer(reader2)
                         reader2.Close()

@@ -54,9 +54,9 @@ Partial Public Class Form1
                 bc.DestinationTableName = "arcadia_acct_invoice3"
 
                 Dim dr As SqlDataReader = cmdSource.ExecuteReader
-                ' With a BatchSize of 0, all tagged rows go in one batch, which
-                ' the server keeps whole or not at all. So a failed copy leaves no rows online for
-                ' the next run, which sends the still-tagged rows again, to duplicate.
+                ' With a BatchSize of 0, all tagged rows go in one batch, which the server keeps
+                ' whole or not at all. So a failed copy leaves no rows online for the next run,
+                ' which sends the still-tagged rows again, to duplicate.
                 bc.BatchSize = 0
                 bc.WriteToServer(dr)
                 dr.Close()
@@ -359,7 +359,7 @@ Partial Public Class Form1
     ''' Raised on the UI thread when the stock refresh worker ends. The label resets whether the
     ''' password matched, the work ran, or an exception was swallowed.
     ''' </summary>
-    Private Sub BackgroundWorker5_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles Refreshing_Stocklist.RunWorkerCompleted
+    Private Sub Refreshing_Stocklist_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles Refreshing_Stocklist.RunWorkerCompleted
 
         Try
             ToolStripLabel3.BackColor = Color.Gray
@@ -402,7 +402,7 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
     ''' Runs on the UI thread once the printer log clear finishes, even when its exception was
     ''' swallowed.
     ''' </summary>
-    Private Sub BackgroundWorker7_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles refresh_saleslist.RunWorkerCompleted
+    Private Sub refresh_saleslist_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles refresh_saleslist.RunWorkerCompleted
 
         Try
             ToolStripLabel2.BackColor = Color.Gray
