@@ -1,7 +1,8 @@
 ''' <summary>
 ''' The local connection string, set by call_connection or call_server and read by every job, and
 ''' the program's settings file (fileupload.exe.config, made from app.config), which holds the
-''' database logins and the passwords so that none is written in the code.
+''' database logins and the passwords so that none is written in the code; and the close of a
+''' routine's connections in its Finally.
 ''' </summary>
 Module Class1
     Public strconnection As String
@@ -18,4 +19,11 @@ Module Class1
     Function setting(key As String) As String
         Return app_settings(key).Value
     End Function
+
+    ''' <summary>Disposes each connection a routine opened; one still Nothing is passed over.</summary>
+    Sub dispose_connections(ParamArray connections() As SqlClient.SqlConnection)
+        For Each opened In connections
+            If opened IsNot Nothing Then opened.Dispose()
+        Next
+    End Sub
 End Module

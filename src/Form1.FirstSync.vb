@@ -156,9 +156,7 @@ Partial Public Class Form1
         Catch ex As Exception
 
         Finally
-            For Each opened In {conn, conn2, SQLConnection1}
-                If opened IsNot Nothing Then opened.Dispose()
-            Next
+            dispose_connections(conn, conn2, SQLConnection1)
         End Try
 
     End Sub
@@ -541,9 +539,7 @@ Partial Public Class Form1
         Catch ex As Exception
 
         Finally
-            For Each opened In {conn0, conn1, SQLConnection1, conn9, conn6}
-                If opened IsNot Nothing Then opened.Dispose()
-            Next
+            dispose_connections(conn0, conn1, SQLConnection1, conn9, conn6)
         End Try
     End Sub
 

@@ -838,9 +838,7 @@ Partial Public Class Form1
         Catch ex As Exception
             Console.WriteLine("An error occurred: " & ex.Message)
         Finally
-            For Each opened In {conn, conn2, conn3, conninvt, connki}
-                If opened IsNot Nothing Then opened.Dispose()
-            Next
+            dispose_connections(conn, conn2, conn3, conninvt, connki)
         End Try
 
     End Sub

@@ -139,9 +139,7 @@ Partial Public Class Form1
         Finally
             ' Every pass, sent or failed, leaves no text for the next one.
             _varemailcontent = ""
-            For Each opened In {connection, connection2, connection3}
-                If opened IsNot Nothing Then opened.Dispose()
-            Next
+            dispose_connections(connection, connection2, connection3)
         End Try
     End Function
 
@@ -195,9 +193,7 @@ Partial Public Class Form1
             ' The caller sends nothing from a batch that could not be read whole.
             Throw
         Finally
-            For Each opened In {connection3, connection, connection2}
-                If opened IsNot Nothing Then opened.Dispose()
-            Next
+            dispose_connections(connection3, connection, connection2)
         End Try
 
     End Function

@@ -601,9 +601,7 @@ update arcadia_acct_invoice3_reprint set printer_status='printed'
         Catch ex As Exception
             Console.WriteLine("An error occurred: " & ex.Message)
         Finally
-            For Each opened In {connectionA1, connection22}
-                If opened IsNot Nothing Then opened.Dispose()
-            Next
+            dispose_connections(connectionA1, connection22)
         End Try
 
     End Sub
